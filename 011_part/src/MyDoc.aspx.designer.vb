@@ -1,0 +1,23 @@
+Option Strict On
+Option Explicit On
+
+Partial Public Class MyDoc
+
+    '''<summary>
+    '''NodalDisplayArea control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents NodalDisplayArea As Global.Controls_Documents
+
+    '''<summary>
+    '''hdnNodeID control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents hdnNodeID As Global.System.Web.UI.HtmlControls.HtmlInputHidden
+End Class

@@ -1,0 +1,4 @@
+Partial Class Alertpage
+    Inherits System.Web.UI.Page
+
+End Class

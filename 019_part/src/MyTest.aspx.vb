@@ -1,0 +1,4 @@
+Partial Class MyTest
+    Inherits System.Web.UI.Page
+
+End Class

@@ -1,0 +1,4 @@
+Partial Class PageUnderConstruction
+    Inherits System.Web.UI.Page
+
+End Class
