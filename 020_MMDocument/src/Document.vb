@@ -243,9 +243,9 @@ Public NotInheritable Class Document
     ''' exactly as passed. The insert runs at once and does not join a queued list.
     ''' </summary>
     Public Function INSERT_MMDOCUMENT(ByVal DOC_REF As String, ByVal DOC_DESC As String, ByVal DOC_TYPE As Integer, _
-    ByVal DOC_CLASS As String, ByVal VERSION, ByVal SYNOPSIS, ByVal CREATE_DATE As DateTime, ByVal CREATED_BY As String, _
-    ByVal SUBMISSION_URL, ByVal SUBMISSION_DATE, ByVal SUBMISSION_BY, ByVal DOC_STATUS, ByVal DOC_DATETIME, ByVal DOC_STATUS_BY, _
-    ByVal NODE_NUM As Integer, ByVal SERVICE_DONE) As Integer
+    ByVal DOC_CLASS As String, ByVal VERSION As Object, ByVal SYNOPSIS As Object, ByVal CREATE_DATE As DateTime, ByVal CREATED_BY As String, _
+    ByVal SUBMISSION_URL As Object, ByVal SUBMISSION_DATE As Object, ByVal SUBMISSION_BY As Object, ByVal DOC_STATUS As Object, ByVal DOC_DATETIME As Object, ByVal DOC_STATUS_BY As Object, _
+    ByVal NODE_NUM As Integer, ByVal SERVICE_DONE As Object) As Integer
         Dim intRows As Integer = 0
         Dim Request As New DataRequest(_Provider)
         Request.RequestCommand = "INS_MMDOCUMENT"
@@ -364,9 +364,9 @@ Public NotInheritable Class Document
     ''' Nothing rather than being left out of the call.
     ''' </summary>
     Public Function UPDATE_MMDOCUMENT(ByVal DOC_NO As Integer, ByVal DOC_REF As String, ByVal DOC_DESC As String, ByVal DOC_TYPE As Integer, _
-    ByVal DOC_CLASS As String, ByVal Node_NUM As Integer, Optional ByVal VERSION = Nothing, Optional ByVal SYNOPSIS = Nothing, _
-    Optional ByVal SUBMISSION_URL = Nothing, Optional ByVal SUBMISSION_DATE = Nothing, Optional ByVal SUBMISSION_BY = Nothing, _
-    Optional ByVal SERVICE_DONE = Nothing, Optional ByVal DOC_STATUS_BY = Nothing) As Integer
+    ByVal DOC_CLASS As String, ByVal Node_NUM As Integer, Optional ByVal VERSION As Object = Nothing, Optional ByVal SYNOPSIS As Object = Nothing, _
+    Optional ByVal SUBMISSION_URL As Object = Nothing, Optional ByVal SUBMISSION_DATE As Object = Nothing, Optional ByVal SUBMISSION_BY As Object = Nothing, _
+    Optional ByVal SERVICE_DONE As Object = Nothing, Optional ByVal DOC_STATUS_BY As Object = Nothing) As Integer
         Dim intRows As Integer = 0
         Dim Request As New DataRequest(_Provider)
         Request.RequestCommand = "UPD_MMDOCUMENT"
@@ -1554,7 +1554,7 @@ Public NotInheritable Class Document
     ''' Queues the MMDOCUMENT update for a check-in. Optional values left out are still added,
     ''' as Nothing.
     ''' </summary>
-    Public Sub UpdateMMDocumentForCheckIn(ByRef RequestObjList As ArrayList, ByVal DOC_NO As Integer, Optional ByVal DOC_DATETIME = Nothing, Optional ByVal SUBMISSION_DATE = Nothing, Optional ByVal DOC_STATUS = Nothing, Optional ByVal DOC_STATUS_BY = Nothing, Optional ByVal SUBMISSION_BY = Nothing, Optional ByVal SUBMISSION_URL = Nothing, Optional ByVal VERSION = Nothing, Optional ByVal SYNOPSIS = Nothing)
+    Public Sub UpdateMMDocumentForCheckIn(ByRef RequestObjList As ArrayList, ByVal DOC_NO As Integer, Optional ByVal DOC_DATETIME As Object = Nothing, Optional ByVal SUBMISSION_DATE As Object = Nothing, Optional ByVal DOC_STATUS As Object = Nothing, Optional ByVal DOC_STATUS_BY As Object = Nothing, Optional ByVal SUBMISSION_BY As Object = Nothing, Optional ByVal SUBMISSION_URL As Object = Nothing, Optional ByVal VERSION As Object = Nothing, Optional ByVal SYNOPSIS As Object = Nothing)
         Dim IntRowEffected As Integer = 0
         Dim RequestMMDoc As New DataRequest(_Provider)
         RequestMMDoc.RequestCommand = "UPD_DOCUMENT_FOR_CHECKIN"
@@ -1631,7 +1631,7 @@ Public NotInheritable Class Document
 #End Region 'SEL_DOCREVIEW_FOR_DOC
 
 #Region "INS_MMDOCREVIEW"
-    Public Sub INS_MMDOCREVIEW(ByRef TransactionList As ArrayList, ByVal DOC_NO As Integer, ByVal USER_ID As Integer, ByVal REVIEW As String, ByVal APPROVE As String, ByVal VERSION As String, ByVal ADDED_DATE, ByVal STATUS As String, ByVal NEXT_ACTION As String, ByVal ACTION_DATE, ByVal RESPONSE_DATE, Optional ByVal TransactionCommit As Boolean = False)
+    Public Sub INS_MMDOCREVIEW(ByRef TransactionList As ArrayList, ByVal DOC_NO As Integer, ByVal USER_ID As Integer, ByVal REVIEW As String, ByVal APPROVE As String, ByVal VERSION As String, ByVal ADDED_DATE As Object, ByVal STATUS As String, ByVal NEXT_ACTION As String, ByVal ACTION_DATE As Object, ByVal RESPONSE_DATE As Object, Optional ByVal TransactionCommit As Boolean = False)
         Dim RequestIns As New DataRequest(_Provider)
         RequestIns.RequestCommand = "INS_MMDOCREVIEW"
         RequestIns.RequestCommandType = CommandType.StoredProcedure
@@ -1682,7 +1682,7 @@ Public NotInheritable Class Document
 #End Region 'UPD_MMDOCUMEMT_FOR_APPROVAL_REVIEW
 
 #Region "UPD_MMDOCREVIEW"
-    Public Sub UPD_MMDOCREVIEW(ByRef TransactionList As ArrayList, ByVal DOC_NO As Integer, ByVal USER_ID As Integer, ByVal REVIEW, ByVal APPROVE, ByVal NEXT_ACTION, ByVal ACTION_DATE, ByVal RESPONSE_DATE, Optional ByVal OLD_USER_ID = Nothing, Optional ByVal TransactionCommit As Boolean = False)
+    Public Sub UPD_MMDOCREVIEW(ByRef TransactionList As ArrayList, ByVal DOC_NO As Integer, ByVal USER_ID As Integer, ByVal REVIEW As Object, ByVal APPROVE As Object, ByVal NEXT_ACTION As Object, ByVal ACTION_DATE As Object, ByVal RESPONSE_DATE As Object, Optional ByVal OLD_USER_ID As Object = Nothing, Optional ByVal TransactionCommit As Boolean = False)
         Dim RequestUpd As New DataRequest(_Provider)
         RequestUpd.RequestCommand = "UPD_MMDOCREVIEW"
         RequestUpd.RequestCommandType = CommandType.StoredProcedure
@@ -1763,7 +1763,7 @@ Public NotInheritable Class Document
     ''' <summary>
     ''' USER_ID is optional and is sent as Nothing when omitted. A Nothing table stays Nothing.
     ''' </summary>
-    Public Function SELECT_DOC_REVIEW_BLOB(ByVal DOC_NO As Integer, ByVal VERSION As String, Optional ByVal USER_ID = Nothing) As DataTable
+    Public Function SELECT_DOC_REVIEW_BLOB(ByVal DOC_NO As Integer, ByVal VERSION As String, Optional ByVal USER_ID As Object = Nothing) As DataTable
         Dim dtSet As DataTable = Nothing
         Dim Request As New DataRequest(_Provider)
         Request.RequestCommand = "SEL_DOC_REVIEW_BLOB"
@@ -1780,7 +1780,7 @@ Public NotInheritable Class Document
 #End Region 'SELECT_DOC_REVIEW_BLOB
 
 #Region "INSERT_MMDOCREVIEWCOMMENT"
-    Public Sub INSERT_MMDOCREVIEWCOMMENT(ByRef TransList As ArrayList, ByVal DOC_NO, ByVal USER_ID, ByVal VERSION As String, ByVal TYPE As String, ByVal PAGE_SECTION As String, ByVal COMMENT As String, ByVal STATUS As String, ByVal STATUS_DATE, ByVal STATUS_BY, ByVal STATUS_RESPONSE, Optional ByVal TransactionCommit As Boolean = False)
+    Public Sub INSERT_MMDOCREVIEWCOMMENT(ByRef TransList As ArrayList, ByVal DOC_NO As Object, ByVal USER_ID As Object, ByVal VERSION As String, ByVal TYPE As String, ByVal PAGE_SECTION As String, ByVal COMMENT As String, ByVal STATUS As String, ByVal STATUS_DATE As Object, ByVal STATUS_BY As Object, ByVal STATUS_RESPONSE As Object, Optional ByVal TransactionCommit As Boolean = False)
         Dim Request As New DataRequest(_Provider)
         Request.RequestCommand = "INS_MMDOCREVIEWCOMMENT"
         Request.RequestCommandType = CommandType.StoredProcedure
@@ -1824,7 +1824,7 @@ Public NotInheritable Class Document
 #End Region 'DELETE_MMDOCREVIEWCOMMNET
 
 #Region "UPDATE_MMDOCREVIEWCOMMENT"
-    Public Sub UPDATE_MMDOCREVIEWCOMMENT(ByRef TransList As ArrayList, ByVal DOC_NO, ByVal USER_ID, ByVal VERSION As String, ByVal COMMENTNO As Integer, ByVal TYPE As String, ByVal PAGE_SECTION As String, ByVal COMMENT As String, ByVal STATUS As String, ByVal STATUS_DATE, ByVal STATUS_BY, ByVal STATUS_RESPONSE, Optional ByVal TransactionCommit As Boolean = False)
+    Public Sub UPDATE_MMDOCREVIEWCOMMENT(ByRef TransList As ArrayList, ByVal DOC_NO As Object, ByVal USER_ID As Object, ByVal VERSION As String, ByVal COMMENTNO As Integer, ByVal TYPE As String, ByVal PAGE_SECTION As String, ByVal COMMENT As String, ByVal STATUS As String, ByVal STATUS_DATE As Object, ByVal STATUS_BY As Object, ByVal STATUS_RESPONSE As Object, Optional ByVal TransactionCommit As Boolean = False)
         Dim Request As New DataRequest(_Provider)
         Request.RequestCommand = "UPD_MMDOCREVIEWCOMMENT"
         Request.RequestCommandType = CommandType.StoredProcedure

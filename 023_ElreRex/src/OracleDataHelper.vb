@@ -665,6 +665,60 @@ Public NotInheritable Class OracleDataHelper
     End Function
 
     ''**************************************************
+    ''* Excecute the requests in one transaction
+    ''*
+    ''**************************************************
+    Public Function ExecuteNonQueryTransactional(ByVal TransactionItems As ArrayList) As Integer
+
+        Dim iResult As Integer
+
+        Try
+            Connection = New OracleConnection
+            Connection.ConnectionString = ConnectionString
+            Connection.Open()
+            Transaction = Connection.BeginTransaction
+
+            For Each request As DataRequest In TransactionItems
+                Command = New OracleCommand
+                Command.Connection = Connection
+                Command.CommandText = request.RequestCommand
+                Command.CommandType = request.RequestCommandType
+
+                For Each p As DataRequest.Parameter In request.RequestParameters
+                    If p.ParamValue Is Nothing Then
+                        Command.Parameters.Add(p.ParamName, Me.CheckDatatype(p.ParamType)).Value = Me.EmptyDataValue(p.ParamType)
+
+                    Else
+                        Command.Parameters.Add(p.ParamName, Me.CheckDatatype(p.ParamType)).Value = p.ParamValue
+
+                    End If
+                Next
+
+                iResult += Command.ExecuteNonQuery
+                Command.Dispose()
+            Next
+
+            Transaction.Commit()
+
+        Catch ex As Exception
+            ' The whole list is rolled back; the error is recorded on the first request.
+            TransactionItems(0).RequestException = ex
+            If Transaction IsNot Nothing AndAlso Connection.State = ConnectionState.Open Then
+                Transaction.Rollback()
+            End If
+            iResult = -1
+
+        Finally
+            If Connection.State <> ConnectionState.Closed Then
+                Connection.Close()
+            End If
+            Connection.Dispose()
+
+        End Try
+        Return iResult
+    End Function
+
+    ''**************************************************
     ''* Null value for a parameter type
     ''*
     ''**************************************************
