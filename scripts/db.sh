@@ -8,7 +8,9 @@ ROOT=$PWD
 PORT=${MM_DB_PORT:-3307}
 DATA=$ROOT/.data/mariadb
 SOCK=$ROOT/.data/mariadb.sock
-client() { mariadb --socket="$SOCK" -uroot "$@"; }
+client() {
+  if [ -S "$SOCK" ]; then mariadb --socket="$SOCK" -uroot "$@"; else mariadb -h127.0.0.1 -P"$PORT" -umm -pmm "$@"; fi
+}
 case "$1" in
 start)
   command -v mariadbd >/dev/null || { apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mariadb-server >/dev/null; }
