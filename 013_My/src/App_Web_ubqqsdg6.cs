@@ -142,21 +142,7 @@ public class FavouritesNodes_MyDocuments : System.Web.UI.Page, System.Web.Sessio
         }
     }
     
-    protected System.Web.Profile.DefaultProfile Profile {
-        [System.Diagnostics.DebuggerNonUserCodeAttribute()]
-        get {
-            // The cast assumes the site uses the default profile type; a custom profile class
-            // configured elsewhere would make this cast throw.
-            return ((System.Web.Profile.DefaultProfile)(this.Context.Profile));
-        }
-    }
     
-    protected ASP.global_asax ApplicationInstance {
-        [System.Diagnostics.DebuggerNonUserCodeAttribute()]
-        get {
-            return ((ASP.global_asax)(this.Context.ApplicationInstance));
-        }
-    }
     
     /// <summary>
     /// This page does no work of its own; the documents control renders the node's content.
@@ -199,19 +185,7 @@ public class FavouritesNodes_MyAlerts : System.Web.UI.Page, System.Web.SessionSt
         }
     }
     
-    protected System.Web.Profile.DefaultProfile Profile {
-        [System.Diagnostics.DebuggerNonUserCodeAttribute()]
-        get {
-            return ((System.Web.Profile.DefaultProfile)(this.Context.Profile));
-        }
-    }
     
-    protected ASP.global_asax ApplicationInstance {
-        [System.Diagnostics.DebuggerNonUserCodeAttribute()]
-        get {
-            return ((ASP.global_asax)(this.Context.ApplicationInstance));
-        }
-    }
 }
 
 /// <summary>
@@ -286,19 +260,7 @@ public class FavouritesNodes_MyAction : System.Web.UI.Page, System.Web.SessionSt
         }
     }
     
-    protected System.Web.Profile.DefaultProfile Profile {
-        [System.Diagnostics.DebuggerNonUserCodeAttribute()]
-        get {
-            return ((System.Web.Profile.DefaultProfile)(this.Context.Profile));
-        }
-    }
     
-    protected ASP.global_asax ApplicationInstance {
-        [System.Diagnostics.DebuggerNonUserCodeAttribute()]
-        get {
-            return ((ASP.global_asax)(this.Context.ApplicationInstance));
-        }
-    }
     
     protected void Page_Load(object sender, System.EventArgs e) {
         // The identity name must be an integer user id. An anonymous request has an empty name,
@@ -384,17 +346,5 @@ public class FavouritesNodes_MyInformation : System.Web.UI.Page, System.Web.Sess
         }
     }
     
-    protected System.Web.Profile.DefaultProfile Profile {
-        [System.Diagnostics.DebuggerNonUserCodeAttribute()]
-        get {
-            return ((System.Web.Profile.DefaultProfile)(this.Context.Profile));
-        }
-    }
     
-    protected ASP.global_asax ApplicationInstance {
-        [System.Diagnostics.DebuggerNonUserCodeAttribute()]
-        get {
-            return ((ASP.global_asax)(this.Context.ApplicationInstance));
-        }
-    }
 }

@@ -9,27 +9,5 @@ Partial Public Class SessionAbandoned
     '''</remarks>
     Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
 
-    '''<summary>
-    '''Profile property.
-    '''</summary>
-    '''<remarks>
-    '''Auto-generated property.
-    '''</remarks>
-    Protected ReadOnly Property Profile() As Global.System.Web.Profile.DefaultProfile
-        Get
-            Return CType(Me.Context.Profile, Global.System.Web.Profile.DefaultProfile)
-        End Get
-    End Property
 
-    '''<summary>
-    '''ApplicationInstance property.
-    '''</summary>
-    '''<remarks>
-    '''Auto-generated property.
-    '''</remarks>
-    Protected ReadOnly Property ApplicationInstance() As Global.ASP.global_asax
-        Get
-            Return CType(Me.Context.ApplicationInstance, Global.ASP.global_asax)
-        End Get
-    End Property
 End Class
