@@ -62,7 +62,7 @@ Public Class User : Implements IDisposable
             .AddParameter("USER_ACTIVE", Active, DataRequest.datatype.string)
             .AddParameter("CREATE_DATE", CreatedDate, DataRequest.datatype.datetime)
             .AddParameter("CREATE_BY", CreatedBy, DataRequest.datatype.varchar)
-            .AddParameter("USER_TYPE ", UserType, DataRequest.datatype.string)
+            .AddParameter("USER_TYPE", UserType, DataRequest.datatype.string)
             .AddParameter("EMAIL", Email, DataRequest.datatype.varchar)
             .RequestTransactional = False
         End With
@@ -106,7 +106,7 @@ Public Class User : Implements IDisposable
             .AddParameter("DEPARTMENT", Department, DataRequest.datatype.varchar)
             .AddParameter("USER_PASSWORD", Enc.EncodeEncryption(UserPassword.ToUpper), DataRequest.datatype.varchar)
             .AddParameter("USER_ACTIVE", Active, DataRequest.datatype.string)
-            .AddParameter("USER_TYPE ", UserType, DataRequest.datatype.string)
+            .AddParameter("USER_TYPE", UserType, DataRequest.datatype.string)
             .AddParameter("EMAIL", Email, DataRequest.datatype.varchar)
             .RequestTransactional = False
         End With

@@ -906,6 +906,7 @@ Public Class Nodes
         request.AddParameter("CREATED_BY", CREATED_BY, DataRequest.datatype.typeString)
         request.RequestTransactional = False
         retVal = _Helper.ExecuteNonQuery(request)
+        Return retVal
     End Function
 
     '*******************************************************
