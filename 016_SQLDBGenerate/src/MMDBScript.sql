@@ -72,7 +72,8 @@ CREATE TABLE MMALERTS (
   ALERT_TYPE CHAR(1),
   ALERT_REF VARCHAR(50),
   ALERT_DESC VARCHAR(1000),
-  CREATE_DATE DATETIME,
+  -- Text: the given inline SQL writes it as 'MM/dd/yyyy' text, which a DATETIME column refuses.
+  CREATE_DATE VARCHAR(30),
   VERSION VARCHAR(20)
 );
 
