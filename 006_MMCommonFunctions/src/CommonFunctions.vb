@@ -193,7 +193,7 @@ Public Class CommonFunctions
         dr.RequestCommand = "SEL_ALL_NODES_INFO_USER"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("USER_ID", USER_ID, DataRequest.datatype.Integer)
-        dr.AddParameter("NODE_NUM", USER_ID, DataRequest.datatype.Integer)
+        dr.AddParameter("NODE_NUM", NODE_NUM, DataRequest.datatype.Integer)
         dt = _Helper.ExecuteDataTable(dr)
         Return dt
     End Function
@@ -913,7 +913,7 @@ Public Class CommonFunctions
         Dim i As Integer
         Dim count As Boolean
         Dim dt As DateTime = Now
-        strSQL = "update mmtabledef set "
+        strSQL = "update mmdata set "
         For i = 0 To arrCol.Length - 1
             If strupdate = "" Then
                 strupdate = arrCol(i) & " = " & arrVal(i)
@@ -921,7 +921,7 @@ Public Class CommonFunctions
                 strupdate = strupdate & "," & arrCol(i) & " = " & arrVal(i)
             End If
         Next
-        strSQL = strSQL & strupdate & " where tableno=" & tabno & " and  TIME_PERIOD='" & Replace(TIME_PERIOD, "'", "''") & "' and id='" & Replace(ID, "'", "''") & "'"
+        strSQL = strSQL & strupdate & " where tableno=" & tabno & " and  TIMEPERIOD='" & Replace(TIME_PERIOD, "'", "''") & "' and id='" & Replace(ID, "'", "''") & "'"
         dr.RequestCommand = strSQL
         dr.RequestCommandType = CommandType.Text
         Try
@@ -1078,7 +1078,7 @@ Public Class CommonFunctions
             If ds.Rows.Count > 0 Then
                 result = True
             Else
-                result = True
+                result = False
             End If
         Else
             result = False
@@ -1151,6 +1151,7 @@ Public Class CommonFunctions
         Dim result As Integer = 0
         Dim dr As New DataRequest(_Provider)
         dr.RequestCommand = "SMTP_DEL_MMALERT_FOR_USER"
+        dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("USER_ID", USER_ID, DataRequest.datatype.Integer)
         dr.AddParameter("ALERT_REF", ALERT_REF, DataRequest.datatype.Char)
             result = _Helper.ExecuteNonQuery(dr)
@@ -1228,14 +1229,16 @@ Public Class CommonFunctions
         Dim strSQL As String
         Dim result As Integer
 
-        strSQL = "INSERT INTO MMALERT(USER_ID, ALERT_REF, ALERT_TYPE, ALERT_DESC, CREATE_DATE, VERSION)"
-        strSQL = strSQL & " VALUES(" & USER_ID & ",'"
-        strSQL = strSQL & ",'" & Replace(ALERT_REF, "'", "''") & "'"
+        strSQL = "INSERT INTO MMALERTS(USER_ID, ALERT_REF, ALERT_TYPE, ALERT_DESC, CREATE_DATE, VERSION)"
+        strSQL = strSQL & " VALUES(" & USER_ID
+        strSQL = strSQL & ",'" & Replace(ALERT_REF, "'", "''") & "','" & Replace(ALERT_TYPE, "'", "''") & "'"
         strSQL = strSQL & ",'" & Replace(ALERT_DESC, "'", "''") & "'"
-        strSQL = strSQL & Now
+        strSQL = strSQL & ",'" & Now & "'"
 
         If Not VERSION Is Nothing Then
-            strSQL = strSQL & ",'" & Replace(VERSION, "'", "''") & "'"
+            strSQL = strSQL & ",'" & Replace(VERSION, "'", "''") & "')"
+        Else
+            strSQL = strSQL & ",NULL)"
         End If
 
 
