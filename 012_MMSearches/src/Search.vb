@@ -90,7 +90,7 @@ Public Class Search
             ' stored.
             sCommand &= " AND CAST(CAST(CREATE_DATE AS VARCHAR(11)) as smalldatetime) BETWEEN '" & FDate & "' AND  '" & SDate & "'"
         End If
-        sCommand += "AND NODE_NUM IN("
+        sCommand += " AND NODE_NUM IN("
         sCommand += NodeList & ")"
         ' The OR group repeats every filter because AND binds tighter than OR in SQL. A synopsis
         ' match carries only the conditions written inside its own parentheses.
@@ -101,7 +101,7 @@ Public Class Search
             If FDate <> "" And SDate <> "" Then
                 sCommand &= " AND CAST(CAST(CREATE_DATE AS VARCHAR(11)) as smalldatetime) BETWEEN '" & FDate & "' AND  '" & SDate & "'"
             End If
-            sCommand += "AND NODE_NUM IN("
+            sCommand += " AND NODE_NUM IN("
             sCommand += NodeList & "))"
         End If
         NodReq.RequestCommand = sCommand
@@ -172,7 +172,7 @@ Public Class Search
         If FDate <> "" And SDate <> "" Then
             sCommand &= " AND CAST(CAST(CREATE_DATE AS VARCHAR(11)) as smalldatetime) BETWEEN '" & FDate & "' AND  '" & SDate & "'"
         End If
-        sCommand += "AND NODE_NUM IN("
+        sCommand += " AND NODE_NUM IN("
         sCommand += DocList & ")) "
         If SearchSynopsis = True Then
             sCommand &= "OR (SYNOPSIS LIKE '%" & SearchWord & "%' "
@@ -181,7 +181,7 @@ Public Class Search
             If FDate <> "" And SDate <> "" Then
                 sCommand &= " AND CAST(CAST(CREATE_DATE AS VARCHAR(11)) as smalldatetime) BETWEEN '" & FDate & "' AND '" & SDate & "'"
             End If
-            sCommand += "AND NODE_NUM IN("
+            sCommand += " AND NODE_NUM IN("
             sCommand += DocList & "))"
         End If
         DocReq.RequestCommand = sCommand
@@ -290,9 +290,9 @@ Public Class Search
         If FDate <> "" And SDate <> "" Then
             sCommand &= " AND CAST(CAST(CREATE_DATE AS VARCHAR(11)) as smalldatetime) BETWEEN '" & FDate & "' AND  '" & SDate & "'"
         End If
-        sCommand += "AND NODE_NO IN("
+        sCommand += " AND NODE_NO IN("
         sCommand += TabList & ")"
-        If SearchSynopsis = False Then
+        If SearchSynopsis = True Then
             sCommand += "OR (SYNOPSIS LIKE '%" & SearchWord & "%'"
             If OwnedBy > 0 Then sCommand += "AND TABLE_OWNER=" & OwnedBy
             If FDate <> "" And SDate <> "" Then
