@@ -335,7 +335,7 @@ Public NotInheritable Class Document
     Public Function Insert_MMDOCHIST(ByVal DOC_NO As Integer, ByVal VERSION As String, ByVal DOC_REF As String,
     ByVal DOC_DESC As String, ByVal DOC_TYPE As Integer, ByVal CREATE_DATE As Date,
     ByVal CREATED_BY As String, ByVal SUBMISSION_URL As String, ByVal SUBMISSION_DATE As Date,
-    ByVal SUBMISSION_BY As String, ByVal NODE_NUM As Integer, ByVal BLOB As BitArray) As Integer
+    ByVal SUBMISSION_BY As String, ByVal NODE_NUM As Integer, ByVal BLOB As Byte()) As Integer
         Dim intRows As Integer = 0
         Dim Request As New DataRequest(_Provider)
         Request.RequestCommand = "INS_MMDOCHIST"
@@ -345,8 +345,9 @@ Public NotInheritable Class Document
         Request.AddParameter("DOC_REF", DOC_REF, DataRequest.datatype.typestring)
         Request.AddParameter("DOC_DESC", DOC_DESC, DataRequest.datatype.typestring)
         Request.AddParameter("DOC_TYPE", DOC_TYPE, DataRequest.datatype.typenumeric)
+        Request.AddParameter("SYNOPSIS", Nothing, DataRequest.datatype.typememo)
         Request.AddParameter("CREATE_DATE", CREATE_DATE, DataRequest.datatype.typedate)
-        Request.AddParameter("CREATE_BY", CREATED_BY, DataRequest.datatype.typestring)
+        Request.AddParameter("CREATED_BY", CREATED_BY, DataRequest.datatype.typestring)
         Request.AddParameter("SUBMISSION_URL", SUBMISSION_URL, DataRequest.datatype.typestring)
         Request.AddParameter("SUBMISSION_DATE", SUBMISSION_DATE, DataRequest.datatype.typedate)
         Request.AddParameter("SUBMISSION_BY", SUBMISSION_BY, DataRequest.datatype.typestring)
@@ -2085,7 +2086,7 @@ Public NotInheritable Class Document
         Request.RequestCommand = "UPD_MMDOCREVIEW_FOR_DOC_RVW"
         Request.RequestCommandType = CommandType.StoredProcedure
         Request.AddParameter("DOC_NO", DOC_NO, DataRequest.datatype.typenumeric)
-        Request.AddParameter("USER_ID ", USER_ID, DataRequest.datatype.typestring)
+        Request.AddParameter("USER_ID", USER_ID, DataRequest.datatype.typestring)
         Request.AddParameter("STATUS", STATUS, DataRequest.datatype.typestring)
         If TransactionCommit Then
             Request.RequestTransactional = True
