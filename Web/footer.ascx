@@ -1,0 +1,2 @@
+<%@ Control Inherits="footer" AutoEventWireup="false" %>
+
