@@ -41,7 +41,7 @@ Public Class SharedValues
 
     Public Shared SharedSearchNode As ArrayList
     Public Shared SharedSearchTab As ArrayList
-    Public Shared SharedSearchDoc As ArrayList
+    Public Shared SharedSearchDoc As New ArrayList
     Public Shared SharedSearchUser As ArrayList
     Public Shared SharedDocClass As ArrayList
     Public Shared SharedDocClassTemp As ArrayList

@@ -72,7 +72,7 @@ public partial class NodalDisplayArea : System.Web.UI.UserControl
                 // The icon bytes go into shared storage for showimage.aspx to serve, so the image
                 // URL only works after this is set.
                 SharedValues.ImageData = (byte[])DataIconSyn["ICON"];
-                imgNode.ImageUrl = @"..\showimage.aspx";
+                imgNode.ImageUrl = "~/showimage.aspx";
                 // "1" marks that an icon exists and an empty value marks none, for use on the
                 // client.
                 ImgExist.Value = Convert.ToString(1);

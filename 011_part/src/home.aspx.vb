@@ -73,7 +73,7 @@ Public Class home
             If Not stringval Is Nothing Then
                 username = stringval
             End If
-            lblUserdetail.Text = "Welcome to: "
+            lblUserdetail.Text = "Welcome to: " + username
 
             lblLoginDetail.Text = ", Last Login:" + createdetail + ""
 
