@@ -12,7 +12,7 @@ Imports System.Diagnostics
 ''' Document_Approver  
 ''' </summary>
 Module DocumentApprover
-    Private ObjEventLog As New EventLog
+    Private ObjEventLog As New EventLog("Application", ".", "MMService")
     Private objMail As New Mail
     ''' <summary>
     ''' Created once when the module is first used, with the provider and connection read from the
