@@ -23,8 +23,8 @@ start)
   mono-service -l:"$LOCK" -d:"$ROOT/024_MMService/src/bin/Debug" -n:MMService "$ROOT/024_MMService/src/bin/Debug/MMService.exe"
   ;;
 stop)
-  [ -f "$LOCK" ] && kill "$(cat "$LOCK")" && while [ -f "$LOCK" ] && kill -0 "$(cat "$LOCK")" 2>/dev/null; do sleep 0.2; done
-  true
+  PID=$(cat "$LOCK" 2>/dev/null) || exit 0
+  kill "$PID" && while kill -0 "$PID" 2>/dev/null; do sleep 0.2; done
   ;;
 *) echo "usage: $0 start [DBNAME] | stop"; exit 1 ;;
 esac
