@@ -1,3 +1,5 @@
+<Assembly: Runtime.CompilerServices.InternalsVisibleTo("Tests")>
+
 ''' <summary>
 ''' The service "MMService": runs DocumentApprovers at start and then every SLEEP_TIME seconds.
 ''' </summary>
