@@ -24,7 +24,8 @@ start)
   ;;
 stop)
   PID=$(cat "$LOCK" 2>/dev/null) || exit 0
-  kill "$PID" && while kill -0 "$PID" 2>/dev/null; do sleep 0.2; done
+  kill "$PID" 2>/dev/null && while kill -0 "$PID" 2>/dev/null; do sleep 0.2; done
+  rm -f "$LOCK"
   ;;
 *) echo "usage: $0 start [DBNAME] | stop"; exit 1 ;;
 esac
