@@ -23,7 +23,7 @@ start)
      --lower-case-table-names=1 --pid-file="$ROOT/.data/mariadb.pid" >"$ROOT/.data/mariadb.log" 2>&1 &)
   for i in $(seq 60); do client -e "select 1" >/dev/null 2>&1 && break; sleep 1; done
   fi
-  client -e "DROP USER IF EXISTS ''@'localhost'; CREATE USER IF NOT EXISTS 'mm'@'%' IDENTIFIED BY 'mm'; GRANT ALL ON *.* TO 'mm'@'%';"
+  [ -S "$SOCK" ] && client -e "DROP USER IF EXISTS ''@'localhost'; CREATE USER IF NOT EXISTS 'mm'@'%' IDENTIFIED BY 'mm'; GRANT ALL ON *.* TO 'mm'@'%';"
   ;;
 create)
   NAME=${2:-lanmetec}
