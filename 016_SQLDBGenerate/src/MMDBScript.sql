@@ -1360,6 +1360,36 @@ END //
 
 DELIMITER ;
 
+-- ==================== Procedures of the node pages and search ====================
+DELIMITER //
+
+
+DELIMITER ;
+
+-- ==================== Procedures of the document pages ====================
+DELIMITER //
+
+
+DELIMITER ;
+
+-- ==================== Procedures of the user pages ====================
+DELIMITER //
+
+
+DELIMITER ;
+
+-- ==================== Procedures of the data tables and data entry pages ====================
+DELIMITER //
+
+
+DELIMITER ;
+
+-- ==================== Procedures of the graph pages ====================
+DELIMITER //
+
+
+DELIMITER ;
+
 -- ==================== Procedures of the service ====================
 DELIMITER //
 
