@@ -1,0 +1,9 @@
+<%@ Page Inherits="Document_DocumentTempalteDownload" AutoEventWireup="false" %>
+<!DOCTYPE html>
+<html>
+<head runat="server"><title>Lanmetec</title></head>
+<body>
+<form id="form1" runat="server">
+</form>
+</body>
+</html>
