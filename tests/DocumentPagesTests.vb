@@ -25,4 +25,66 @@ Public Class DocumentPagesTests
         Assert.Equal("N", row(1))
     End Sub
 
+    ''' <summary>A node with one document of type 10 (txt), status N, held by the user.</summary>
+    Private Function NewDocument(ByVal user As Integer, ByRef node As Integer) As Integer
+        Db.Query("INSERT INTO MMNODES (NODE_DESC, NODE_TYPE, NODE_STATUS, OWNED_BY) VALUES ('Doc node', 'T', 'A', @p0)", user)
+        node = CInt(Db.Scalar("SELECT MAX(NODE_NUM) FROM MMNODES"))
+        Db.Query("INSERT INTO MMDOCUMENT (DOC_REF, DOC_DESC, DOC_TYPE, NODE_NUM, DOC_STATUS, DOC_STATUS_BY, VERSION, CREATED_BY) VALUES ('D-1', 'Check-in doc', 10, @p0, 'N', @p1, '1', @p1)", node, user)
+        Return CInt(Db.Scalar("SELECT MAX(DOC_NO) FROM MMDOCUMENT"))
+    End Function
+
+    ''' <summary>Clicks one of a document row's image buttons on the node page; gives the address it sends to.</summary>
+    Private Function ClickRow(ByVal node As Integer, ByVal user As Integer, ByVal image As String) As String
+        Dim url As String = "NodalDisplay.aspx?Nodal_Id=" & node
+        Dim name As String = Text.RegularExpressions.Regex.Match(GetPage(url, user), "name=""([^""]*" & image & ")""").Groups(1).Value
+        Dim r As HttpResponseMessage = PostBack(url, user, New Dictionary(Of String, String) From {{name & ".x", "1"}, {name & ".y", "1"}})
+        Return r.Headers.Location.OriginalString
+    End Function
+
+    ''' <summary>Posts the check-in form with a file, as a browser does (multipart).</summary>
+    Private Function CheckIn(ByVal url As String, ByVal user As Integer, ByVal file As String, ByVal data As Byte(), ByVal version As String, Optional ByVal action As String = "1") As HttpResponseMessage
+        Dim form As New MultipartFormDataContent
+        For Each m As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(GetPage(url, user), "name=""(__[A-Z]+)""[^>]*value=""([^""]*)""")
+            form.Add(New StringContent(WebUtility.HtmlDecode(m.Groups(2).Value)), m.Groups(1).Value)
+        Next
+        form.Add(New StringContent(version), P & "txtDocumentVersion")
+        form.Add(New StringContent(action), P & "drpNextAction")
+        form.Add(New StringContent("Submit"), P & "btnSubmit")
+        form.Add(New ByteArrayContent(data), P & "FileUpd", file)
+        Dim req As New HttpRequestMessage(HttpMethod.Post, url) With {.Content = form}
+        req.Headers.Add("X-Test-User", user.ToString)
+        Return Http.SendAsync(req).Result
+    End Function
+
+    Private Function Bytes(ByVal url As String, ByVal user As Integer) As Byte()
+        Return Send(HttpMethod.Get, url, user).Content.ReadAsByteArrayAsync().Result
+    End Function
+
+    <Fact>
+    Public Sub Document_CheckedInDownloadedCheckedOutNewVersionAndHistory()
+        Dim user As Integer = NewUser("CHECKUSER"), node As Integer
+        Dim doc As Integer = NewDocument(user, node)
+        Dim first As Byte() = {104, 105, 0, 255, 13, 10, 1}, second As Byte() = {50, 50, 50}
+        Dim url As String = ClickRow(node, user, "MMCheckInImg")
+        Assert.Equal("/Document/DocumentCheckIn.aspx?DOC_NO=" & doc, url)
+        Assert.Equal("/NodalDisplay.aspx?Nodal_ID=" & node, CheckIn(url, user, "first.txt", first, "1").Headers.Location.OriginalString)
+        Assert.Equal(first, Bytes(ClickRow(node, user, "MMReadInImg"), user))
+        Assert.Equal(first, Bytes(ClickRow(node, user, "MMCheckOutImg"), user))
+        Assert.Equal("O", Db.Scalar("SELECT DOC_STATUS FROM MMDOCUMENT WHERE DOC_NO = @p0", doc))
+        CheckIn(url, user, "second.txt", second, "2")
+        Assert.Equal(second, Bytes("Document/DocumentTempalteDownload.aspx?DocPropDownload=Y&DOC_NO=" & doc, user))
+        Dim hist As String = Text.RegularExpressions.Regex.Match(GetPage("Document/DocumentProperties.aspx?RefNo=" & doc, user), "href=""(DocumentTempalteDownload.aspx\?DOCPROPDOCHIST[^""]*)""").Groups(1).Value
+        Assert.Equal(first, Bytes("Document/" & WebUtility.HtmlDecode(hist), user))
+    End Sub
+
+    <Fact>
+    Public Sub CheckIn_RefusesWrongFileTypeAndEmptyVersion()
+        Dim user As Integer = NewUser("BADCHECKIN"), node As Integer
+        Dim doc As Integer = NewDocument(user, node)
+        Dim url As String = "Document/DocumentCheckIn.aspx?DOC_NO=" & doc
+        Assert.Contains("WARNING: File selected is a different type than the catalogue assumes.", CheckIn(url, user, "pic.gif", {1}, "1").Content.ReadAsStringAsync().Result)
+        Assert.Contains("Enter document version.", CheckIn(url, user, "a.txt", {1}, "").Content.ReadAsStringAsync().Result)
+        Assert.Equal("N", Db.Scalar("SELECT DOC_STATUS FROM MMDOCUMENT WHERE DOC_NO = @p0", doc))
+    End Sub
+
 End Class

@@ -113,7 +113,7 @@ Partial Class Document_DocumentCheckIn
             Case "8"
                 Return IIf(InStr("vsd", FileExtension, CompareMethod.Text) <> 0, True, False)
             Case "9"
-                Return ""
+                Return False
             Case "10"
                 Return IIf(InStr("txt,css", FileExtension, CompareMethod.Text) <> 0, True, False)
             Case "11"

@@ -120,10 +120,12 @@ Public Partial Class Document_DocumentTempalteDownload
     Private Sub FileDownLoad(ByVal MimeType As String, ByVal FileName As String, ByVal FileData As Byte(), Optional ByVal ScriptTimeOut As Short = 1000)
         Try
             Server.ScriptTimeout = 300000
+            Response.Clear()
             Response.AddHeader("Content-Disposition", "attachment;filename=" & FileName)
             Response.AddHeader("Content-Length", FileData.Length)
             Response.ContentType = MimeType
             Response.OutputStream.Write(FileData, 0, FileData.Length)
+            Response.End()
         Catch ex As Exception
         End Try
     End Sub

@@ -639,7 +639,7 @@ Partial Class Nodal_Display_Documents
             Response.Redirect("Alert/WatchDocument.aspx?NodalRequest=Y&Type=D&RefNo=" & DocNo)
         ElseIf ImgId = "MMReadInImg" Then
             'Read in the document
-            Response.Redirect("./Document/DocumentTempalteDownload.aspx?DOC_NO=" & DocId)
+            Response.Redirect("./Document/DocumentTempalteDownload.aspx?DOC_NO=" & DocId & "&DocPropDownload=Y")
         ElseIf ImgId = "MMGrantGreenImg" Then
             'Grant
             Response.Redirect("./Common/Grant.aspx?GrantRef=" & DocId & "&GrantType=D")

@@ -28,6 +28,7 @@ Public Class DocGrid
     Public Sub New()
         _Grid.AutoGenerateColumns = False
         _Grid.ID = "Grid"
+        _Grid.EnableViewState = False
         AddHandler _Grid.ItemDataBound, AddressOf Grid_ItemDataBound
         Controls.Add(_Caption)
         Controls.Add(_Grid)

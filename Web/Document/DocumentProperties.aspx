@@ -1,0 +1,27 @@
+<%@ Page Inherits="Document_DocumentProperties" AutoEventWireup="false" MasterPageFile="~/MasterPage.master" %>
+<asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
+<h2>Document properties</h2>
+<asp:Label ID="lblError" runat="server" />
+<p>Reference: <asp:Label ID="lblDocRef" runat="server" /></p>
+<p>Description: <asp:Label ID="lblDocDesc" runat="server" /></p>
+<p>Version: <asp:Label ID="lblVersion" runat="server" /></p>
+<p>Status: <asp:Label ID="lblStatus" runat="server" /></p>
+<p>Synopsis: <asp:Label ID="lblSynopsis" runat="server" /></p>
+<p>
+<asp:HyperLink ID="lnkDownload" runat="server" Text="Download" />
+<asp:HyperLink ID="lnkCheckOut" runat="server" Text="Check out" />
+<asp:HyperLink ID="lnkCheckIn" runat="server" Text="Check in" />
+<asp:HyperLink ID="lnkReview" runat="server" Text="Send for review" />
+<asp:HyperLink ID="lnkApproval" runat="server" Text="Send for approval" />
+<asp:HyperLink ID="lnkWatch" runat="server" Text="Watch" />
+<asp:HyperLink ID="lnkGrant" runat="server" Text="Grants" />
+</p>
+<h3>History</h3>
+<asp:GridView ID="grdHistory" runat="server" AutoGenerateColumns="false" EmptyDataText="No earlier versions.">
+<Columns>
+<asp:HyperLinkField HeaderText="Version" DataTextField="VERSION" DataNavigateUrlFields="DOC_NO,VERSION" DataNavigateUrlFormatString="DocumentTempalteDownload.aspx?DOCPROPDOCHIST=Y&amp;DOC_NO={0}&amp;VERSION={1}" />
+<asp:BoundField HeaderText="File" DataField="SUBMISSION_URL" />
+<asp:BoundField HeaderText="Submitted" DataField="SUBMISSION_DATE" />
+</Columns>
+</asp:GridView>
+</asp:Content>
