@@ -87,4 +87,19 @@ Public Class DocumentPagesTests
         Assert.Equal("N", Db.Scalar("SELECT DOC_STATUS FROM MMDOCUMENT WHERE DOC_NO = @p0", doc))
     End Sub
 
+    <Fact>
+    Public Sub Review_SentFromCheckInAndReviewerDecisionRecorded()
+        Dim author As Integer = NewUser("AUTHOR"), reviewer As Integer = NewUser("REVIEWER"), node As Integer
+        Dim doc As Integer = NewDocument(author, node)
+        Dim url As String = CheckIn("Document/DocumentCheckIn.aspx?DOC_NO=" & doc, author, "r.txt", {1, 2}, "1", "4").Headers.Location.OriginalString
+        Assert.Equal("/Document/DocumentReviewApproval.aspx?DOC_No=" & doc & "&Action=R", url)
+        url = "Document/DocumentReviewApproval.aspx?DOC_No=" & doc & "&Action=R"
+        PostBack(url, author, New Dictionary(Of String, String) From {{P & "lstUsers", reviewer.ToString}, {P & "btnSend", "Send"}})
+        Dim row As DataRow = Db.Query("SELECT d.DOC_STATUS, r.STATUS, r.NEXT_ACTION FROM MMDOCUMENT d JOIN MMDOCREVIEW r ON r.DOC_NO = d.DOC_NO WHERE d.DOC_NO = @p0 AND r.USER_ID = @p1", doc, reviewer).Rows(0)
+        Assert.Equal({"R", "P", "R"}, {row(0), row(1), row(2)})
+        Dim html As String = PostBack(url, reviewer, New Dictionary(Of String, String) From {{P & "drpDecision", "D"}, {P & "txtComment", "Looks fine"}, {P & "btnDecide", "Record decision"}}).Content.ReadAsStringAsync().Result
+        Assert.Contains("Looks fine", html)
+        Assert.Equal("D", Db.Scalar("SELECT STATUS FROM MMDOCREVIEW WHERE DOC_NO = @p0 AND USER_ID = @p1", doc, reviewer))
+    End Sub
+
 End Class
