@@ -102,4 +102,15 @@ Public Class DocumentPagesTests
         Assert.Equal("D", Db.Scalar("SELECT STATUS FROM MMDOCREVIEW WHERE DOC_NO = @p0 AND USER_ID = @p1", doc, reviewer))
     End Sub
 
+    <Fact>
+    Public Sub Watch_SetFromNodePageShowsGreenEye()
+        Dim user As Integer = NewUser("WATCHER"), node As Integer
+        Dim doc As Integer = NewDocument(user, node)
+        Dim url As String = ClickRow(node, user, "MMBlueEyeImg")
+        Assert.Equal("/Alert/WatchDocument.aspx?NodalRequest=Y&Type=D&RefNo=" & doc, url)
+        Assert.Contains("Watch saved.", PostBack(url, user, New Dictionary(Of String, String) From {{P & "drpStatusToSend", "I"}, {P & "drpSendType", "A"}, {P & "btnSave", "Save"}}).Content.ReadAsStringAsync().Result)
+        Assert.Equal("I", Db.Scalar("SELECT STATUS_TO_SEND FROM MMWATCHES WHERE USER_ID = @p0 AND WATCH_TYPE = 'D' AND ITEM_NO = @p1", user, doc))
+        Assert.Contains("eye_Icon_green.gif", GetPage("NodalDisplay.aspx?Nodal_Id=" & node, user))
+    End Sub
+
 End Class
