@@ -113,4 +113,36 @@ Public Class DocumentPagesTests
         Assert.Contains("eye_Icon_green.gif", GetPage("NodalDisplay.aspx?Nodal_Id=" & node, user))
     End Sub
 
+    ''' <summary>Opens the grant page, runs one of its AjaxMethods as its script does, then clicks Save.</summary>
+    Private Sub GrantStep(ByVal url As String, ByVal user As Integer, ByVal method As String, ByVal args As String, ByVal shows As String)
+        Dim html As String = GetPage(url, user)
+        Dim ajax As New HttpRequestMessage(HttpMethod.Post, "ajaxpro/Common_Grant,Part003.ashx") With {.Content = New StringContent(args)}
+        ajax.Headers.Add("X-Test-User", user.ToString)
+        ajax.Headers.Add("X-AjaxPro-Method", method)
+        Assert.Contains(shows, Text.RegularExpressions.Regex.Unescape(Http.SendAsync(ajax).Result.Content.ReadAsStringAsync().Result))
+        Dim fields As New Dictionary(Of String, String) From {{"btnSave", "Save"}}
+        For Each m As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(html, "name=""(__[A-Z]+)""[^>]*value=""([^""]*)""")
+            fields(m.Groups(1).Value) = WebUtility.HtmlDecode(m.Groups(2).Value)
+        Next
+        Assert.Equal(HttpStatusCode.OK, Send(HttpMethod.Post, url, user, fields).StatusCode)
+    End Sub
+
+    <Fact>
+    Public Sub Grants_AddedChangedAndRemovedForDocument()
+        Dim owner As Integer = NewUser("GRANTOWNER"), node As Integer
+        Dim doc As Integer = NewDocument(owner, node)
+        Dim code As String = "GR" & owner
+        Dim grantee As Integer = NewUser(code)
+        Dim url As String = "Common/Grant.aspx?GrantRef=" & doc & "&GrantType=D"
+        Assert.Contains("ajaxpro/Common_Grant,Part003.ashx", GetPage(url, owner))
+        Assert.Contains("Common_Grant.DrawAjaxGrid = function", GetPage("ajaxpro/Common_Grant,Part003.ashx", owner))
+        Dim level As String = "SELECT GRANT_LEVEL FROM MMGRANTS WHERE GRANT_TYPE = 'D' AND GRANT_REF = @p0 AND USER_NO = @p1"
+        GrantStep(url, owner, "DrawAjaxGrid", "{""id"":""" & code & """,""uname"":""" & code & """,""Level"":""R"",""flow"":""N"",""uid"":""" & owner & """,""gref"":""" & doc & """,""gtype"":""D""}", code)
+        Assert.Equal("R", Db.Scalar(level, doc, grantee))
+        GrantStep(url, owner, "ModifyTempTable", "{""OldUsercode"":""" & code & """,""newUsercode"":""" & code & """,""newUserName"":""" & code & """,""newLevel"":""W"",""newFlow"":""Y"",""gref"":""" & doc & """,""gtype"":""D""}", "selected=""selected"">Write")
+        Assert.Equal("W", Db.Scalar(level, doc, grantee))
+        GrantStep(url, owner, "DeleteValueTempTable", "{""usercode"":""" & code & """}", "</table>")
+        Assert.Null(Db.Scalar(level, doc, grantee))
+    End Sub
+
 End Class
