@@ -36,13 +36,6 @@ Public Class AddNewUser
         End Get
     End Property
 
-    Protected Overloads ReadOnly Property ApplicationInstance() _
-             As ASP.global_asax
-        Get
-            Return CType(Context.ApplicationInstance, ASP.global_asax)
-        End Get
-    End Property
-
     Protected Sub Page_DataBinding(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.DataBinding
 
     End Sub

@@ -22,13 +22,6 @@ Public Class UserList
         End Get
     End Property
 
-    Protected Overloads ReadOnly Property ApplicationInstance() _
-             As ASP.global_asax
-        Get
-            Return CType(Context.ApplicationInstance, ASP.global_asax)
-        End Get
-    End Property
-
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Provider = ConfigurationManager.AppSettings("Provider")
         Connection = ConfigurationManager.AppSettings("ConnectionString")
