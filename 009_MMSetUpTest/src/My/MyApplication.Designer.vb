@@ -5,5 +5,8 @@ Namespace My
 
     Partial Friend Class MyApplication
 
+        Protected Overrides Sub OnCreateMainForm()
+            Me.MainForm = Global.MMSetUpTest.Form1
+        End Sub
     End Class
 End Namespace
