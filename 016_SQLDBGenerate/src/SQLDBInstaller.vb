@@ -66,7 +66,7 @@ Imports System.Windows.Forms
                     With psiDBOSQL
                         .FileName = strPath & "\Lanmetec\MMInstallTemp\osql.exe"
                         .Arguments = "/U " & QuoteArgument(MSSQLDBCreate.UserName) & " /P " & _
-                                      QuoteArgument(MSSQLDBCreate.Password) & " /S " & QuoteArgument(MSSQLDBCreate.Server) & _
+                                      QuoteArgument(MSSQLDBCreate.Password) & " /S " & QuoteArgument(MSSQLDBCreate.Server) & " /d " & QuoteArgument(MSSQLDBCreate.DataBase) & _
                                     " /i " & strPath & "\Lanmetec\MMInstallTemp\MMDBScript.sql"
                         .CreateNoWindow = False
                         .UseShellExecute = True
