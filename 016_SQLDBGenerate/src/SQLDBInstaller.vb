@@ -67,7 +67,7 @@ Imports System.Windows.Forms
                         .FileName = strPath & "\Lanmetec\MMInstallTemp\osql.exe"
                         .Arguments = "/U " & QuoteArgument(MSSQLDBCreate.UserName) & " /P " & _
                                       QuoteArgument(MSSQLDBCreate.Password) & " /S " & QuoteArgument(MSSQLDBCreate.Server) & " /d " & QuoteArgument(MSSQLDBCreate.DataBase) & _
-                                    " /i " & strPath & "\Lanmetec\MMInstallTemp\MMDBScript.sql"
+                                    " /i " & QuoteArgument(strPath & "\Lanmetec\MMInstallTemp\MMDBScript.sql")
                         .CreateNoWindow = False
                         .UseShellExecute = True
                         .ErrorDialog = True
