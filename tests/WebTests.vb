@@ -1,0 +1,71 @@
+Public Class WebTests
+    Inherits WebTestBase
+
+    Public Sub New(ByVal site As SiteFixture)
+        MyBase.New(site)
+    End Sub
+
+    <Fact>
+    Public Sub Login_SendsUnlicensedSiteToLicensePage()
+        Dim r As HttpResponseMessage = Send(HttpMethod.Get, "login.aspx", -1)
+        Assert.Equal("/License.aspx", r.Headers.Location.OriginalString)
+        Assert.Contains("no licence", GetPage("License.aspx", -1))
+    End Sub
+
+    <Fact>
+    Public Sub Home_ShowsUserNameLastLoginAndDocumentArea()
+        Dim user As Integer = NewUser("HOMEUSER")
+        Dim html As String = GetPage("home.aspx", user)
+        Assert.Contains("Welcome to: HOMEUSER", html)
+        Assert.Contains("Last Login:05/03/2024 at 14:30", html)
+        Assert.Contains("<h3>Documents</h3>", html)
+    End Sub
+
+    <Fact>
+    Public Sub NodalDisplay_ShowsNodeNameSynopsisIconDocumentsAndPanels()
+        Dim user As Integer = NewUser("NODEUSER")
+        Db.Query("INSERT INTO MMNODES (NODE_DESC, NODE_TYPE, NODE_STATUS, SYNOPSIS, OWNED_BY, ICON) VALUES ('Plant A', 'T', 'A', 'Main plant', @p0, @p1)", user, New Byte() {71, 73, 70})
+        Dim node As Integer = CInt(Db.Scalar("SELECT MAX(NODE_NUM) FROM MMNODES"))
+        Db.Query("INSERT INTO MMDOCUMENT (DOC_REF, DOC_DESC, NODE_NUM, DOC_STATUS, VERSION, CREATED_BY) VALUES ('R-1', 'Safety manual', @p0, 'I', '1', @p1)", node, user)
+        Dim html As String = GetPage("NodalDisplay.aspx?Nodal_Id=" & node, user)
+        Assert.Contains(">Plant A<", html)
+        Assert.Contains("Main plant", html)
+        Assert.Contains("Safety manual", html)
+        Assert.Contains("<h3>Data tables</h3>", html)
+        Dim icon As HttpResponseMessage = Send(HttpMethod.Get, "showimage.aspx", user)
+        Assert.Equal(New Byte() {71, 73, 70}, icon.Content.ReadAsByteArrayAsync().Result)
+    End Sub
+
+    <Fact>
+    Public Sub MyPages_ShowTheirLists()
+        Dim user As Integer = NewUser("LISTUSER")
+        Db.Query("INSERT INTO MMALERTS (USER_ID, ALERT_TYPE, ALERT_REF, ALERT_DESC) VALUES (@p0, 'D', '1', 'Review due')", user)
+        Db.Query("INSERT INTO MMDOCUMENT (DOC_REF, DOC_DESC, NODE_NUM, DOC_STATUS, VERSION, CREATED_BY) VALUES ('R-2', 'My own report', 0, 'I', '1', @p0)", user)
+        Db.Query("INSERT INTO MMNODES (NODE_DESC, NODE_TYPE, NODE_STATUS, OWNED_BY) VALUES ('My node', 'T', 'A', @p0)", user)
+        Assert.Contains("My own report", GetPage("MyDoc.aspx", user))
+        Assert.Contains("Review due", GetPage("MyAlert.aspx", user))
+        Assert.Contains("My own report", GetPage("FavouritesNodes/MyDocuments.aspx", user))
+        Assert.Contains("Review due", GetPage("FavouritesNodes/MyAlerts.aspx", user))
+        Assert.Contains("My node", GetPage("FavouritesNodes/MyAction.aspx", user))
+        Assert.Contains("<h3>Data tables</h3>", GetPage("FavouritesNodes/MyInformation.aspx", user))
+    End Sub
+
+    <Theory>
+    <InlineData("ctl00$PHeader$Logout.x", "1")>
+    <InlineData("__EVENTTARGET", "ctl00$Navigationbar$btnLogout")>
+    Public Sub SignOut_RecordsLoginTimeAndReturnsToLogin(ByVal field As String, ByVal value As String)
+        Dim user As Integer = NewUser("OUTUSER")
+        Dim fields As New Dictionary(Of String, String) From {{field, value}, {"ctl00$PHeader$Logout.y", "1"}}
+        If field = "__EVENTTARGET" Then fields.Remove("ctl00$PHeader$Logout.y")
+        Dim r As HttpResponseMessage = PostBack("home.aspx", user, fields)
+        Assert.Equal(HttpStatusCode.Found, r.StatusCode)
+        Assert.EndsWith("login.aspx", r.Headers.Location.OriginalString)
+        Assert.True(CDate(Db.Scalar("SELECT LAST_LOGIN FROM MMUSER WHERE USER_ID = @p0", user)) > Now.AddMinutes(-5))
+    End Sub
+
+    <Fact>
+    Public Sub PageError_LandsOnExceptionPage()
+        Dim r As HttpResponseMessage = Send(HttpMethod.Get, "home.aspx?pop=x", NewUser("ERRUSER"))
+        Assert.EndsWith("External/Exception.aspx", r.Headers.Location.OriginalString)
+    End Sub
+End Class
