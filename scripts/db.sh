@@ -23,7 +23,7 @@ start)
      --lower-case-table-names=1 --pid-file="$ROOT/.data/mariadb.pid" >"$ROOT/.data/mariadb.log" 2>&1 &)
   for i in $(seq 60); do client -e "select 1" >/dev/null 2>&1 && break; sleep 1; done
   fi
-  [ -S "$SOCK" ] && client -e "DROP USER IF EXISTS ''@'localhost'; CREATE USER IF NOT EXISTS 'mm'@'%' IDENTIFIED BY 'mm'; GRANT ALL ON *.* TO 'mm'@'%';"
+  if [ -S "$SOCK" ]; then client -e "DROP USER IF EXISTS ''@'localhost'; CREATE USER IF NOT EXISTS 'mm'@'%' IDENTIFIED BY 'mm'; GRANT ALL ON *.* TO 'mm'@'%';"; fi
   ;;
 create)
   NAME=${2:-lanmetec}
