@@ -5,6 +5,7 @@ set -o pipefail
 cd "$(dirname "$0")/.."
 command -v mono >/dev/null || { apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete >/dev/null; }
 dotnet build Backend.slnx -nologo -v q 2>&1 | grep -E " error |Build succeeded|Error" ; [ "${PIPESTATUS[0]}" = 0 ] || exit 1
+mkdir -p .data
 scripts/db.sh start && scripts/db.sh create || exit 1
 RUNNER=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
 xvfb-run -a mono "$RUNNER" tests/bin/Debug/Tests.dll -noshadow -parallel none -xml .data/results.xml | tee .data/results.txt
