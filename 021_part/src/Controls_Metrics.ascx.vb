@@ -12,7 +12,12 @@ Partial Public Class Controls_Metrics
         Dim Provider As String = ConfigurationManager.AppSettings("Provider")
         Dim Connection As String = ConfigurationManager.AppSettings("ConnectionString")
         UserID = Page.User.Identity.Name
-        Dim tb As DataTable = New ControlsListData(Provider, Connection).MetricGroups(UserID, Nothing)
+        Dim lists As New ControlsListData(Provider, Connection)
+        Dim tb As DataTable = lists.MetricGraphs(UserID, Nothing)
+        ' What the graph pages the grid links to draw from.
+        SharedValues.ShTblListGroupByMeta = tb
+        SharedValues.ShMMColumnDefData = lists.MetricColumns(UserID, Nothing)
+        SharedValues.ShIDList = lists.MetricNodes(UserID, Nothing)
         grdMetrics.DataSource = tb
         grdMetrics.DataBind()
         lblNone.Visible = tb.Rows.Count = 0

@@ -16,7 +16,12 @@ Partial Public Class Nodal_Display_Metrics
         If Not Request.QueryString("Nodal_Id") = "" Then
             Nodal_Id = Request.QueryString("Nodal_Id")
         End If
-        Dim tb As DataTable = New ControlsListData(Provider, Connection).MetricGroups(UserID, Nodal_Id)
+        Dim lists As New ControlsListData(Provider, Connection)
+        Dim tb As DataTable = lists.MetricGraphs(UserID, Nodal_Id)
+        ' What the graph pages the grid links to draw from.
+        SharedValues.ShTblListGroupByMeta = tb
+        SharedValues.ShMMColumnDefData = lists.MetricColumns(UserID, Nodal_Id)
+        SharedValues.ShIDList = lists.MetricNodes(UserID, Nodal_Id)
         grdMetrics.DataSource = tb
         grdMetrics.DataBind()
         lblNone.Visible = tb.Rows.Count = 0

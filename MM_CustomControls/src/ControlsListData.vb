@@ -49,4 +49,19 @@ Public Class ControlsListData
         Return Read("SEL_CTRL_FAVOURITES", UserID, Nothing)
     End Function
 
+    ''' <summary>The metric groups with the graph each opens with (GRAPH) and the table's node.</summary>
+    Public Function MetricGraphs(ByVal UserID As Integer, ByVal NodeNum As Object) As DataTable
+        Return Read("SEL_CTRL_METRIC_GRAPHS", UserID, NodeNum)
+    End Function
+
+    ''' <summary>The column definitions of those metric groups.</summary>
+    Public Function MetricColumns(ByVal UserID As Integer, ByVal NodeNum As Object) As DataTable
+        Return Read("SEL_CTRL_METRIC_COLUMNS", UserID, NodeNum)
+    End Function
+
+    ''' <summary>The nodes with data in those tables, comma separated.</summary>
+    Public Function MetricNodes(ByVal UserID As Integer, ByVal NodeNum As Object) As String
+        Return Read("SEL_CTRL_METRIC_NODES", UserID, NodeNum).Rows(0)(0).ToString
+    End Function
+
 End Class
