@@ -26,9 +26,9 @@ Public Class Item_Graph
         Dim dt As New DataTable()
         Dim param As New ArrayList()
         Dim NodeNumber As String
-        ' This needs a current HTTP context with session state. A missing Node_No becomes an empty
-        ' string, which is still passed to FindData.
-        NodeNumber = Convert.ToString(System.Web.HttpContext.Current.Session("Node_No"))
+        ' This needs a current HTTP context with session state: the node NodalDisplay.aspx keeps.
+        ' A missing node becomes an empty string, which is still passed to FindData.
+        NodeNumber = Convert.ToString(System.Web.HttpContext.Current.Session("NodalID"))
         param.Add(NodeNumber)
         dt = Matrix.FindData(param)
 
