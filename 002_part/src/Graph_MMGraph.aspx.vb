@@ -373,7 +373,7 @@ Public Class Graph_MMGraph
                                     DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
                                     strHTML.Append("<td class='TDColorBorder'>" & DbDescStr(0).Item(2) & "</td>")
                                 Next colloop
-                                GraphReport.Append("</tr>")
+                                strHTML.Append("</tr>")
 
                                 For MainTable As Integer = 0 To dtFilterSTr.Rows.Count - 1
                                     strHTML.Append("<tr>")
@@ -389,7 +389,7 @@ Public Class Graph_MMGraph
                                     For colloop As Integer = 0 To DbCredStr.Length - 1
                                         ' The column for the current period is shaded
                                         ' TDYelloShadow. The other periods use TDBorder.
-                                        If CurTP = timeperiod(intloop) And CurTP <> "I" Then
+                                        If CurTP = timeperiod(intloop) And CurTP <> "'I'" Then
 
 
                                             strHTML.Append("<td class='TDYelloShadow'>" & dtFilterSTr.Rows(MainTable)(colloop + 1) & "</td>")
@@ -1427,7 +1427,7 @@ Public Class Graph_MMGraph
                                 DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
                                 strHTML.Append("<td class='TDColorBorder'>" & DbDescStr(0).Item(2) & "</td>")
                             Next colloop
-                            GraphReport.Append("</tr>")
+                            strHTML.Append("</tr>")
 
                             ' Unlike the DrawMetrics grid, every merged row carries its node
                             ' description.
@@ -1943,7 +1943,7 @@ Public Class Graph_MMGraph
                             End If
                             strHTML.Append("<br><div width=""400px"" height=""260px"" id=""" & gaugeNumber & """  style=""position:relative;""><table >")
 
-                            If CurTP <> "I" Then
+                            If CurTP <> "'I'" Then
                                 strHTML.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & DbCredStr.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
                             End If
 
@@ -1956,7 +1956,7 @@ Public Class Graph_MMGraph
                                 DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
                                 strHTML.Append("<td class='TDColorBorder'>" & DbDescStr(0).Item(2) & "</td>")
                             Next colloop
-                            GraphReport.Append("</tr>")
+                            strHTML.Append("</tr>")
 
                             For MainTable As Integer = 0 To TableNew.Rows.Count - 1
                                 strHTML.Append("<tr>")

@@ -291,7 +291,7 @@ Partial Class Graph_MMNodalGraph
                                     dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
                                     sbHtml.Append("<td class='TDColorBorder'>" & dataRowColumn(0).Item(2) & "</td>")
                                 Next
-                                strChartData.Append("</tr>")
+                                sbHtml.Append("</tr>")
                                 For intRow As Integer = 0 To dt.Rows.Count - 1
                                     sbHtml.Append("<tr>")
                                     ' Only the first data row written in this grid gets a node
@@ -1214,7 +1214,7 @@ Partial Class Graph_MMNodalGraph
                                 dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
                                 sbHtml.Append("<td class='TDColorBorder'>" & dataRowColumn(0).Item(2) & "</td>")
                             Next
-                            strChartData.Append("</tr>")
+                            sbHtml.Append("</tr>")
                             For intRow As Integer = 0 To dt1.Rows.Count - 1
                                 sbHtml.Append("<tr>")
                                 sbHtml.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(dt1.Rows(intRow).Item(0)) & "</td>")
@@ -1624,7 +1624,7 @@ Partial Class Graph_MMNodalGraph
                                 dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
                                 sbHtml.Append("<td class='TDColorBorder'>" & dataRowColumn(0).Item(2) & "</td>")
                             Next
-                            strChartData.Append("</tr>")
+                            sbHtml.Append("</tr>")
                             For intRow As Integer = 0 To dt1.Rows.Count - 1
                                 sbHtml.Append("<tr>")
                                 sbHtml.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(dt1.Rows(intRow).Item(0)) & "</td>")
