@@ -33,15 +33,4 @@ Partial Public Class Table_GroupOrderNo
         End Get
     End Property
 
-    '''<summary>
-    '''ApplicationInstance property.
-    '''</summary>
-    '''<remarks>
-    '''Auto-generated property.
-    '''</remarks>
-    Protected ReadOnly Property ApplicationInstance() As Global.ASP.global_asax
-        Get
-            Return CType(Me.Context.ApplicationInstance, Global.ASP.global_asax)
-        End Get
-    End Property
 End Class

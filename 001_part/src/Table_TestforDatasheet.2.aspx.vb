@@ -5,7 +5,7 @@ Partial Public Class Table_TestforDatasheet
     ''' Reorders a slash-separated date into MM/DD/YYYY order, e.g. "25/12/09" as "DD/MM/YY" gives
     ''' "12/25/2009". The value needs at least three parts. An unlisted format returns Nothing.
     ''' </summary>
-    Public Function RequiredFormat(ByVal DateFormat As String, ByVal DateValue) As Object
+    Public Function RequiredFormat(ByVal DateFormat As String, ByVal DateValue As Object) As Object
 
         Dim DateSplit As Array
         Dim FormattedDate

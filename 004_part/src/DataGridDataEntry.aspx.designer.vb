@@ -385,15 +385,4 @@ Partial Public Class DataGridDataEntry_DataGridDataEntry
         End Get
     End Property
 
-    '''<summary>
-    '''ApplicationInstance property.
-    '''</summary>
-    '''<remarks>
-    '''Auto-generated property.
-    '''</remarks>
-    Protected Shadows ReadOnly Property ApplicationInstance() As Global.ASP.global_asax
-        Get
-            Return CType(Me.Context.ApplicationInstance,Global.ASP.global_asax)
-        End Get
-    End Property
 End Class

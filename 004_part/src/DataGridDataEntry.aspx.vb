@@ -80,7 +80,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                 drpDataNode.SelectedValue = Request.QueryString("NodeNo")
             End If
 
-            SharedDgDe = New DataTable
+            SharedValues.SharedDgDe = New DataTable
             'TimePeriod
             GetTimePeriod(TableNo)
 
@@ -335,7 +335,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             End If
         Next i
 
-        SharedDDColumnNameList = strLabelList
+        SharedValues.SharedDDColumnNameList = strLabelList
         Return strLabelList
     End Function
 
@@ -386,13 +386,13 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             NodeNo = IIf(drpDataNode.SelectedValue = "", 0, drpDataNode.SelectedValue)
 
             'Selecting table data for grid
-            SharedDgDe = oDgDe.SelMMData(Table_No, ColumnList, txtTimePeriod.Text, NodeNo, 0, "")
+            SharedValues.SharedDgDe = oDgDe.SelMMData(Table_No, ColumnList, txtTimePeriod.Text, NodeNo, 0, "")
 
-            hdnColumnCount.Value = CStr(SharedDgDe.Columns.Count - 3)
-            RowCount = SharedDgDe.Rows.Count
-            If SharedDgDe.Rows.Count > 0 Then
+            hdnColumnCount.Value = CStr(SharedValues.SharedDgDe.Columns.Count - 3)
+            RowCount = SharedValues.SharedDgDe.Rows.Count
+            If SharedValues.SharedDgDe.Rows.Count > 0 Then
                 'Table xml
-                strXml = getTableXml(SharedDgDe, EditType, OwnedBY, intNodeno, Table_No)
+                strXml = getTableXml(SharedValues.SharedDgDe, EditType, OwnedBY, intNodeno, Table_No)
 
                 'Table Active Type
                 TableActiveType(Table_No)
@@ -526,6 +526,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         strvalue = ""
         strValBk = ""
         strEditMsg = ""
+        UserID = HttpContext.Current.User.Identity.Name
 
         sbXml.Append("<rows>")
 
@@ -765,7 +766,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                 strEdit = ""
             End If
         ElseIf intEditType = 2 Then
-            If SharedDgDe.Rows(rowId).Item("NODE_NO") <> Nodeno Then
+            If SharedValues.SharedDgDe.Rows(rowId).Item("NODE_NO") <> Nodeno Then
                 If Not intOwnedBY = uid Then
                     strEdit = "ERROR: This row does not belong to you."
                 Else
@@ -779,7 +780,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         End If
 
         If strEdit = "" Then
-            If oDgDe.COLUMN_CALC_MMCOLUMNDEF(Table_No, SharedDgDe.Columns(cellInd).ColumnName) = 0 Then
+            If oDgDe.COLUMN_CALC_MMCOLUMNDEF(Table_No, SharedValues.SharedDgDe.Columns(cellInd).ColumnName) = 0 Then
                 strEdit = "ERROR: This value is calculated. Cannot edit."
             Else
                 strEdit = ""
@@ -787,7 +788,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         End If
 
         If strEdit = "" Then
-            If oDgDe.LINK_COLUMN_MMCOLUMNDEF(Table_No, SharedDgDe.Columns(cellInd).ColumnName) = 0 Then
+            If oDgDe.LINK_COLUMN_MMCOLUMNDEF(Table_No, SharedValues.SharedDgDe.Columns(cellInd).ColumnName) = 0 Then
                 strEdit = "EXT"
             Else
                 strEdit = ""
@@ -795,7 +796,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         End If
 
         If strEdit = "" Then
-            If oDgDe.EXIST_METANAME_MMCOLUMNDEF(Table_No, SharedDgDe.Columns(cellInd).ColumnName) > 0 Then
+            If oDgDe.EXIST_METANAME_MMCOLUMNDEF(Table_No, SharedValues.SharedDgDe.Columns(cellInd).ColumnName) > 0 Then
                 If oDgDe.TOPNODE_MMNODESTRUCTURE(Table_No) > 0 Then
                     strEdit = "EXIST"
                 Else
@@ -836,7 +837,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             End If
         Next
 
-        oselect = SharedDgDe.Rows(RowId).Item("TAB_TIMEPERIOD")
+        oselect = SharedValues.SharedDgDe.Rows(RowId).Item("TAB_TIMEPERIOD")
         ResultDt = oDgDe.LOOKUP_LIST(oselect, strTimePeriod, Tperiod, strVTableNo, IND)
 
         For rct = 0 To ResultDt.Rows.Count - 1
@@ -881,11 +882,11 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         'Grid reloaded
         If Not ColumnList = "" Then
 
-            SharedDgDe = oDgDe.SelMMData(Table_No, ColumnList, TimePeriod, NodeNo, IncludeComplete, "")
-            RowCount = SharedDgDe.Rows.Count
+            SharedValues.SharedDgDe = oDgDe.SelMMData(Table_No, ColumnList, TimePeriod, NodeNo, IncludeComplete, "")
+            RowCount = SharedValues.SharedDgDe.Rows.Count
             'Table xml
-            If SharedDgDe.Rows.Count > 0 Then
-                strXml = getTableXml(SharedDgDe, intEditType, intOwnedBY, NodeNo, Table_No)
+            If SharedValues.SharedDgDe.Rows.Count > 0 Then
+                strXml = getTableXml(SharedValues.SharedDgDe, intEditType, intOwnedBY, NodeNo, Table_No)
 
                 Return strXml & "[##]" & strColList & "[##]" & ColumnWidthList & "[##]" & ColAlignList & "[##]" & strEditTypeList & "[##]" & strFieldTypeList & "[##]" & strMandatoryList & "[##]" & strEditMsg & "[##]" & CStr(RowCount)
             Else
@@ -908,10 +909,10 @@ Partial Class DataGridDataEntry_DataGridDataEntry
 
         If Not strColList = "" Then
 
-            Dim oRow As DataRow = SharedDgDe.NewRow()
-            SharedDgDe.Rows.Add(oRow)
+            Dim oRow As DataRow = SharedValues.SharedDgDe.NewRow()
+            SharedValues.SharedDgDe.Rows.Add(oRow)
 
-            strXml = getTableXml(SharedDgDe, intEditType, intOwnedBY, Nodeno, Table_No)
+            strXml = getTableXml(SharedValues.SharedDgDe, intEditType, intOwnedBY, Nodeno, Table_No)
 
             Return strXml & "[##]" & strColList & "[##]" & ColumnWidthList & "[##]" & ColAlignList & "[##]" & strEditTypeList & "[##]" & strFieldTypeList & "[##]" & strMandatoryList & "[##]" & strEditMsg & "[##]" & CStr(RowCount)
 
@@ -1025,16 +1026,19 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             If strCellVal.Length > 0 Then
                 ' Deleting the row which are empty
                 For rowCal = oRowEmptyArray.Count - 1 To 0 Step -1
-                    SharedDgDe.Rows(oRowEmptyArray(rowCal) - 1).Delete()
+                    SharedValues.SharedDgDe.Rows.RemoveAt(oRowEmptyArray(rowCal) - 1)
                 Next
 
                 oDgDe = New Data_Grid_Data_Entry(ConfigurationManager.AppSettings("Provider"), ConfigurationManager.AppSettings("ConnectionString"))
                 valueNo = 0
                 'Selecting the value after delete and updating the table.
-                For rowNo = 0 To SharedDgDe.Rows.Count - 1
-                    For colCal = 0 To SharedDgDe.Columns.Count - 4
+                For rowNo = 0 To SharedValues.SharedDgDe.Rows.Count - 1
+                    While oRowEmptyArray.Contains(CalRowNo(valueNo + 1, type.Length))
+                        valueNo = valueNo + type.Length
+                    End While
+                    For colCal = 0 To SharedValues.SharedDgDe.Columns.Count - 4
                         If ColValueSplit(valueNo) = "" Then
-                            SharedDgDe.Rows(rowNo).Item(colCal) = DBNull.Value
+                            SharedValues.SharedDgDe.Rows(rowNo).Item(colCal) = DBNull.Value
 
                         Else
                             ColValue = ColValueSplit(valueNo).ToString.Replace("'", "''")
@@ -1078,36 +1082,36 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                                     End If
                                 End If
                             End If
-                            SharedDgDe.Rows(rowNo).Item(colCal) = ColValue
+                            SharedValues.SharedDgDe.Rows(rowNo).Item(colCal) = ColValue
                         End If
                         valueNo = valueNo + 1
                     Next
                 Next
-                'Update SharedDgDe into MMDATA.
-                For rowNo = 0 To SharedDgDe.Rows.Count - 1
-                    If Not IsDBNull(SharedDgDe.Rows(rowNo).Item("TAB_ID")) And Not IsDBNull(SharedDgDe.Rows(rowNo).Item("TAB_TIMEPERIOD")) Then
+                'Update SharedValues.SharedDgDe into MMDATA.
+                For rowNo = 0 To SharedValues.SharedDgDe.Rows.Count - 1
+                    If Not IsDBNull(SharedValues.SharedDgDe.Rows(rowNo).Item("TAB_ID")) And Not IsDBNull(SharedValues.SharedDgDe.Rows(rowNo).Item("TAB_TIMEPERIOD")) Then
                         strSqlUpdate = ""
-                        For CntColvalue = 0 To SharedDgDe.Columns.Count - 4
+                        For CntColvalue = 0 To SharedValues.SharedDgDe.Columns.Count - 4
                             If strSqlUpdate = "" Then
-                                If SharedDgDe.Rows(rowNo).Item(CntColvalue).ToString <> "" Then
-                                    strSqlUpdate = SharedDgDe.Columns(CntColvalue).ColumnName & "='" & SharedDgDe.Rows(rowNo).Item(CntColvalue) & "'"
-                                ElseIf SharedDgDe.Columns(CntColvalue).DataType.ToString = "System.Decimal" Or SharedDgDe.Columns(CntColvalue).DataType.ToString = "System.Int32" Then
-                                    strSqlUpdate = SharedDgDe.Columns(CntColvalue).ColumnName & "=NULL"
+                                If SharedValues.SharedDgDe.Rows(rowNo).Item(CntColvalue).ToString <> "" Then
+                                    strSqlUpdate = SharedValues.SharedDgDe.Columns(CntColvalue).ColumnName & "='" & SharedValues.SharedDgDe.Rows(rowNo).Item(CntColvalue) & "'"
+                                ElseIf SharedValues.SharedDgDe.Columns(CntColvalue).DataType.ToString = "System.Decimal" Or SharedValues.SharedDgDe.Columns(CntColvalue).DataType.ToString = "System.Int32" Then
+                                    strSqlUpdate = SharedValues.SharedDgDe.Columns(CntColvalue).ColumnName & "=NULL"
                                 Else
-                                    strSqlUpdate = SharedDgDe.Columns(CntColvalue).ColumnName & "=''"
+                                    strSqlUpdate = SharedValues.SharedDgDe.Columns(CntColvalue).ColumnName & "=''"
                                 End If
                             Else
-                                If SharedDgDe.Rows(rowNo).Item(CntColvalue).ToString <> "" Then
-                                    strSqlUpdate = strSqlUpdate & "," & SharedDgDe.Columns(CntColvalue).ColumnName & "='" & SharedDgDe.Rows(rowNo).Item(CntColvalue) & "'"
-                                ElseIf SharedDgDe.Columns(CntColvalue).DataType.ToString = "System.Decimal" Or SharedDgDe.Columns(CntColvalue).DataType.ToString = "System.Int32" Then
-                                    strSqlUpdate = strSqlUpdate & "," & SharedDgDe.Columns(CntColvalue).ColumnName & "=NULL"
+                                If SharedValues.SharedDgDe.Rows(rowNo).Item(CntColvalue).ToString <> "" Then
+                                    strSqlUpdate = strSqlUpdate & "," & SharedValues.SharedDgDe.Columns(CntColvalue).ColumnName & "='" & SharedValues.SharedDgDe.Rows(rowNo).Item(CntColvalue) & "'"
+                                ElseIf SharedValues.SharedDgDe.Columns(CntColvalue).DataType.ToString = "System.Decimal" Or SharedValues.SharedDgDe.Columns(CntColvalue).DataType.ToString = "System.Int32" Then
+                                    strSqlUpdate = strSqlUpdate & "," & SharedValues.SharedDgDe.Columns(CntColvalue).ColumnName & "=NULL"
                                 Else
-                                    strSqlUpdate = strSqlUpdate & "," & SharedDgDe.Columns(CntColvalue).ColumnName & "=''"
+                                    strSqlUpdate = strSqlUpdate & "," & SharedValues.SharedDgDe.Columns(CntColvalue).ColumnName & "=''"
                                 End If
                             End If
                         Next
-                        strSqlUpdate = "UPDATE MMDATA set " & strSqlUpdate & " WHERE ID='" & SharedDgDe.Rows(rowNo).Item("TAB_ID") & "' AND "
-                        strSqlUpdate = strSqlUpdate & "TIMEPERIOD='" & SharedDgDe.Rows(rowNo).Item("TAB_TIMEPERIOD") & "' AND TABLENO=" & Table_No
+                        strSqlUpdate = "UPDATE MMDATA set " & strSqlUpdate & " WHERE ID='" & SharedValues.SharedDgDe.Rows(rowNo).Item("TAB_ID") & "' AND "
+                        strSqlUpdate = strSqlUpdate & "TIMEPERIOD='" & SharedValues.SharedDgDe.Rows(rowNo).Item("TAB_TIMEPERIOD") & "' AND TABLENO=" & Table_No
                     Else
                         strSqlUpdate = ""
                         strColNameInsert = "TABLENO"
@@ -1116,20 +1120,20 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                         valueIDCdInsert = False
                         valueNodeNoCdInsert = False
                         valueTimePeriodCdInsert = False
-                        For CntColNamevalueInsert = 0 To SharedDgDe.Columns.Count - 4
-                            strColNameInsert = strColNameInsert & "," & SharedDgDe.Columns(CntColNamevalueInsert).ColumnName
-                            If SharedDgDe.Columns(CntColNamevalueInsert).ColumnName = "NODE_NO" Then
+                        For CntColNamevalueInsert = 0 To SharedValues.SharedDgDe.Columns.Count - 4
+                            strColNameInsert = strColNameInsert & "," & SharedValues.SharedDgDe.Columns(CntColNamevalueInsert).ColumnName
+                            If SharedValues.SharedDgDe.Columns(CntColNamevalueInsert).ColumnName = "NODE_NO" Then
                                 valueNodeNoCdInsert = True
-                            ElseIf SharedDgDe.Columns(CntColNamevalueInsert).ColumnName = "TIMEPERIOD" Then
+                            ElseIf SharedValues.SharedDgDe.Columns(CntColNamevalueInsert).ColumnName = "TIMEPERIOD" Then
                                 valueTimePeriodCdInsert = True
-                            ElseIf SharedDgDe.Columns(CntColNamevalueInsert).ColumnName = "ID" Then
+                            ElseIf SharedValues.SharedDgDe.Columns(CntColNamevalueInsert).ColumnName = "ID" Then
                                 valueIDCdInsert = True
                             End If
                         Next
-                        For CntColvalueInsert = 0 To SharedDgDe.Columns.Count - 4
-                            If Not SharedDgDe.Rows(rowNo).Item(SharedDgDe.Columns(CntColvalueInsert).ColumnName).ToString = "" Then
-                                RowValue = RowValue & "," & "'" & SharedDgDe.Rows(rowNo).Item(SharedDgDe.Columns(CntColvalueInsert).ColumnName) & "'"
-                            ElseIf SharedDgDe.Columns(CntColvalueInsert).DataType.ToString = "System.Decimal" Or SharedDgDe.Columns(CntColvalueInsert).DataType.ToString = "System.Int32" Then
+                        For CntColvalueInsert = 0 To SharedValues.SharedDgDe.Columns.Count - 4
+                            If Not SharedValues.SharedDgDe.Rows(rowNo).Item(SharedValues.SharedDgDe.Columns(CntColvalueInsert).ColumnName).ToString = "" Then
+                                RowValue = RowValue & "," & "'" & SharedValues.SharedDgDe.Rows(rowNo).Item(SharedValues.SharedDgDe.Columns(CntColvalueInsert).ColumnName) & "'"
+                            ElseIf SharedValues.SharedDgDe.Columns(CntColvalueInsert).DataType.ToString = "System.Decimal" Or SharedValues.SharedDgDe.Columns(CntColvalueInsert).DataType.ToString = "System.Int32" Then
                                 RowValue = RowValue & "," & "NULL"
                             Else
                                 RowValue = RowValue & "," & "''"
@@ -1191,7 +1195,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                     oDgDe.UPDATE_MMDATA(strSqlUpdate)
                 Next
             End If
-            SharedDgDe = New DataTable
+            SharedValues.SharedDgDe = New DataTable
 
             Return error_List
 
@@ -1280,8 +1284,8 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         Dim Id As String
         Dim timeperiod As String
         Dim ColCalc As DataTable
-        Id = SharedDgDe.Rows(RowId - 1).Item("TAB_ID")
-        timeperiod = SharedDgDe.Rows(RowId - 1).Item("TAB_TIMEPERIOD")
+        Id = SharedValues.SharedDgDe.Rows(RowId - 1).Item("TAB_ID")
+        timeperiod = SharedValues.SharedDgDe.Rows(RowId - 1).Item("TAB_TIMEPERIOD")
         oRowcalc = New RowCalculation(ConfigurationManager.AppSettings("Provider"), ConfigurationManager.AppSettings("ConnectionString"))
         ColCalc = oRowcalc.GetColumnCalc(TableNO)
         For ind = 0 To ColCalc.Rows.Count - 1

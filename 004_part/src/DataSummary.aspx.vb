@@ -234,7 +234,7 @@ Public Class DataGridDataEntry_DataSummary
             For col As Integer = 0 To DataTab.Columns.Count - 4
 
                 If Not IsDBNull(DataTab.Rows(var)(col)) Then
-                    If strArr_fieldtype(col) = "F" Then
+                    If strArr_fieldtype(col + 1) = "F" Then
 
                         If DataTab.Rows(var)(col).ToString.Trim = "Y" Then
                             colValue = "Yes"
