@@ -23,6 +23,9 @@ Public Class Table_DataTableDefinition
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         ParamString = IIf(Not Request.Params("RefNo") Is Nothing, CInt(Request.Params("RefNo").ToString), "")
+        ' The table's columns, their groups and group orders, for Table/GroupOrderNo.aspx to change.
+        SharedValues.SharedTableLayoutdt = New MM_PseudoTables.PseudoTables(System.Configuration.ConfigurationManager.AppSettings("Provider"), System.Configuration.ConfigurationManager.AppSettings("ConnectionString")).GetAllColumnsDefinitionForTable(ParamString)
+        SharedValues.SharedGroupNamedt = SharedValues.SharedTableLayoutdt.DefaultView.ToTable(True, "GROUP_NAME", "GROUP_ORDER")
     End Sub
 
     Protected Sub Page_Error(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Error

@@ -41,6 +41,6 @@ Partial Class Test
         drpTabNo.DataBind()
     End Sub
     Protected Sub btnDisplay_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDisplay.Click
-        Response.Redirect("datagriddataentry/datagriddataentry.aspx?TabNo=" + drpTabNo.SelectedValue)
+        Response.Redirect("DataGridDataEntry/DataGridDataEntry.aspx?TabNo=" + drpTabNo.SelectedValue)
     End Sub
 End Class
