@@ -1,0 +1,126 @@
+Imports System.Web.Script.Serialization
+
+Public Class DataTablePagesTests
+    Inherits WebTestBase
+
+    Public Sub New(ByVal site As SiteFixture)
+        MyBase.New(site)
+    End Sub
+
+    ''' <summary>A new user owning a node and an active, instant table (EDIT_TYPE 1) with NAME (mandatory, 10), VALUE1 (format #) and VALUE2 = VALUE1*2.</summary>
+    Private Function NewTable(ByVal name As String, ByRef user As Integer, ByRef node As Integer) As Integer
+        user = NewUser(name)
+        Db.Query("INSERT INTO MMNODES (NODE_DESC, NODE_TYPE, NODE_STATUS, OWNED_BY) VALUES ('Store', 'T', 'A', @p0)", user)
+        node = CInt(Db.Scalar("SELECT MAX(NODE_NUM) FROM MMNODES"))
+        Db.Query("INSERT INTO MMTABLEDEF (TABLE_NAME, ACTIVE, EDIT_TYPE, TIME_PERIOD, NODE_NO, TABLE_OWNER) VALUES (@p0, 'Y', 1, 'I', @p1, @p2)", name & " stock", node, user)
+        Dim tab As Integer = CInt(Db.Scalar("SELECT MAX(TABLENO) FROM MMTABLEDEF"))
+        Db.Query("INSERT INTO MMCOLUMNDEF (TABLENO, COLUMN_NAME, COLUMN_LABEL, COLUMN_MAXLEN, COLUMN_MANDATORY, VALID_FORMAT, COLUMN_CALC) VALUES " &
+                 "(@p0, 'NAME', 'Name', 10, 'Y', NULL, NULL), (@p0, 'VALUE1', 'Amount', 8, 'N', '#', NULL), (@p0, 'VALUE2', 'Double', 8, 'N', NULL, 'VALUE1*2')", tab)
+        Return tab
+    End Function
+
+    ''' <summary>Calls an AjaxMethod as the page script does: a POST to the ajaxpro handler; gives back the value.</summary>
+    Private Function Ajax(ByVal type As String, ByVal method As String, ByVal user As Integer, ByVal args As Object) As String
+        Dim json As New JavaScriptSerializer
+        Dim req As New HttpRequestMessage(HttpMethod.Post, "ajaxpro/" & type & ".ashx")
+        req.Headers.Add("X-Test-User", user.ToString)
+        req.Headers.Add("X-AjaxPro-Method", method)
+        req.Content = New StringContent(json.Serialize(args))
+        Dim r As HttpResponseMessage = Http.SendAsync(req).Result
+        Assert.Equal(HttpStatusCode.OK, r.StatusCode)
+        Return json.Deserialize(Of Dictionary(Of String, Object))(r.Content.ReadAsStringAsync().Result)("value").ToString
+    End Function
+
+    Private Const Grid As String = "DataGridDataEntry_DataGridDataEntry,Part004"
+    Private Const Summary As String = "DataGridDataEntry_DataSummary,Part004"
+
+    <Fact>
+    Public Sub Datasheet_OpensAndValidatesEntries()
+        Dim user, node As Integer
+        Dim tab As Integer = NewTable("SHEETUSER", user, node)
+        Dim html As String = GetPage("Table/TestforDatasheet.aspx?TableNo=" & tab, user)
+        Assert.Contains("Amount", html)
+        Assert.Contains("ColumnChange(this, 'VALUE1')", html)
+        Dim check = Function(col As String, text As String) Ajax("Table_TestforDatasheet,Part001", "Column_Validation", user, New With {.tabNo = tab, .ColumnName = col, .CtrlText = text})
+        Assert.StartsWith("Error: Entry does not match format", check("VALUE1", "abc"))
+        Assert.StartsWith("Error: Entry exceeds maximum length", check("NAME", "much too long"))
+        Assert.StartsWith("Error: Mandatory", check("NAME", ""))
+        Assert.Equal("3.50", check("VALUE1", "3.5"))
+    End Sub
+
+    <Fact>
+    Public Sub DataGridDataEntry_AddsSavesAndReloadsRows()
+        Dim user, node As Integer
+        Dim tab As Integer = NewTable("GRIDUSER", user, node)
+        Assert.Contains("GRIDUSER stock -- Data Maintenance", GetPage("DataGridDataEntry/DataGridDataEntry.aspx?TabNo=" & tab, user))
+        Ajax(Grid, "Addrow", user, New With {.Table_No = tab, .intEditType = 1, .intOwnedBY = user, .Nodeno = node, .RowCount = 0})
+        Dim added As String = Ajax(Grid, "Addrow", user, New With {.Table_No = tab, .intEditType = 1, .intOwnedBY = user, .Nodeno = node, .RowCount = 1})
+        Assert.Contains("<row id=""2"">", added)
+        Assert.DoesNotContain("does not belong to you", added)
+        Dim save = Function(cells As String) Ajax(Grid, "SaveData", user, New With {.strCellVal = cells, .Table_No = tab, .Node_No = node, .FormatList = ",#,", .TypeList = "ed,ed,ed", .MandList = "Y,N,N", .FieldList = "FT,FT,FT", .Tperiod = "I"})
+        Assert.Equal("* Error::Cell(2,2):Entry does not match format #", save("Bolts|3.5||Nuts|abc|"))
+        Assert.Equal("", save("Bolts|3.5||Nuts|4|"))
+        Assert.Equal(2L, Db.Scalar("SELECT COUNT(*) FROM MMDATA WHERE TABLENO = @p0 AND NODE_NO = @p1 AND TIMEPERIOD = 'I'", tab, node))
+        Dim reload As String = Ajax(Grid, "Grid_Reload", user, New With {.TimePeriod = "", .NodeNo = node, .Table_No = tab, .IncludeComplete = 0, .intEditType = 1, .intOwnedBY = user})
+        Assert.Contains("<cell>Nuts</cell><cell>4.0000</cell>", reload)
+        Assert.Equal("", save("Bolts|5||Nuts|4|"))
+        Assert.Equal(5D, CDec(Db.Scalar("SELECT VALUE1 FROM MMDATA WHERE TABLENO = @p0 AND NAME = 'Bolts'", tab)))
+    End Sub
+
+    <Fact>
+    Public Sub DataSummary_PagesFiltersAndDeletesRows()
+        Dim user, node As Integer
+        Dim tab As Integer = NewTable("SUMUSER", user, node)
+        For i As Integer = 1 To 12
+            Db.Query("INSERT INTO MMDATA (TABLENO, TIMEPERIOD, ID, NODE_NO, NAME, VALUE1) VALUES (@p0, 'I', @p1, @p2, @p3, @p1)", tab, i, node, "Item" & i)
+        Next
+        Dim html As String = GetPage("DataGridDataEntry/DataSummary.aspx?TabNo=" & tab, user)
+        Assert.Contains("PageChange(2)", html)
+        Assert.Contains("class=""mmfilter"" title=""VALUE1""", html)
+        Dim page2 As String = Ajax(Summary, "Ajax_PageChange", user, New With {.Cur_page = "2", .Tot_page = "2", .strFieldTypeList = "chk,FT,FT,FT", .Pagesize = 10})
+        Assert.Contains("<cell>Item12</cell>", page2)
+        Assert.DoesNotContain("<cell>Item1</cell>", page2)
+        Dim found As String = Ajax(Summary, "Ajax_OnFilter", user, New With {.Table_No = tab, .ColumnList = "NAME,VALUE1,VALUE2", .TimePeriod = "", .NodeNo = 0, .IncludeComplete = "0",
+                                   .FilterFieldList = "NAME", .FilterValueList = "Item1", .pageSize = 10, .FieldTypeList = "chk,FT,FT,FT"})
+        Assert.EndsWith("[##]4", found)
+        Assert.Equal("0", Ajax(Summary, "Ajax_OnDelete", user, New With {.strDeleteRow = "2", .Cur_page = 1, .pageSize = 10, .intTabNo = tab}))
+        Assert.Equal(11L, Db.Scalar("SELECT COUNT(*) FROM MMDATA WHERE TABLENO = @p0", tab))
+        Assert.Equal(0L, Db.Scalar("SELECT COUNT(*) FROM MMDATA WHERE TABLENO = @p0 AND NAME = 'Item10'", tab))
+    End Sub
+
+    <Fact>
+    Public Sub GroupOrderNo_ChangesAColumnsGroupUnlessTheOrderIsTaken()
+        Dim user, node As Integer
+        Dim tab As Integer = NewTable("GROUPUSER", user, node)
+        GetPage("Table/DataTableDefinition.aspx?RefNo=" & tab, user)
+        Assert.Contains("value=""VALUE1""", GetPage("Table/GroupOrderNo.aspx?Item=VALUE1", user))
+        Dim setGroup = Function(col As String, group As String) Ajax("Table_GroupOrderNo,Part001", "Ajax_UpdateSharedTable", user, New With {.ColumnName = col, .Groupname = group, .Grouporder = "1"})
+        Assert.Equal("1", setGroup("NAME", "Main"))
+        Assert.Equal("0", setGroup("VALUE1", "Other"))
+        Assert.Equal("1", setGroup("VALUE1", "Main"))
+    End Sub
+
+    <Fact>
+    Public Sub RowCalculation_WorksOutCalculatedColumns()
+        Dim user, node As Integer
+        Dim tab As Integer = NewTable("CALCUSER", user, node)
+        Db.Query("INSERT INTO MMDATA (TABLENO, TIMEPERIOD, ID, NODE_NO, NAME, VALUE1) VALUES (@p0, 'I', 'a', @p1, 'A', 3), (@p0, 'I', 'b', @p1, 'B', 4)", tab, node)
+        Dim r As HttpResponseMessage = PostBack("Table/RowCalc.aspx", user, New Dictionary(Of String, String) From {{"drpTabNo", tab.ToString}, {"btnCalc", "Calculate"}})
+        Assert.Contains("2 rows calculated.", r.Content.ReadAsStringAsync().Result)
+        Assert.Equal(8D, CDec(Db.Scalar("SELECT VALUE2 FROM MMDATA WHERE TABLENO = @p0 AND ID = 'b'", tab)))
+        GetPage("DataGridDataEntry/DataGridDataEntry.aspx?TabNo=" & tab, user)
+        Assert.Equal("1", Ajax(Grid, "CellCalculation", user, New With {.TableNO = tab, .RowId = 1, .ColId = 1, .Column_Name = "VALUE1", .Value = "10", .Format = "#"}))
+        Assert.Equal(20D, CDec(Db.Scalar("SELECT VALUE2 FROM MMDATA WHERE TABLENO = @p0 AND ID = 'a'", tab)))
+    End Sub
+
+    <Fact>
+    Public Sub TestPage_ListsTheUsersTablesAndOpensOne()
+        Dim user, node As Integer
+        Dim tab As Integer = NewTable("LISTTABUSER", user, node)
+        Assert.Contains(">LISTTABUSER stock</option>", GetPage("Test.aspx", user))
+        Dim r As HttpResponseMessage = PostBack("Test.aspx", user, New Dictionary(Of String, String) From {{"drpTabNo", tab.ToString}, {"btnDisplay", "Display"}})
+        Dim target As String = r.Headers.Location.OriginalString
+        Assert.EndsWith("DataGridDataEntry/DataGridDataEntry.aspx?TabNo=" & tab, target)
+        Assert.Contains("LISTTABUSER stock -- Data Maintenance", GetPage(target.TrimStart("/"c), user))
+    End Sub
+End Class
