@@ -1,5 +1,3 @@
-Imports MM_DataRequest
-
 Public Class DataRequestTests
     <Fact>
     Public Sub FailedRequestSetsExceptionAndReturnsMinusOneOrEmptyTable()

@@ -1,5 +1,3 @@
-Imports System.Web.Script.Serialization
-
 Public Class DataTablePagesTests
     Inherits WebTestBase
 

@@ -1,6 +1,3 @@
-Imports System.Configuration
-Imports MM_PseudoTables
-
 ''' <summary>
 ''' Row calculation of a whole table: lists the user's tables and, on Calculate, works out the
 ''' calculated columns of every row of the chosen one.

@@ -1,5 +1,3 @@
-Imports MM_Document
-
 ''' <summary>A document's details (?RefNo=), its versions in history and links to its actions.</summary>
 Partial Public Class Document_DocumentProperties
     Inherits System.Web.UI.Page

@@ -1,6 +1,3 @@
-Imports MM_Document
-Imports MM_User
-
 ''' <summary>
 ''' ?DOC_No=&amp;Action=A|R. The document's author chooses reviewers (R) or approvers (A); a chosen
 ''' user whose review is pending records a decision and a comment. MM_Service turns the review rows

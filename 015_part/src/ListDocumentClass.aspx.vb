@@ -1,5 +1,3 @@
-Imports MM_Document
-
 ''' <summary>The list of document classes, each linked to AddNewDocumentClass.aspx to change it.</summary>
 Partial Public Class Document_ListDocumentClass
     Inherits System.Web.UI.Page

@@ -1,5 +1,3 @@
-Imports MM_CommonFunctions
-
 ''' <summary>?NodalRequest=Y&amp;Type=D&amp;RefNo=: adds, changes or removes the user's watch on an item.</summary>
 Partial Public Class Alert_WatchDocument
     Inherits System.Web.UI.Page

@@ -1,6 +1,3 @@
-Imports MM_DataRequest
-Imports System.Data.SqlClient
-
 ''' <summary>
 ''' ISQLDataHelper through System.Data.SqlClient, the SQL Server counterpart of
 ''' ElreRex.OracleDataHelper: failures are stored on the request's RequestException instead of

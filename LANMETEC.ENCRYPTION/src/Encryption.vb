@@ -1,6 +1,3 @@
-Imports System.Security.Cryptography
-Imports System.Text
-
 ''' <summary>
 ''' Reversible encryption of users' passwords: TripleDES under a fixed key, as Base64 text.
 ''' </summary>
