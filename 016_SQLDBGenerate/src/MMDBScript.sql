@@ -51,6 +51,7 @@ CREATE TABLE MMNODESTRUCTURE (
   KEY (NODE_FROM), KEY (NODE_TO)
 );
 
+-- A node's status by date; the code never names this table, so the name is chosen here.
 CREATE TABLE MMNODESTATUS (
   NODE_NUM INT NOT NULL,
   STATUS_DATE DATETIME,
@@ -220,6 +221,7 @@ CREATE TABLE MMCOLUMNDEF (
   VALID_COLUMN VARCHAR(64),
   VALID_DISPLAY VARCHAR(64),
   VALID_TABLE INT,
+  -- A column's list of allowed values (the data-entry pages' validation list).
   VALID_LIST VARCHAR(1000),
   LINK_COLUMN VARCHAR(64),
   COLUMN_CALC VARCHAR(1000),
