@@ -264,6 +264,9 @@ Partial Class Document_DocumentCheckIn
         Dim ReturnedValue As Integer
         TransactionList = New ArrayList
         DOC_LAST_MODIFIED_DATE = Nothing
+        DOC_VERSION = IIf(txtDocumentVersion.Text.Trim.Trim.Length > 0, txtDocumentVersion.Text.Trim, Nothing)
+        DOC_SYNOPSIS = IIf(txtSynopsis.Text.Trim.Trim.Length > 0, txtSynopsis.Text.Trim, Nothing)
+        UPLOAD_FILE_URL = IIf(FileUpd.FileName.ToString.Trim.Length > 0, FileUpd.PostedFile.FileName.ToString.Trim, Nothing)
         Try
             'Checking whether the version selected exist in DOC_HIST
             ReturnedValue = 0
