@@ -42,13 +42,14 @@ Public Class DocumentPagesTests
     End Function
 
     ''' <summary>Posts the check-in form with a file, as a browser does (multipart).</summary>
-    Private Function CheckIn(ByVal url As String, ByVal user As Integer, ByVal file As String, ByVal data As Byte(), ByVal version As String, Optional ByVal action As String = "1") As HttpResponseMessage
+    Private Function CheckIn(ByVal url As String, ByVal user As Integer, ByVal file As String, ByVal data As Byte(), ByVal version As String, Optional ByVal action As String = "1", Optional ByVal synopsis As String = "") As HttpResponseMessage
         Dim form As New MultipartFormDataContent
         For Each m As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(GetPage(url, user), "name=""(__[A-Z]+)""[^>]*value=""([^""]*)""")
             form.Add(New StringContent(WebUtility.HtmlDecode(m.Groups(2).Value)), m.Groups(1).Value)
         Next
         form.Add(New StringContent(version), P & "txtDocumentVersion")
         form.Add(New StringContent(action), P & "drpNextAction")
+        form.Add(New StringContent(synopsis), P & "txtSynopsis")
         form.Add(New StringContent("Submit"), P & "btnSubmit")
         form.Add(New ByteArrayContent(data), P & "FileUpd", file)
         Dim req As New HttpRequestMessage(HttpMethod.Post, url) With {.Content = form}
@@ -75,6 +76,60 @@ Public Class DocumentPagesTests
         Assert.Equal(second, Bytes("Document/DocumentTempalteDownload.aspx?DocPropDownload=Y&DOC_NO=" & doc, user))
         Dim hist As String = Text.RegularExpressions.Regex.Match(GetPage("Document/DocumentProperties.aspx?RefNo=" & doc, user), "href=""(DocumentTempalteDownload.aspx\?DOCPROPDOCHIST[^""]*)""").Groups(1).Value
         Assert.Equal(first, Bytes("Document/" & WebUtility.HtmlDecode(hist), user))
+    End Sub
+
+    <Fact>
+    Public Sub NewDocument_CreatedFromNodePageCheckedInListedAndDownloaded()
+        Dim user As Integer = NewUser("CREATOR")
+        Db.Query("INSERT INTO MMNODES (NODE_DESC, NODE_TYPE, NODE_STATUS, OWNED_BY) VALUES ('New doc node', 'T', 'A', @p0)", user)
+        Dim page As String = "NodalDisplay.aspx?Nodal_Id=" & CInt(Db.Scalar("SELECT MAX(NODE_NUM) FROM MMNODES"))
+        Dim button As String = Text.RegularExpressions.Regex.Match(GetPage(page, user), "name=""([^""]*NewNodeBtn)""").Groups(1).Value
+        Dim url As String = PostBack(page, user, New Dictionary(Of String, String) From {{button, "New document"}}).Headers.Location.OriginalString
+        Assert.Equal("/Document/DocumentProperties.aspx", url)
+        Dim ref As String = "NEW-" & user, data As Byte() = {1, 0, 2}
+        Dim fields As New Dictionary(Of String, String) From {{P & "txtDocRef", ref}, {P & "txtDocDesc", ""}, {P & "drpDocType", "10"}, {P & "txtVersion", "1"}, {P & "btnSave", "Save"}}
+        Assert.Contains("Enter Description", PostBack(url, user, New Dictionary(Of String, String)(fields)).Content.ReadAsStringAsync().Result)
+        fields(P & "txtDocDesc") = "Created doc"
+        url = PostBack(url, user, New Dictionary(Of String, String)(fields)).Headers.Location.OriginalString
+        Dim doc As Object = Db.Scalar("SELECT DOC_NO FROM MMDOCUMENT WHERE DOC_REF = @p0", ref)
+        Assert.Equal("/Document/DocumentCheckIn.aspx?DOC_NO=" & doc, url)
+        Assert.Contains("Duplicate Document Reference.", PostBack("Document/DocumentProperties.aspx", user, fields).Content.ReadAsStringAsync().Result)
+        CheckIn(url, user, "new.txt", data, "1")
+        Assert.Contains("RefNo=" & doc & """", GetPage(page, user))
+        Assert.Equal(data, Bytes("Document/DocumentTempalteDownload.aspx?DocPropDownload=Y&DOC_NO=" & doc, user))
+    End Sub
+
+    <Fact>
+    Public Sub LeaveCheckedOut_KeepsVersionFileAndSynopsis()
+        Dim user As Integer = NewUser("LEAVEOUT"), node As Integer
+        Dim doc As Integer = NewDocument(user, node)
+        Dim url As String = "Document/DocumentCheckIn.aspx?DOC_NO=" & doc
+        CheckIn(url, user, "kept.txt", {7}, "2", "2", "Kept synopsis")
+        Dim row As DataRow = Db.Query("SELECT VERSION, SUBMISSION_URL, SYNOPSIS FROM MMDOCUMENT WHERE DOC_NO = @p0", doc).Rows(0)
+        Assert.Equal({"2", "kept.txt", "Kept synopsis"}, {row(0), row(1), row(2)})
+        CheckIn(url, user, "later.txt", {8}, "3")
+        Assert.Equal("3", Db.Scalar("SELECT VERSION FROM MMDOCUMENT WHERE DOC_NO = @p0", doc))
+    End Sub
+
+    <Fact>
+    Public Sub GrantedToMe_ListsDocumentGrantedToUser()
+        Dim owner As Integer = NewUser("GRANTER"), grantee As Integer = NewUser("GRANTEE"), node As Integer
+        Dim doc As Integer = NewDocument(owner, node)
+        Db.Query("CALL INS_MMGRANTS(@p0, 'D', @p1, 'R', 'N', @p2)", grantee, doc, owner)
+        Dim page As String = "NodalDisplay.aspx?Nodal_Id=" & node
+        Dim list As String = Text.RegularExpressions.Regex.Match(GetPage(page, grantee), "name=""([^""]*drpDocumentAccess)""").Groups(1).Value
+        Dim html As String = PostBack(page, grantee, New Dictionary(Of String, String) From {{"__EVENTTARGET", list}, {list, "-6"}}).Content.ReadAsStringAsync().Result
+        Assert.Contains("RefNo=" & doc & """", html)
+    End Sub
+
+    <Fact>
+    Public Sub ChildNodeDocument_ShownOnParentNodePage()
+        Dim user As Integer = NewUser("PARENTUSER"), child As Integer
+        Dim doc As Integer = NewDocument(user, child)
+        Db.Query("INSERT INTO MMNODES (NODE_DESC, NODE_TYPE, NODE_STATUS, OWNED_BY) VALUES ('Parent node', 'T', 'A', @p0)", user)
+        Dim parent As Integer = CInt(Db.Scalar("SELECT MAX(NODE_NUM) FROM MMNODES"))
+        Db.Query("INSERT INTO MMNODESTRUCTURE (NODE_FROM, NODE_TO, LINK_TYPE) VALUES (@p0, @p1, 'P')", parent, child)
+        Assert.Contains("RefNo=" & doc & """", GetPage("NodalDisplay.aspx?Nodal_Id=" & parent, user))
     End Sub
 
     <Fact>
