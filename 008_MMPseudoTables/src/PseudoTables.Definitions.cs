@@ -37,6 +37,12 @@ namespace MM_PseudoTables
             return Conversions.ToString(Run("ExecuteAndReadString", dr, "TIME_PERIOD"));
         }
 
+        public string GetSynopsis(int TableNo)
+        {
+            DataRequest dr = Request("SEL_SYNOPSIS_MMTABLEDEF", "TABLENO", TableNo, DataRequest.datatype.Integer);
+            return Conversions.ToString(Run("ExecuteAndReadString", dr, "SYNOPSIS"));
+        }
+
         public IDataReader SEL_DATA_FROM_MMCOLUMNDEF(int tabNo, string ColumnName)
         {
             DataRequest dr = Request("SEL_DATA_FROM_MMCOLUMNDEF", "TABLENO", tabNo, DataRequest.datatype.Integer);
