@@ -90,12 +90,20 @@ Public Class DataTablePagesTests
     Public Sub GroupOrderNo_ChangesAColumnsGroupUnlessTheOrderIsTaken()
         Dim user, node As Integer
         Dim tab As Integer = NewTable("GROUPUSER", user, node)
-        GetPage("Table/DataTableDefinition.aspx?RefNo=" & tab, user)
+        Db.Query("UPDATE MMTABLEDEF SET SYNOPSIS = 'Parts in store' WHERE TABLENO = @p0", tab)
+        Dim html As String = GetPage("Table/DataTableDefinition.aspx?RefNo=" & tab, user)
+        Assert.Contains("value=""GROUPUSER stock""", html)
+        Assert.Contains("selected=""selected"" value=""I""", html)
+        Assert.Contains("Parts in store</textarea>", html)
+        Assert.Contains("selected=""selected"" value=""1""", html)
         Assert.Contains("value=""VALUE1""", GetPage("Table/GroupOrderNo.aspx?Item=VALUE1", user))
         Dim setGroup = Function(col As String, group As String) Ajax("Table_GroupOrderNo,Part001", "Ajax_UpdateSharedTable", user, New With {.ColumnName = col, .Groupname = group, .Grouporder = "1"})
         Assert.Equal("1", setGroup("NAME", "Main"))
         Assert.Equal("0", setGroup("VALUE1", "Other"))
         Assert.Equal("1", setGroup("VALUE1", "Main"))
+        html = GetPage("Table/DataTableDefinition.aspx?RefNo=" & tab, user)
+        Assert.Contains("<a href=""GroupOrderNo.aspx?Item=VALUE1"" target=""_blank"">VALUE1</a></td><td>Main</td><td>1</td>", html)
+        Assert.DoesNotContain("Other", html)
     End Sub
 
     <Fact>

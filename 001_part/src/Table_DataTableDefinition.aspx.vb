@@ -12,6 +12,7 @@ Public Class Table_DataTableDefinition
     Protected WithEvents txtSynopsis As Global.System.Web.UI.WebControls.TextBox
     Protected WithEvents drpDataEditMode As Global.System.Web.UI.WebControls.DropDownList
     Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
+    Protected WithEvents grdColumns As Global.System.Web.UI.WebControls.GridView
     Protected ParamString As Integer
 
     Protected ReadOnly Property Profile() As Global.System.Web.Profile.DefaultProfile
@@ -23,9 +24,19 @@ Public Class Table_DataTableDefinition
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         ParamString = IIf(Not Request.Params("RefNo") Is Nothing, CInt(Request.Params("RefNo").ToString), "")
+        Dim oPseudoTables As New MM_PseudoTables.PseudoTables(System.Configuration.ConfigurationManager.AppSettings("Provider"), System.Configuration.ConfigurationManager.AppSettings("ConnectionString"))
+        Des.Text = oPseudoTables.GetTableDescription(ParamString)
+        drpRecordType.SelectedValue = oPseudoTables.GetTimePeriod(ParamString)
+        txtSynopsis.Text = oPseudoTables.GetSynopsis(ParamString)
+        drpDataEditMode.SelectedValue = oPseudoTables.SelectEditTypeAndStatus(ParamString).Rows(0).Item("EDIT_TYPE").ToString
         ' The table's columns, their groups and group orders, for Table/GroupOrderNo.aspx to change.
-        SharedValues.SharedTableLayoutdt = New MM_PseudoTables.PseudoTables(System.Configuration.ConfigurationManager.AppSettings("Provider"), System.Configuration.ConfigurationManager.AppSettings("ConnectionString")).GetAllColumnsDefinitionForTable(ParamString)
-        SharedValues.SharedGroupNamedt = SharedValues.SharedTableLayoutdt.DefaultView.ToTable(True, "GROUP_NAME", "GROUP_ORDER")
+        ' Loaded again only for another table, so the changes made there show here.
+        If SharedValues.SharedTableLayoutdt Is Nothing OrElse SharedValues.SharedTableLayoutdt.Select("TABLENO = " & ParamString).Length = 0 Then
+            SharedValues.SharedTableLayoutdt = oPseudoTables.GetAllColumnsDefinitionForTable(ParamString)
+            SharedValues.SharedGroupNamedt = SharedValues.SharedTableLayoutdt.DefaultView.ToTable(True, "GROUP_NAME", "GROUP_ORDER")
+        End If
+        grdColumns.DataSource = SharedValues.SharedTableLayoutdt
+        grdColumns.DataBind()
     End Sub
 
     Protected Sub Page_Error(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Error
