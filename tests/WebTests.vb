@@ -63,6 +63,52 @@ Public Class WebTests
         Assert.True(CDate(Db.Scalar("SELECT LAST_LOGIN FROM MMUSER WHERE USER_ID = @p0", user)) > Now.AddMinutes(-5))
     End Sub
 
+    ''' <summary>Opens the link with this text on the page and returns the path it led to.</summary>
+    Private Function Follow(ByVal page As String, ByVal label As String, ByVal user As Integer) As String
+        Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(GetPage(page, user), "href=""([^""]*)""[^>]*>" & label & "</a>")
+        Dim url As New Uri(New Uri(Http.BaseAddress, page), WebUtility.HtmlDecode(m.Groups(1).Value))
+        GetPage(url.ToString, user)
+        Return url.PathAndQuery
+    End Function
+
+    <Fact>
+    Public Sub HomeAndNodePanels_LinkToTheirItems()
+        Dim user As Integer = NewUser("LINKUSER")
+        Db.Query("INSERT INTO MMNODES (NODE_DESC, NODE_TYPE, NODE_STATUS, OWNED_BY) VALUES ('Link parent', 'T', 'A', @p0), ('Link child', 'T', 'A', @p0)", user)
+        Dim node As Integer = CInt(Db.Scalar("SELECT MAX(NODE_NUM) FROM MMNODES")) - 1
+        Db.Query("INSERT INTO MMNODESTRUCTURE (NODE_FROM, NODE_TO, LINK_TYPE) VALUES (@p0, @p1, 'P')", node, node + 1)
+        Db.Query("INSERT INTO MMDOCUMENT (DOC_REF, DOC_DESC, NODE_NUM, DOC_STATUS, VERSION, CREATED_BY) VALUES ('L-1', 'Link doc', @p0, 'I', '1', @p1)", node, user)
+        Dim doc As Object = Db.Scalar("SELECT MAX(DOC_NO) FROM MMDOCUMENT")
+        Db.Query("INSERT INTO MMTABLEDEF (TABLE_NAME, TABLE_OWNER, NODE_NO) VALUES ('Link table', @p0, @p1)", user, node)
+        Dim table As Object = Db.Scalar("SELECT MAX(TABLENO) FROM MMTABLEDEF")
+        Db.Query("INSERT INTO MMALERTS (USER_ID, ALERT_TYPE, ALERT_REF, ALERT_DESC) VALUES (@p0, 'D', @p1, 'Doc alert'), (@p0, 'S', @p2, 'Node alert')", user, doc, node)
+        Assert.Equal("/NodalDisplay.aspx?Nodal_Id=" & node, Follow("home.aspx", "Link parent", user))
+        Assert.Equal("/Document/DocumentProperties.aspx?RefNo=" & doc, Follow("home.aspx", "Link doc", user))
+        Assert.Equal("/DataGridDataEntry/DataGridDataEntry.aspx?TabNo=" & table, Follow("home.aspx", "Link table", user))
+        Assert.Equal("/Document/DocumentProperties.aspx?RefNo=" & doc, Follow("FavouritesNodes/MyAlerts.aspx", "Doc alert", user))
+        Assert.Equal("/NodalDisplay.aspx?Nodal_Id=" & node + 1, Follow("NodalDisplay.aspx?Nodal_Id=" & node, "Link child", user))
+        Assert.Equal("/NodalDisplay.aspx?Nodal_Id=" & node, Follow("NodalDisplay.aspx?Nodal_Id=" & node, "Node alert", user))
+        Assert.Equal("/DataGridDataEntry/DataGridDataEntry.aspx?TabNo=" & table, Follow("NodalDisplay.aspx?Nodal_Id=" & node, "Link table", user))
+    End Sub
+
+    <Fact>
+    Public Sub Favourite_OpensItsNodeFromHomeAndSearch()
+        Dim user As Integer = NewUser("FAVUSER")
+        Db.Query("INSERT INTO MMNODES (NODE_DESC, NODE_TYPE, NODE_STATUS, OWNED_BY) VALUES ('Fav plant', 'T', 'A', 0)")
+        Dim node As Object = Db.Scalar("SELECT MAX(NODE_NUM) FROM MMNODES")
+        Db.Query("INSERT INTO MMFAVORITES (USER_ID, NODE_NUM) VALUES (@p0, @p1)", user, node)
+        Assert.Equal("/NodalDisplay.aspx?Nodal_Id=" & node, Follow("home.aspx", "Fav plant", user))
+        Assert.Equal("/NodalDisplay.aspx?Nodal_Id=" & node, Follow("searches/searches.aspx?q=fav", "Fav plant", user))
+    End Sub
+
+    <Fact>
+    Public Sub MyAction_UnknownNodeLandsOnExceptionPage()
+        Dim user As Integer = NewUser("ACTERR")
+        Dim r As HttpResponseMessage = Send(HttpMethod.Get, "FavouritesNodes/MyAction.aspx?Nodal_Id=999999", user)
+        Assert.Equal("/External/Exception.aspx", r.Headers.Location.OriginalString)
+        GetPage(r.Headers.Location.OriginalString, user)
+    End Sub
+
     <Fact>
     Public Sub PageError_LandsOnExceptionPage()
         Dim r As HttpResponseMessage = Send(HttpMethod.Get, "home.aspx?pop=x", NewUser("ERRUSER"))

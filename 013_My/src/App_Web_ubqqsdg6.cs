@@ -306,9 +306,7 @@ public class FavouritesNodes_MyAction : System.Web.UI.Page, System.Web.SessionSt
         // with a ThreadAbortException, and nothing after it would run. The visitor loses all
         // session state, including NodalID, on any unhandled error on this page.
         this.Session.Abandon();
-        // The relative path resolves against this page's folder, so the error page has to sit in
-        // an External folder below it.
-        this.Response.Redirect("./External/Exception.aspx");
+        this.Response.Redirect("../External/Exception.aspx");
     }
 }
 

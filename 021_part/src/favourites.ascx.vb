@@ -12,7 +12,7 @@ Partial Public Class favourites
         Dim tb As DataTable = New ControlsListData(ConfigurationManager.AppSettings("Provider"), ConfigurationManager.AppSettings("ConnectionString")).Favourites(UserID)
         lstFavourites.Items.Clear()
         For Each dr As DataRow In tb.Rows
-            lstFavourites.Items.Add(New ListItem(dr("NODE_DESC").ToString, "~/NodalDisplay.aspx?Nodal_Id=" & dr("NODE_NUM").ToString))
+            lstFavourites.Items.Add(New ListItem(dr("NODE_DESC").ToString, ResolveUrl("~/NodalDisplay.aspx?Nodal_Id=" & dr("NODE_NUM").ToString)))
         Next
     End Sub
 
