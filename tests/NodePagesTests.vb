@@ -63,6 +63,15 @@ Public Class NodePagesTests
     End Sub
 
     <Fact>
+    Public Sub NodeType_EmptyCodeOrDescriptionIsRefused()
+        Dim user As Integer = NewUser("NTEMPTY")
+        Db.Query("DELETE FROM MMNODETYPE WHERE TYPE_CODE IN ('', 'TEMPTY')")
+        Assert.Contains("Enter Type Code", SaveNodeType("Nodes/AddNewNodeType.aspx", user, "", "No code").Content.ReadAsStringAsync().Result)
+        Assert.Contains("Enter Description", SaveNodeType("Nodes/AddNewNodeType.aspx", user, "TEMPTY", "").Content.ReadAsStringAsync().Result)
+        Assert.Equal(0L, CLng(Db.Scalar("SELECT COUNT(*) FROM MMNODETYPE WHERE TYPE_CODE IN ('', 'TEMPTY')")))
+    End Sub
+
+    <Fact>
     Public Sub NewNode_IsCreatedUnderParentListedInDetailsAndShownOnParent()
         Dim user As Integer = NewUser("NNUSER")
         Dim parent As Integer = NewParent(user)

@@ -139,6 +139,7 @@ Partial Class Nodes_AddNewNodeType
         Else
             TypeClass = drpNodeTypeClass.SelectedValue
         End If
+        If Not IsValidInput() Then Exit Sub
 
         If Request.QueryString("TypeCode") IsNot Nothing Then
             RowEffected = oNodeType.UPDATE_MMNODETYPE(TypeCode, TypeDesc, TypeClass, Active)
