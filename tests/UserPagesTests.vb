@@ -64,6 +64,7 @@ Public Class UserPagesTests
         Assert.Equal("/User/UserList.aspx", Save(Page & "?uid=" & id, id, code, "Renamed", "N").Headers.Location.OriginalString)
         Dim row As DataRow = Db.Query("SELECT * FROM MMUSER WHERE USER_ID = @p0", id).Rows(0)
         Assert.Equal({"Renamed", "N"}, {row("USER_NAME"), row("USER_ACTIVE")})
+        Assert.Equal(-1, New MM_User.Authentication(Db.Provider, Db.Connection).AuthenticateUser(code, "Pass1"))
     End Sub
 
     <Fact>

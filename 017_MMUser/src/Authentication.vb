@@ -21,8 +21,8 @@ Public Class Authentication
 
     ''' <summary>
     ''' Returns the user id of the user with this login code and password, 0 for the super
-    ''' user (the password is the SuperAdminPassword setting), -1 when nothing fits. Passwords are
-    ''' stored encoded, in upper case.
+    ''' user (the password is the SuperAdminPassword setting), -1 when nothing fits or the user is
+    ''' inactive. Passwords are stored encoded, in upper case.
     ''' </summary>
     Public Function AuthenticateUser(ByVal LoginName As String, ByVal Password As String) As Integer
         Dim SuperPassword As String = ConfigurationManager.AppSettings("SuperAdminPassword")
