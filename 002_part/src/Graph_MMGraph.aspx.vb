@@ -178,9 +178,7 @@ Public Class Graph_MMGraph
                     ' below then query only the current period through CurTP.
                     TPList = TimePeriodList(TPList)
 
-                    ' Code 1, the stack bar, writes nothing here.
-                    If DbRowList = 1 Then
-                    ElseIf DbRowList = 2 Then
+                    If DbRowList = 2 Then
                         ' Column 0 of the result is NODE_NO and columns 1 onward follow the dbstr
                         ' order. Below, definition row colloop is paired with result column
                         ' colloop + 1, so both orders must agree.
@@ -250,8 +248,8 @@ Public Class Graph_MMGraph
                             End If
                         Next pieRow
 
-                    ElseIf DbRowList = 3 Then
-                        ' barchart
+                    ElseIf DbRowList = 3 Or DbRowList = 1 Then
+                        ' barchart; code 1, the stack bar, draws the same data with the columns stacked
 
                         dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, tabNo, CurTP)
 
@@ -315,7 +313,7 @@ Public Class Graph_MMGraph
                             File.WriteAllText(strPath, GraphReport.ToString)
 
                             strHTML.Append("<div width=""450px"" height=""400px"" id=""" & gaugeNumber & """ >" & _
-                                             "<EMBED src=""../Controls/XMLReport/Max_charts/bar-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
+                                             "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(DbRowList = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                               " quality=high bgcolor=#FFFFFF  menu=""false"" wmode=""transparent"" width=""450px"" height=""400px"" " & _
                                               "NAME=""FusionCharts"" ALIGN="""" " & _
                                               "TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
@@ -377,15 +375,8 @@ Public Class Graph_MMGraph
 
                                 For MainTable As Integer = 0 To dtFilterSTr.Rows.Count - 1
                                     strHTML.Append("<tr>")
-                                    ' Counter is shared across the period tables. Only the first
-                                    ' data row written in the whole grid carries the node
-                                    ' description, and every later row gets an empty first cell.
-                                    If Counter = 0 Then
-                                        strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(dtFilterSTr.Rows(MainTable)(0))) & "</td>")
-                                        Counter = 1
-                                    Else
-                                        strHTML.Append("<td ></td>")
-                                    End If
+                                    ' Every row carries its node description.
+                                    strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(dtFilterSTr.Rows(MainTable)(0))) & "</td>")
                                     For colloop As Integer = 0 To DbCredStr.Length - 1
                                         ' The column for the current period is shaded
                                         ' TDYelloShadow. The other periods use TDBorder.
@@ -727,6 +718,8 @@ Public Class Graph_MMGraph
 
         Dim r0 As Globalization.CalendarWeekRule
         Dim fdow As DayOfWeek
+        Dim GridMonth As DateTime
+        Dim GridWeek, GridYear As Integer
 
 
         currYear = DateTime.Now.Year()
@@ -764,17 +757,19 @@ Public Class Graph_MMGraph
             End If
 
             For lopeCounter = -2 To 2
+                ' The month lopeCounter months away, in the year before or after when it rolls over.
+                GridMonth = DateTime.Now.AddMonths(lopeCounter)
                 If arrMonthList = "" Then
-                    If currentTimeperiod + lopeCounter < 10 Then
-                        arrMonthList = "'0" & CStr(currentTimeperiod) & "-" & currYear & "'"
+                    If GridMonth.Month < 10 Then
+                        arrMonthList = "'0" & CStr(GridMonth.Month) & "-" & GridMonth.Year & "'"
                     Else
-                        arrMonthList = "'" & CStr(currentTimeperiod) & "-" & currYear & "'"
+                        arrMonthList = "'" & CStr(GridMonth.Month) & "-" & GridMonth.Year & "'"
                     End If
                 Else
-                    If currentTimeperiod + lopeCounter < 10 Then
-                        arrMonthList = arrMonthList & ",'0" & CStr(currentTimeperiod) & "-" & currYear & "'"
+                    If GridMonth.Month < 10 Then
+                        arrMonthList = arrMonthList & ",'0" & CStr(GridMonth.Month) & "-" & GridMonth.Year & "'"
                     Else
-                        arrMonthList = arrMonthList & ",'" & CStr(currentTimeperiod) & "-" & currYear & "'"
+                        arrMonthList = arrMonthList & ",'" & CStr(GridMonth.Month) & "-" & GridMonth.Year & "'"
                     End If
                 End If
             Next
@@ -792,17 +787,22 @@ Public Class Graph_MMGraph
                 CurTP = "'" & CStr(Week) & "-" & currYear & "'"
             End If
             For lopeCounter = -2 To 2
+                ' Weeks run 01 to 52: before week 01 comes week 52 of the year before, after
+                ' week 52 week 01 of the year after.
+                GridWeek = Week + lopeCounter
+                GridYear = currYear + IIf(GridWeek > 52, 1, IIf(GridWeek < 1, -1, 0))
+                GridWeek = (GridWeek + 51) Mod 52 + 1
                 If arrMonthList = "" Then
-                    If Week + lopeCounter < 10 Then
-                        arrMonthList = "'0" & CStr(Week) & "-" & currYear & "'"
+                    If GridWeek < 10 Then
+                        arrMonthList = "'0" & CStr(GridWeek) & "-" & GridYear & "'"
                     Else
-                        arrMonthList = "'" & CStr(Week) & "-" & currYear & "'"
+                        arrMonthList = "'" & CStr(GridWeek) & "-" & GridYear & "'"
                     End If
                 Else
-                    If Week + lopeCounter < 10 Then
-                        arrMonthList = arrMonthList & ",'0" & CStr(Week) & "-" & currYear & "'"
+                    If GridWeek < 10 Then
+                        arrMonthList = arrMonthList & ",'0" & CStr(GridWeek) & "-" & GridYear & "'"
                     Else
-                        arrMonthList = arrMonthList & ",'" & CStr(Week) & "-" & currYear & "'"
+                        arrMonthList = arrMonthList & ",'" & CStr(GridWeek) & "-" & GridYear & "'"
                     End If
                 End If
             Next
@@ -1123,8 +1123,7 @@ Public Class Graph_MMGraph
                         TPList = TimePeriodList(TPList)
                     End If
 
-                    If intGraphType = 1 Then
-                    ElseIf intGraphType = 2 Then
+                    If intGraphType = 2 Then
                         ' The rows come from the picked period if the period was changed, from the
                         ' full default list if the page was first drawn as a line chart, and
                         ' otherwise from the current period alone.
@@ -1144,7 +1143,7 @@ Public Class Graph_MMGraph
                         Dim TableNew As DataTable = dtFilterSTr.Clone
                         Dim arrTimePeriod As New ArrayList
                         Dim arrDataRow As DataRow
-                        Dim intCounter As Integer
+                        Dim intCounter As Decimal
                         Dim dr() As DataRow
                         ' Collects the distinct NODE_NO values in first-seen order. They become
                         ' the rows of TableNew.
@@ -1162,8 +1161,7 @@ Public Class Graph_MMGraph
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
-                                    ' DBNull counts as 0. intCounter is an Integer, so each stored
-                                    ' sum is rounded to a whole number.
+                                    ' DBNull counts as 0.
                                     intCounter = intCounter + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
 
                                 Next
@@ -1236,8 +1234,8 @@ Public Class Graph_MMGraph
                             End If
                         Next pieRow
 
-                    ElseIf intGraphType = 3 Then
-                        ' barchart
+                    ElseIf intGraphType = 3 Or intGraphType = 1 Then
+                        ' barchart; code 1, the stack bar, draws the same data with the columns stacked
 
                         If hdnTPChanged.Value = 1 Then
                             dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
@@ -1254,7 +1252,7 @@ Public Class Graph_MMGraph
                         Dim arrTimePeriod As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
-                        Dim intCounter As New Integer
+                        Dim intCounter As New Decimal
                         For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
                             If arrTimePeriod.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
                                 arrTimePeriod.Add(dtFilterSTr.Rows(intTim1)(0))
@@ -1341,7 +1339,7 @@ Public Class Graph_MMGraph
                             File.WriteAllText(strPath, GraphReport.ToString)
 
                             strHTML.Append("<div width=""450px"" height=""400px"" id=""" & gaugeNumber & """ >" & _
-                                             "<EMBED src=""../Controls/XMLReport/Max_charts/bar-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
+                                             "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                               " quality=high bgcolor=#FFFFFF menu=""false""  wmode=""transparent"" width=""450px"" height=""400px"" " & _
                                               "NAME=""FusionCharts"" ALIGN="""" " & _
                                               "TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
@@ -1374,7 +1372,7 @@ Public Class Graph_MMGraph
                         Dim arrTimePeriod As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
-                        Dim intCounter As New Integer
+                        Dim intCounter As New Decimal
                         For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
                             If arrTimePeriod.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
                                 arrTimePeriod.Add(dtFilterSTr.Rows(intTim1)(0))
@@ -1429,7 +1427,7 @@ Public Class Graph_MMGraph
                             Next colloop
                             strHTML.Append("</tr>")
 
-                            ' Unlike the DrawMetrics grid, every merged row carries its node
+                            ' As in the DrawMetrics grid, every merged row carries its node
                             ' description.
                             For MainTable As Integer = 0 To TableNew.Rows.Count - 1
                                 strHTML.Append("<tr>")
@@ -1677,15 +1675,14 @@ Public Class Graph_MMGraph
                     ' ChangeTPList here.
                     TPList = ChangeTPList(TPList, ddTimePeriod.SelectedItem.Text)
 
-                    If intGraphType = 1 Then
-                    ElseIf intGraphType = 2 Then
+                    If intGraphType = 2 Then
                         ' Pie and bar query only the picked period list, then merge rows per node
                         ' as in the display-type handler.
                         dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
                         Dim TableNew As DataTable = dtFilterSTr.Clone
                         Dim arrTimePeriod As New ArrayList
                         Dim arrDataRow As DataRow
-                        Dim intCounter As Integer
+                        Dim intCounter As Decimal
                         Dim dr() As DataRow
                         For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
                             If arrTimePeriod.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
@@ -1701,7 +1698,7 @@ Public Class Graph_MMGraph
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
-                                    intCounter = intCounter + dr(SelLoop)(InnerLoop)
+                                    intCounter = intCounter + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
 
                                 Next
 
@@ -1771,8 +1768,8 @@ Public Class Graph_MMGraph
                             End If
                         Next pieRow
 
-                    ElseIf intGraphType = 3 Then
-                        ' barchart
+                    ElseIf intGraphType = 3 Or intGraphType = 1 Then
+                        ' barchart; code 1, the stack bar, draws the same data with the columns stacked
 
                         dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
 
@@ -1780,7 +1777,7 @@ Public Class Graph_MMGraph
                         Dim arrTimePeriod As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
-                        Dim intCounter As New Integer
+                        Dim intCounter As New Decimal
                         For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
                             If arrTimePeriod.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
                                 arrTimePeriod.Add(dtFilterSTr.Rows(intTim1)(0))
@@ -1794,7 +1791,7 @@ Public Class Graph_MMGraph
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
-                                    intCounter = intCounter + dr(SelLoop)(InnerLoop)
+                                    intCounter = intCounter + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
 
                                 Next
 
@@ -1867,7 +1864,7 @@ Public Class Graph_MMGraph
                             ' This bar chart is drawn at 700 by 490 pixels, larger than in the
                             ' other two drawing paths.
                             strHTML.Append("<div id=""" & gaugeNumber & """ >" & _
-                                              "<EMBED src=""../Controls/XMLReport/Max_charts/bar-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
+                                              "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                                " quality=high bgcolor=#FFFFFF menu=""false""  wmode=""transparent"" width=""700px"" height=""490px"" " & _
                                                "NAME=""FusionCharts"" ALIGN="""" " & _
                                                "TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
@@ -1902,7 +1899,7 @@ Public Class Graph_MMGraph
                         Dim arrTimePeriod As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
-                        Dim intCounter As New Integer
+                        Dim intCounter As New Decimal
                         For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
                             If arrTimePeriod.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
                                 arrTimePeriod.Add(dtFilterSTr.Rows(intTim1)(0))

@@ -80,8 +80,6 @@ Partial Class Graph_MMNodalGraph
         Dim dataRowColumn() As DataRow
         Dim tblMetricNode As DataTable
 
-        Dim MetricNode As Integer
-
 
         tblMMCOlumnDefData = SharedValues.ShMMColumnDefData       'Store the Columns List
         tblListGroupByMeta = SharedValues.ShTblListGroupByMeta    'Store the table by meta type
@@ -143,10 +141,7 @@ Partial Class Graph_MMNodalGraph
                     tpList = obj_Matrix.GetTimePeriod(tabNo)
                     tpList = TimePeriodList(tpList)
 
-                    ' Type 1 (stack bar) has no rendering here, so only the outer table and the
-                    ' Cancel button are written.
-                    If strDataRowCount = 1 Then
-                    ElseIf strDataRowCount = 2 Then  '''''Pie chart
+                    If strDataRowCount = 2 Then  '''''Pie chart
                         dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
 
                         strChartData = New StringBuilder
@@ -201,7 +196,7 @@ Partial Class Graph_MMNodalGraph
 
 
                         Next
-                    ElseIf strDataRowCount = 3 Then  '''''Bar chart
+                    ElseIf strDataRowCount = 3 Or strDataRowCount = 1 Then  '''''Bar chart, or stack bar (1) of the same data
                         dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
 
                         ' With no rows, no chart and no cell are written and intCellCount is
@@ -241,7 +236,7 @@ Partial Class Graph_MMNodalGraph
                             End If
 
                             sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & fileName & """ >" _
-                            & "<EMBED src=""../Controls/XMLReport/Max_charts/bar-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
+                            & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(strDataRowCount = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                        & " quality=high bgcolor=#FFFFFF  menu=""false"" wmode=""transparent"" width=""450px"" height=""400px"" " _
                        & "NAME=""FusionCharts"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
 
@@ -294,14 +289,8 @@ Partial Class Graph_MMNodalGraph
                                 sbHtml.Append("</tr>")
                                 For intRow As Integer = 0 To dt.Rows.Count - 1
                                     sbHtml.Append("<tr>")
-                                    ' Only the first data row written in this grid gets a node
-                                    ' name; later rows get an empty cell.
-                                    If MetricNode = 0 Then
-                                        sbHtml.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(dt.Rows(intRow).Item(0)) & "</td>")
-                                        MetricNode = 1
-                                    Else
-                                        sbHtml.Append("<td ></td>")
-                                    End If
+                                    ' Every row gets its node name.
+                                    sbHtml.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(dt.Rows(intRow).Item(0)) & "</td>")
                                     For intCOlCount As Integer = 0 To dataRow.Length - 1
                                         sbHtml.Append("<td class='TDBorder'>" & dt.Rows(intRow).Item(intCOlCount + 1) & "</td>")
                                     Next
@@ -586,6 +575,8 @@ Partial Class Graph_MMNodalGraph
         Dim intWeek As Integer
         Dim intWeekCounter As Integer
         Dim strReturnTP As String
+        Dim GridMonth As DateTime
+        Dim GridWeek, GridYear As Integer
 
         dtDate = DateTime.Now
         intYear = dtDate.Year
@@ -622,17 +613,20 @@ Partial Class Graph_MMNodalGraph
             End If
 
             For intMonthCounter = -2 To 2
+                ' The month intMonthCounter months away, in the year before or after when it
+                ' rolls over.
+                GridMonth = DateTime.Now.AddMonths(intMonthCounter)
                 If strParentTP = "" Then
-                    If intMonth + intMonthCounter < 10 Then
-                        strParentTP = "'0" & intMonth & "-" & intYear & "'"
+                    If GridMonth.Month < 10 Then
+                        strParentTP = "'0" & GridMonth.Month & "-" & GridMonth.Year & "'"
                     Else
-                        strParentTP = "'" & intMonth & "-" & intYear & "'"
+                        strParentTP = "'" & GridMonth.Month & "-" & GridMonth.Year & "'"
                     End If
                 Else
-                    If intMonth + intMonthCounter < 10 Then
-                        strParentTP = strParentTP & ",'0" & intMonth & "-" & intYear & "'"
+                    If GridMonth.Month < 10 Then
+                        strParentTP = strParentTP & ",'0" & GridMonth.Month & "-" & GridMonth.Year & "'"
                     Else
-                        strParentTP = strParentTP & ",'" & intMonth & "-" & intYear & "'"
+                        strParentTP = strParentTP & ",'" & GridMonth.Month & "-" & GridMonth.Year & "'"
                     End If
                 End If
             Next
@@ -655,17 +649,22 @@ Partial Class Graph_MMNodalGraph
             End If
 
             For intWeekCounter = -2 To 2
+                ' Weeks run 01 to 52: before week 01 comes week 52 of the year before, after
+                ' week 52 week 01 of the year after.
+                GridWeek = intWeek + intWeekCounter
+                GridYear = intYear + IIf(GridWeek > 52, 1, IIf(GridWeek < 1, -1, 0))
+                GridWeek = (GridWeek + 51) Mod 52 + 1
                 If strParentTP = "" Then
-                    If intWeek + intWeekCounter < 10 Then
-                        strParentTP = "'0" & intWeek & "-" & intYear & "'"
+                    If GridWeek < 10 Then
+                        strParentTP = "'0" & GridWeek & "-" & GridYear & "'"
                     Else
-                        strParentTP = "'" & intWeek & "-" & intYear & "'"
+                        strParentTP = "'" & GridWeek & "-" & GridYear & "'"
                     End If
                 Else
-                    If intWeek + intWeekCounter < 10 Then
-                        strParentTP = strParentTP & ",'0" & intWeek & "-" & intYear & "'"
+                    If GridWeek < 10 Then
+                        strParentTP = strParentTP & ",'0" & GridWeek & "-" & GridYear & "'"
                     Else
-                        strParentTP = strParentTP & ",'" & intWeek & "-" & intYear & "'"
+                        strParentTP = strParentTP & ",'" & GridWeek & "-" & GridYear & "'"
                     End If
                 End If
             Next
@@ -985,8 +984,7 @@ Partial Class Graph_MMNodalGraph
                         tpList = TimePeriodList(tpList)
                     End If
 
-                    If strDataRowCount = 1 Then
-                    ElseIf strDataRowCount = 2 Then  '''''Pie chart
+                    If strDataRowCount = 2 Then  '''''Pie chart
                         ' If a period was chosen, or the graph was first shown as a line chart,
                         ' every period in tpList is queried and the totals below add them up.
                         ' Otherwise only the current period in CurTP is queried.
@@ -1012,14 +1010,13 @@ Partial Class Graph_MMNodalGraph
                         ' more than one was queried. For node 5 with rows (5, 10, 2) and (5, 4,
                         ' DBNull), dt1 gets (5, 14, 2).
                         For intNodeList As Integer = 0 To NodeArrayList.Count - 1
-                            Dim Total As Integer = 0
+                            Dim Total As Decimal = 0
                             Dim drNew As DataRow = dt1.NewRow()
                             drNew(0) = NodeArrayList(intNodeList)
                             dr1 = dt.Select("NODE_NO=" & NodeArrayList(intNodeList))
                             For index As Integer = 1 To dt.Columns.Count - 1
                                 For intDR As Integer = 0 To dr1.Length - 1
-                                    ' DBNull counts as 0. Total is an Integer, so each stored sum
-                                    ' is a whole number.
+                                    ' DBNull counts as 0.
                                     Total += IIf(IsDBNull(dr1(intDR).Item(index)), 0, dr1(intDR).Item(index))
                                 Next
                                 drNew(index) = Total
@@ -1071,7 +1068,7 @@ Partial Class Graph_MMNodalGraph
 
 
                         Next
-                    ElseIf strDataRowCount = 3 Then  '''''Bar chart
+                    ElseIf strDataRowCount = 3 Or strDataRowCount = 1 Then  '''''Bar chart, or stack bar (1) of the same data
                         ' Same period choice as in the pie branch.
                         If hdnTPChanged.Value = 1 Then
                             dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
@@ -1090,7 +1087,7 @@ Partial Class Graph_MMNodalGraph
                             End If
                         Next
                         For intNodeList As Integer = 0 To NodeArrayList.Count - 1
-                            Dim Total As Integer = 0
+                            Dim Total As Decimal = 0
                             Dim drNew As DataRow = dt1.NewRow()
                             drNew(0) = NodeArrayList(intNodeList)
                             dr1 = dt.Select("NODE_NO=" & NodeArrayList(intNodeList))
@@ -1144,7 +1141,7 @@ Partial Class Graph_MMNodalGraph
                             End If
 
                             sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & fileName & """ >" _
-                            & "<EMBED src=""../Controls/XMLReport/Max_charts/bar-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
+                            & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(strDataRowCount = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                        & " quality=high bgcolor=#FFFFFF menu=""false""  wmode=""transparent"" width=""450px"" height=""400px"" " _
                        & "NAME=""FusionCharts"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
 
@@ -1177,7 +1174,7 @@ Partial Class Graph_MMNodalGraph
                             End If
                         Next
                         For intNodeList As Integer = 0 To NodeArrayList.Count - 1
-                            Dim Total As Integer = 0
+                            Dim Total As Decimal = 0
                             Dim drNew As DataRow = dt1.NewRow()
                             drNew(0) = NodeArrayList(intNodeList)
                             dr1 = dt.Select("NODE_NO=" & NodeArrayList(intNodeList))
@@ -1428,8 +1425,7 @@ Partial Class Graph_MMNodalGraph
                     ' picked.
                     tpList = ChangeTPList(tpList, ddTimePeriod.SelectedItem.Text)
 
-                    If strDataRowCount = 1 Then
-                    ElseIf strDataRowCount = 2 Then  '''''Pie chart
+                    If strDataRowCount = 2 Then  '''''Pie chart
                         ' The per-node totals here add up only the rows of the picked period.
                         dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
                         dt1 = dt.Clone
@@ -1440,13 +1436,13 @@ Partial Class Graph_MMNodalGraph
                             End If
                         Next
                         For intNodeList As Integer = 0 To NodeArrayList.Count - 1
-                            Dim Total As Integer = 0
+                            Dim Total As Decimal = 0
                             Dim drNew As DataRow = dt1.NewRow()
                             drNew(0) = NodeArrayList(intNodeList)
                             dr1 = dt.Select("NODE_NO=" & NodeArrayList(intNodeList))
                             For index As Integer = 1 To dt.Columns.Count - 1
                                 For intDR As Integer = 0 To dr1.Length - 1
-                                    Total += dr1(intDR).Item(index)
+                                    Total += IIf(IsDBNull(dr1(intDR).Item(index)), 0, dr1(intDR).Item(index))
                                 Next
                                 drNew(index) = Total
                                 Total = 0
@@ -1495,7 +1491,7 @@ Partial Class Graph_MMNodalGraph
 
 
                         Next
-                    ElseIf strDataRowCount = 3 Then  '''''Bar chart
+                    ElseIf strDataRowCount = 3 Or strDataRowCount = 1 Then  '''''Bar chart, or stack bar (1) of the same data
                         dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
                         dt1 = dt.Clone
                         Dim NodeArrayList As New ArrayList
@@ -1505,13 +1501,13 @@ Partial Class Graph_MMNodalGraph
                             End If
                         Next
                         For intNodeList As Integer = 0 To NodeArrayList.Count - 1
-                            Dim Total As Integer = 0
+                            Dim Total As Decimal = 0
                             Dim drNew As DataRow = dt1.NewRow()
                             drNew(0) = NodeArrayList(intNodeList)
                             dr1 = dt.Select("NODE_NO=" & NodeArrayList(intNodeList))
                             For index As Integer = 1 To dt.Columns.Count - 1
                                 For intDR As Integer = 0 To dr1.Length - 1
-                                    Total += dr1(intDR).Item(index)
+                                    Total += IIf(IsDBNull(dr1(intDR).Item(index)), 0, dr1(intDR).Item(index))
                                 Next
                                 drNew(index) = Total
                                 Total = 0
@@ -1556,7 +1552,7 @@ Partial Class Graph_MMNodalGraph
                             End If
 
                             sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & fileName & """ >" _
-                            & "<EMBED src=""../Controls/XMLReport/Max_charts/bar-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
+                            & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(strDataRowCount = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                        & " quality=high bgcolor=#FFFFFF menu=""false""  wmode=""transparent"" width=""450px"" height=""400px"" " _
                        & "NAME=""FusionCharts"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
 
@@ -1589,7 +1585,7 @@ Partial Class Graph_MMNodalGraph
                             End If
                         Next
                         For intNodeList As Integer = 0 To NodeArrayList.Count - 1
-                            Dim Total As Integer = 0
+                            Dim Total As Decimal = 0
                             Dim drNew As DataRow = dt1.NewRow()
                             drNew(0) = NodeArrayList(intNodeList)
                             dr1 = dt.Select("NODE_NO=" & NodeArrayList(intNodeList))

@@ -43,7 +43,8 @@ Public Class Matrix
     ''' <summary>
     ''' The table's data of the nodes in IdList (node numbers, comma separated) over Periods (quoted,
     ''' comma separated, as 'Q1-2024','Q2-2024'), summed per node and period: NODE_NO, then the Cols
-    ''' (comma separated, as VALUE1,VALUE2) in that order; rows by node, then in the order of Periods.
+    ''' (comma separated, as VALUE1,VALUE2) in that order; for each node with data in any of the
+    ''' periods one row per period (DBNull where it has none), by node, then in the order of Periods.
     ''' </summary>
     Public Function FindMatricData(ByVal Cols As String, ByVal IdList As String, ByVal TabNo As Integer, ByVal Periods As String) As DataTable
         Dim rqst As New DataRequest(_Provider)
