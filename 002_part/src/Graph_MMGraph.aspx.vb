@@ -757,7 +757,8 @@ Public Class Graph_MMGraph
             End If
 
             For lopeCounter = -2 To 2
-                ' The month lopeCounter months away, in the year before or after when it rolls over.
+                ' The month lopeCounter months away, in the year before or after when it
+                ' rolls over.
                 GridMonth = DateTime.Now.AddMonths(lopeCounter)
                 If arrMonthList = "" Then
                     If GridMonth.Month < 10 Then
