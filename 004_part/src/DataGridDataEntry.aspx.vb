@@ -1187,7 +1187,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                         End If
                         If Not valueIDCdInsert = True Then
                             strColNameInsert = strColNameInsert & "," & "ID"
-                            IDString = Date.Now.Day & "-" & Date.Now.Month & "-" & Date.Now.Year & "-" & Date.Now.Hour & ":" & Date.Now.Minute & ":" & Date.Now.Second & ":" & Date.Now.Millisecond
+                            IDString = Date.Now.Day & "-" & Date.Now.Month & "-" & Date.Now.Year & "-" & Date.Now.Hour & ":" & Date.Now.Minute & ":" & Date.Now.Second & ":" & Date.Now.Millisecond & ":" & rowNo
                             RowValue = RowValue & "," & "'" & IDString & "'"
                         End If
                         strSqlUpdate = "INSERT INTO MMDATA(" & strColNameInsert & ")VALUES(" & RowValue & ")"
