@@ -1,4 +1,4 @@
-<%@ Page Inherits="DataGridDataEntry_DataGridDataEntry" AutoEventWireup="false" %>
+<%@ Page Inherits="DataGridDataEntry_DataGridDataEntry" AutoEventWireup="false" ValidateRequest="false" %>
 <%@ Register Src="~/includes/header.ascx" TagPrefix="uc" TagName="header" %>
 <%@ Register Src="~/navigationbar.ascx" TagPrefix="uc" TagName="navigationbar" %>
 <%@ Register Src="~/footer.ascx" TagPrefix="uc" TagName="footer" %>
@@ -47,7 +47,7 @@
 <input type="hidden" id="hdnColAllign" runat="server" />
 <uc:footer ID="PFooter" runat="server" />
 <script type="text/javascript">
-var Page = DataGridDataEntry_DataGridDataEntry, G = null;
+var Page = DataGridDataEntry_DataGridDataEntry, G = null, Saved = 0;
 function $e(id) { return document.getElementById(id); }
 function esc(s) { return String(s).replace(/&/g, '&amp;').replace(/"/g, '&quot;').replace(/</g, '&lt;'); }
 function NodeNo() { return +$e('drpDataNode').value || 0; }
@@ -78,7 +78,19 @@ function CellChange(box, row, col) {
   if (r.indexOf('Entry') == 0) { $e('msg').innerHTML = r; return false; }
   if (r != '') box.value = r;
   $e('msg').innerHTML = '';
+  if (row <= Saved && Page.CellCalculation(+$e('hdnTableNo').value, row, col, $e('hdnColumnList').value.split(',')[col], box.value, format).value == 1) Recalc();
   return true;
+}
+// shows the recalculated cells, keeping the rows added and the values typed
+function Recalc() {
+  var v = Cells().split('|'), added = +$e('hdnRowCount').value - Saved;
+  ReloadGrid();
+  for (var i = 0; i < added; i++) AddRow();
+  Keep(v);
+}
+function Keep(v) {
+  var boxes = $e('grid').getElementsByTagName('input');
+  for (var i = 0; i < v.length && i < boxes.length; i++) if (!boxes[i].disabled) boxes[i].value = v[i];
 }
 function Cells() {
   var boxes = $e('grid').getElementsByTagName('input'), v = [];
@@ -86,11 +98,13 @@ function Cells() {
   return v.join('|');
 }
 function ReloadGrid() {
-  ShowGrid(Page.Grid_Reload($e('txtTimePeriod').value, NodeNo(), +$e('hdnTableNo').value, 0, +$e('hdnIntEditType').value, +$e('hdnIntOwnedBY').value).value);
+  var s = Page.Grid_Reload($e('txtTimePeriod').value, NodeNo(), +$e('hdnTableNo').value, 0, +$e('hdnIntEditType').value, +$e('hdnIntOwnedBY').value).value;
+  ShowGrid(s);
+  Saved = s ? +$e('hdnRowCount').value : 0;
 }
 function AddRow() {
-  var r = Page.Addrow(+$e('hdnTableNo').value, +$e('hdnIntEditType').value, +$e('hdnIntOwnedBY').value, NodeNo(), +$e('hdnRowCount').value).value;
-  if (r != 'c0') ShowGrid(r);
+  var v = Cells().split('|'), r = Page.Addrow(+$e('hdnTableNo').value, +$e('hdnIntEditType').value, +$e('hdnIntOwnedBY').value, NodeNo(), +$e('hdnRowCount').value).value;
+  if (r != 'c0') { ShowGrid(r); Keep(v); }
 }
 function OnSave() {
   if (G == null) return false;
@@ -106,6 +120,7 @@ function ValidTimePeriod() {
   return true;
 }
 ShowGrid($e('hdnXmlString').value);
+Saved = +$e('hdnRowCount').value;
 </script>
 </form>
 </body>
