@@ -1,4 +1,4 @@
-<%@ Page Inherits="DataGridDataEntry_DataSummary" AutoEventWireup="false" %>
+<%@ Page Inherits="DataGridDataEntry_DataSummary" AutoEventWireup="false" ValidateRequest="false" %>
 <%@ Register Assembly="MM_CustomControls" Namespace="MM_CustomControls" TagPrefix="mm" %>
 <%@ Register Src="~/includes/header.ascx" TagPrefix="uc" TagName="header" %>
 <%@ Register Src="~/navigationbar.ascx" TagPrefix="uc" TagName="navigationbar" %>
