@@ -16,7 +16,7 @@ Partial Class Test
     Dim ds As New DataSet
 
     Protected Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Response.Redirect("table\RowCalc.aspx")
+        Response.Redirect("Table\RowCalc.aspx")
     End Sub
 
     Private Sub UpdateWebConfig(ByVal keyName As String, ByVal keyVal As String)
