@@ -121,4 +121,75 @@ Public Class DataTablePagesTests
         Assert.EndsWith("DataGridDataEntry/DataGridDataEntry.aspx?TabNo=" & tab, target)
         Assert.Contains("LISTTABUSER stock -- Data Maintenance", GetPage(target.TrimStart("/"c), user))
     End Sub
+
+    <Fact>
+    Public Sub DataGridDataEntry_GivesRowsSavedTogetherTheirOwnIds()
+        Dim user, node As Integer
+        Dim tab As Integer = NewTable("IDUSER", user, node)
+        GetPage("DataGridDataEntry/DataGridDataEntry.aspx?TabNo=" & tab, user)
+        Dim cells As New List(Of String)
+        For i As Integer = 1 To 10
+            Ajax(Grid, "Addrow", user, New With {.Table_No = tab, .intEditType = 1, .intOwnedBY = user, .Nodeno = node, .RowCount = i - 1})
+            cells.Add("Row" & i & "|" & i & "|")
+        Next
+        Dim save = Function() Ajax(Grid, "SaveData", user, New With {.strCellVal = String.Join("|", cells), .Table_No = tab, .Node_No = node, .FormatList = ",#,", .TypeList = "ed,ed,ed", .MandList = "Y,N,N", .FieldList = "FT,FT,FT", .Tperiod = "I"})
+        Assert.Equal("", save())
+        Assert.Equal(10L, Db.Scalar("SELECT COUNT(DISTINCT ID) FROM MMDATA WHERE TABLENO = @p0", tab))
+        Ajax(Grid, "Grid_Reload", user, New With {.TimePeriod = "", .NodeNo = node, .Table_No = tab, .IncludeComplete = 0, .intEditType = 1, .intOwnedBY = user})
+        cells(2) = "Row3|33|"
+        Assert.Equal("", save())
+        Assert.Equal(1L, Db.Scalar("SELECT COUNT(*) FROM MMDATA WHERE TABLENO = @p0 AND VALUE1 = 33", tab))
+    End Sub
+
+    ''' <summary>The script's New row: Addrow gives back the saved rows first, whose boxes keep what was typed; Save stores both rows.</summary>
+    <Fact>
+    Public Sub DataGridDataEntry_SavesWhatWasTypedBeforeNewRow()
+        Dim user, node As Integer
+        Dim tab As Integer = NewTable("NEWROWUSER", user, node)
+        Db.Query("INSERT INTO MMDATA (TABLENO, TIMEPERIOD, ID, NODE_NO, NAME, VALUE1) VALUES (@p0, 'I', 'a', @p1, 'A', 3)", tab, node)
+        Ajax(Grid, "Grid_Reload", user, New With {.TimePeriod = "", .NodeNo = node, .Table_No = tab, .IncludeComplete = 0, .intEditType = 1, .intOwnedBY = user})
+        Dim added As String = Ajax(Grid, "Addrow", user, New With {.Table_No = tab, .intEditType = 1, .intOwnedBY = user, .Nodeno = node, .RowCount = 1})
+        Assert.Contains("<row id=""1""><cell>A</cell>", added)
+        Assert.Contains("<row id=""2""><cell></cell>", added)
+        Assert.Equal("", Ajax(Grid, "SaveData", user, New With {.strCellVal = "A|7||B|2|", .Table_No = tab, .Node_No = node, .FormatList = ",#,", .TypeList = "ed,ed,ed", .MandList = "Y,N,N", .FieldList = "FT,FT,FT", .Tperiod = "I"}))
+        Assert.Equal(7D, CDec(Db.Scalar("SELECT VALUE1 FROM MMDATA WHERE TABLENO = @p0 AND ID = 'a'", tab)))
+        Assert.Equal(2D, CDec(Db.Scalar("SELECT VALUE1 FROM MMDATA WHERE TABLENO = @p0 AND NAME = 'B'", tab)))
+    End Sub
+
+    ''' <summary>The script on a change of VALUE1 in a saved row, with a new row added: CellCalculation, then Grid_Reload and Addrow again show the new VALUE2, which Save keeps.</summary>
+    <Fact>
+    Public Sub DataGridDataEntry_ShowsAndSavesTheRecalculatedCell()
+        Dim user, node As Integer
+        Dim tab As Integer = NewTable("RECALCUSER", user, node)
+        Db.Query("INSERT INTO MMDATA (TABLENO, TIMEPERIOD, ID, NODE_NO, NAME, VALUE1, VALUE2) VALUES (@p0, 'I', 'a', @p1, 'A', 3, 6)", tab, node)
+        Dim reload = Function() Ajax(Grid, "Grid_Reload", user, New With {.TimePeriod = "", .NodeNo = node, .Table_No = tab, .IncludeComplete = 0, .intEditType = 1, .intOwnedBY = user})
+        Dim addRow = Function() Ajax(Grid, "Addrow", user, New With {.Table_No = tab, .intEditType = 1, .intOwnedBY = user, .Nodeno = node, .RowCount = 1})
+        reload()
+        addRow()
+        Assert.Equal("1", Ajax(Grid, "CellCalculation", user, New With {.TableNO = tab, .RowId = 1, .ColId = 1, .Column_Name = "VALUE1", .Value = "10.00", .Format = "#"}))
+        reload()
+        Assert.Contains("<cell>A</cell><cell>10.0000</cell><cell>20.0000</cell></row><row id=""2"">", addRow())
+        Assert.Equal("", Ajax(Grid, "SaveData", user, New With {.strCellVal = "A|10.00|20.0000|B|1|", .Table_No = tab, .Node_No = node, .FormatList = ",#,", .TypeList = "ed,ed,ed", .MandList = "Y,N,N", .FieldList = "FT,FT,FT", .Tperiod = "I"}))
+        Assert.Equal(20D, CDec(Db.Scalar("SELECT VALUE2 FROM MMDATA WHERE TABLENO = @p0 AND ID = 'a'", tab)))
+        Assert.Equal(2L, Db.Scalar("SELECT COUNT(*) FROM MMDATA WHERE TABLENO = @p0", tab))
+    End Sub
+
+    <Fact>
+    Public Sub DataSummary_ShowAllPostsBackTheGridAndListsEveryRow()
+        Dim user, node As Integer
+        Dim tab As Integer = NewTable("SHOWALLUSER", user, node)
+        Db.Query("INSERT INTO MMDATA (TABLENO, TIMEPERIOD, ID, NODE_NO, NAME) VALUES (@p0, 'I', 'a', @p1, 'Alpha'), (@p0, 'I', 'b', @p1, 'Beta')", tab, node)
+        Dim r As HttpResponseMessage = PostBack("DataGridDataEntry/DataSummary.aspx?TabNo=" & tab, user, New Dictionary(Of String, String) From {{"hdnXmlString", "<rows><row id=""1""><cell>0</cell><cell>Alpha</cell></row></rows>"}, {"btnShowAll", "Show all"}})
+        Assert.Equal(HttpStatusCode.Found, r.StatusCode)
+        Dim html As String = WebUtility.HtmlDecode(GetPage(r.Headers.Location.OriginalString.TrimStart("/"c), user))
+        Assert.Contains("<cell>Alpha</cell>", html)
+        Assert.Contains("<cell>Beta</cell>", html)
+    End Sub
+
+    <Fact>
+    Public Sub TestPage_RowCalculationOpensRowCalc()
+        Dim user As Integer = NewUser("ROWCALCLINKUSER")
+        Dim r As HttpResponseMessage = PostBack("Test.aspx", user, New Dictionary(Of String, String) From {{"Button1", "Row calculation"}})
+        Assert.Contains("btnCalc", GetPage(r.Headers.Location.OriginalString.TrimStart("/"c), user))
+    End Sub
 End Class
