@@ -32,6 +32,19 @@ Public Class DataTablePagesTests
     Private Const Grid As String = "DataGridDataEntry_DataGridDataEntry,Part004"
     Private Const Summary As String = "DataGridDataEntry_DataSummary,Part004"
 
+    ''' <summary>The grid script's calls on a table of NewTable: New row, Save (cells joined by |) and reload.</summary>
+    Private Function AddRow(ByVal user As Integer, ByVal node As Integer, ByVal tab As Integer, ByVal rowCount As Integer) As String
+        Return Ajax(Grid, "Addrow", user, New With {.Table_No = tab, .intEditType = 1, .intOwnedBY = user, .Nodeno = node, .RowCount = rowCount})
+    End Function
+
+    Private Function SaveRows(ByVal user As Integer, ByVal node As Integer, ByVal tab As Integer, ByVal cells As String) As String
+        Return Ajax(Grid, "SaveData", user, New With {.strCellVal = cells, .Table_No = tab, .Node_No = node, .FormatList = ",#,", .TypeList = "ed,ed,ed", .MandList = "Y,N,N", .FieldList = "FT,FT,FT", .Tperiod = "I"})
+    End Function
+
+    Private Function ReloadGrid(ByVal user As Integer, ByVal node As Integer, ByVal tab As Integer) As String
+        Return Ajax(Grid, "Grid_Reload", user, New With {.TimePeriod = "", .NodeNo = node, .Table_No = tab, .IncludeComplete = 0, .intEditType = 1, .intOwnedBY = user})
+    End Function
+
     <Fact>
     Public Sub Datasheet_OpensAndValidatesEntries()
         Dim user, node As Integer
@@ -51,17 +64,16 @@ Public Class DataTablePagesTests
         Dim user, node As Integer
         Dim tab As Integer = NewTable("GRIDUSER", user, node)
         Assert.Contains("GRIDUSER stock -- Data Maintenance", GetPage("DataGridDataEntry/DataGridDataEntry.aspx?TabNo=" & tab, user))
-        Ajax(Grid, "Addrow", user, New With {.Table_No = tab, .intEditType = 1, .intOwnedBY = user, .Nodeno = node, .RowCount = 0})
-        Dim added As String = Ajax(Grid, "Addrow", user, New With {.Table_No = tab, .intEditType = 1, .intOwnedBY = user, .Nodeno = node, .RowCount = 1})
+        AddRow(user, node, tab, 0)
+        Dim added As String = AddRow(user, node, tab, 1)
         Assert.Contains("<row id=""2"">", added)
         Assert.DoesNotContain("does not belong to you", added)
-        Dim save = Function(cells As String) Ajax(Grid, "SaveData", user, New With {.strCellVal = cells, .Table_No = tab, .Node_No = node, .FormatList = ",#,", .TypeList = "ed,ed,ed", .MandList = "Y,N,N", .FieldList = "FT,FT,FT", .Tperiod = "I"})
-        Assert.Equal("* Error::Cell(2,2):Entry does not match format #", save("Bolts|3.5||Nuts|abc|"))
-        Assert.Equal("", save("Bolts|3.5||Nuts|4|"))
+        Assert.Equal("* Error::Cell(2,2):Entry does not match format #", SaveRows(user, node, tab, "Bolts|3.5||Nuts|abc|"))
+        Assert.Equal("", SaveRows(user, node, tab, "Bolts|3.5||Nuts|4|"))
         Assert.Equal(2L, Db.Scalar("SELECT COUNT(*) FROM MMDATA WHERE TABLENO = @p0 AND NODE_NO = @p1 AND TIMEPERIOD = 'I'", tab, node))
-        Dim reload As String = Ajax(Grid, "Grid_Reload", user, New With {.TimePeriod = "", .NodeNo = node, .Table_No = tab, .IncludeComplete = 0, .intEditType = 1, .intOwnedBY = user})
+        Dim reload As String = ReloadGrid(user, node, tab)
         Assert.Contains("<cell>Nuts</cell><cell>4.0000</cell>", reload)
-        Assert.Equal("", save("Bolts|5||Nuts|4|"))
+        Assert.Equal("", SaveRows(user, node, tab, "Bolts|5||Nuts|4|"))
         Assert.Equal(5D, CDec(Db.Scalar("SELECT VALUE1 FROM MMDATA WHERE TABLENO = @p0 AND NAME = 'Bolts'", tab)))
     End Sub
 
@@ -137,13 +149,13 @@ Public Class DataTablePagesTests
         GetPage("DataGridDataEntry/DataGridDataEntry.aspx?TabNo=" & tab, user)
         Dim cells As New List(Of String)
         For i As Integer = 1 To 10
-            Ajax(Grid, "Addrow", user, New With {.Table_No = tab, .intEditType = 1, .intOwnedBY = user, .Nodeno = node, .RowCount = i - 1})
+            AddRow(user, node, tab, i - 1)
             cells.Add("Row" & i & "|" & i & "|")
         Next
-        Dim save = Function() Ajax(Grid, "SaveData", user, New With {.strCellVal = String.Join("|", cells), .Table_No = tab, .Node_No = node, .FormatList = ",#,", .TypeList = "ed,ed,ed", .MandList = "Y,N,N", .FieldList = "FT,FT,FT", .Tperiod = "I"})
+        Dim save = Function() SaveRows(user, node, tab, String.Join("|", cells))
         Assert.Equal("", save())
         Assert.Equal(10L, Db.Scalar("SELECT COUNT(DISTINCT ID) FROM MMDATA WHERE TABLENO = @p0", tab))
-        Ajax(Grid, "Grid_Reload", user, New With {.TimePeriod = "", .NodeNo = node, .Table_No = tab, .IncludeComplete = 0, .intEditType = 1, .intOwnedBY = user})
+        ReloadGrid(user, node, tab)
         cells(2) = "Row3|33|"
         Assert.Equal("", save())
         Assert.Equal(1L, Db.Scalar("SELECT COUNT(*) FROM MMDATA WHERE TABLENO = @p0 AND VALUE1 = 33", tab))
@@ -155,11 +167,11 @@ Public Class DataTablePagesTests
         Dim user, node As Integer
         Dim tab As Integer = NewTable("NEWROWUSER", user, node)
         Db.Query("INSERT INTO MMDATA (TABLENO, TIMEPERIOD, ID, NODE_NO, NAME, VALUE1) VALUES (@p0, 'I', 'a', @p1, 'A', 3)", tab, node)
-        Ajax(Grid, "Grid_Reload", user, New With {.TimePeriod = "", .NodeNo = node, .Table_No = tab, .IncludeComplete = 0, .intEditType = 1, .intOwnedBY = user})
-        Dim added As String = Ajax(Grid, "Addrow", user, New With {.Table_No = tab, .intEditType = 1, .intOwnedBY = user, .Nodeno = node, .RowCount = 1})
+        ReloadGrid(user, node, tab)
+        Dim added As String = AddRow(user, node, tab, 1)
         Assert.Contains("<row id=""1""><cell>A</cell>", added)
         Assert.Contains("<row id=""2""><cell></cell>", added)
-        Assert.Equal("", Ajax(Grid, "SaveData", user, New With {.strCellVal = "A|7||B|2|", .Table_No = tab, .Node_No = node, .FormatList = ",#,", .TypeList = "ed,ed,ed", .MandList = "Y,N,N", .FieldList = "FT,FT,FT", .Tperiod = "I"}))
+        Assert.Equal("", SaveRows(user, node, tab, "A|7||B|2|"))
         Assert.Equal(7D, CDec(Db.Scalar("SELECT VALUE1 FROM MMDATA WHERE TABLENO = @p0 AND ID = 'a'", tab)))
         Assert.Equal(2D, CDec(Db.Scalar("SELECT VALUE1 FROM MMDATA WHERE TABLENO = @p0 AND NAME = 'B'", tab)))
     End Sub
@@ -170,14 +182,12 @@ Public Class DataTablePagesTests
         Dim user, node As Integer
         Dim tab As Integer = NewTable("RECALCUSER", user, node)
         Db.Query("INSERT INTO MMDATA (TABLENO, TIMEPERIOD, ID, NODE_NO, NAME, VALUE1, VALUE2) VALUES (@p0, 'I', 'a', @p1, 'A', 3, 6)", tab, node)
-        Dim reload = Function() Ajax(Grid, "Grid_Reload", user, New With {.TimePeriod = "", .NodeNo = node, .Table_No = tab, .IncludeComplete = 0, .intEditType = 1, .intOwnedBY = user})
-        Dim addRow = Function() Ajax(Grid, "Addrow", user, New With {.Table_No = tab, .intEditType = 1, .intOwnedBY = user, .Nodeno = node, .RowCount = 1})
-        reload()
-        addRow()
+        ReloadGrid(user, node, tab)
+        AddRow(user, node, tab, 1)
         Assert.Equal("1", Ajax(Grid, "CellCalculation", user, New With {.TableNO = tab, .RowId = 1, .ColId = 1, .Column_Name = "VALUE1", .Value = "10.00", .Format = "#"}))
-        reload()
-        Assert.Contains("<cell>A</cell><cell>10.0000</cell><cell>20.0000</cell></row><row id=""2"">", addRow())
-        Assert.Equal("", Ajax(Grid, "SaveData", user, New With {.strCellVal = "A|10.00|20.0000|B|1|", .Table_No = tab, .Node_No = node, .FormatList = ",#,", .TypeList = "ed,ed,ed", .MandList = "Y,N,N", .FieldList = "FT,FT,FT", .Tperiod = "I"}))
+        ReloadGrid(user, node, tab)
+        Assert.Contains("<cell>A</cell><cell>10.0000</cell><cell>20.0000</cell></row><row id=""2"">", AddRow(user, node, tab, 1))
+        Assert.Equal("", SaveRows(user, node, tab, "A|10.00|20.0000|B|1|"))
         Assert.Equal(20D, CDec(Db.Scalar("SELECT VALUE2 FROM MMDATA WHERE TABLENO = @p0 AND ID = 'a'", tab)))
         Assert.Equal(2L, Db.Scalar("SELECT COUNT(*) FROM MMDATA WHERE TABLENO = @p0", tab))
     End Sub
