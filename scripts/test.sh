@@ -4,6 +4,7 @@
 set -o pipefail
 cd "$(dirname "$0")/.."
 command -v mono >/dev/null || { apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete >/dev/null; }
+command -v xvfb-run >/dev/null || { apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq xvfb xauth >/dev/null; }
 dotnet build Backend.slnx -nologo -v q 2>&1 | grep -E " error |Build succeeded|Error" ; [ "${PIPESTATUS[0]}" = 0 ] || exit 1
 mkdir -p .data
 scripts/db.sh start && scripts/db.sh create || exit 1

@@ -89,6 +89,12 @@ Public Class WebTests
         Assert.Equal("/NodalDisplay.aspx?Nodal_Id=" & node + 1, Follow("NodalDisplay.aspx?Nodal_Id=" & node, "Link child", user))
         Assert.Equal("/NodalDisplay.aspx?Nodal_Id=" & node, Follow("NodalDisplay.aspx?Nodal_Id=" & node, "Node alert", user))
         Assert.Equal("/DataGridDataEntry/DataGridDataEntry.aspx?TabNo=" & table, Follow("NodalDisplay.aspx?Nodal_Id=" & node, "Link table", user))
+        Db.Query("INSERT INTO MMALERTS (USER_ID, ALERT_TYPE, ALERT_REF, ALERT_DESC) VALUES (@p0, 'D', @p1, 'Stray alert'), (@p0, 'S', @p1, 'Child alert')", user, node + 1)
+        Dim child As String = GetPage("NodalDisplay.aspx?Nodal_Id=" & node + 1, user)
+        Assert.Contains("Child alert", child)
+        Assert.DoesNotContain("Doc alert", child)
+        Assert.DoesNotContain("Stray alert", child)
+        Assert.DoesNotContain("Child alert", GetPage("NodalDisplay.aspx?Nodal_Id=" & node, user))
     End Sub
 
     <Fact>
