@@ -142,6 +142,33 @@ Public Class GraphPagesTests
         Assert.Contains("anchorSides=""15"" ><set value=""""/><set value=""124.0000""/><set value=""""/><set value=""126.0000""/><set value=""""/></dataset>", xml)
     End Sub
 
+    ''' <summary>Both pages: a group that also holds a column other than VALUE draws the VALUE
+    ''' columns alone.</summary>
+    <Fact>
+    Public Sub PieOfGroupWithOtherColumn_ShowsValueColumns()
+        Dim user As Integer = NewUser("GRAPHNAMECOL")
+        Dim t As Integer() = NewTable(user, 2, True)
+        Db.Query("INSERT INTO MMCOLUMNDEF (TABLENO, COLUMN_NAME, COLUMN_LABEL, META_GROUP, GROUP_NAME, GRAPH_TYPE) VALUES (@p0, 'NAME', 'Name', 7, 'Volume', 2)", t(0))
+        For Each page As String In {"home.aspx", "NodalDisplay.aspx?Nodal_Id=" & t(1)}
+            Dim xml As String = Charts(GetPage(GraphLink(page, user), user))
+            Assert.Contains("showNames=""1""><set name=""Units"" value=""" & 10 * CurQ & ".0000"" color=""#9370D8"" /><set name=""Returns"" value=""" & CurQ & ".0000"" color=""#D87093"" /></graph>", xml)
+        Next
+    End Sub
+
+    ''' <summary>Both pages: the line chart of a weekly table runs to week 52 of this year, then
+    ''' week 01 of the next.</summary>
+    <Fact>
+    Public Sub WeeklyLineChart_EndsWithWeek52AndNextWeek01()
+        Dim user As Integer = NewUser("GRAPHWEEK")
+        Dim t As Integer() = NewTable(user, 4, False, "W")
+        Db.Query("INSERT INTO MMDATA (TABLENO, TIMEPERIOD, ID, NODE_NO, VALUE1) VALUES (@p0, @p1, 'a', @p2, 5)", t(0), "52-" & Year, t(1))
+        For Each page As String In {"home.aspx", "NodalDisplay.aspx?Nodal_Id=" & t(1)}
+            Dim xml As String = Charts(GetPage(GraphLink(page, user), user))
+            Assert.Contains("<category name=""51-" & Year & """ hoverText=""1"" /><category name=""52-" & Year & """ hoverText=""1"" /><category name=""01-" & Year + 1 & """ hoverText=""1"" /></categories>", xml)
+            Assert.Contains("<set value=""""/><set value=""5.0000""/><set value=""""/></dataset>", xml)
+        Next
+    End Sub
+
     <Fact>
     Public Sub NodeMetrics_OpenNodalGridWithPeriodsAndTotals()
         Dim user As Integer = NewUser("GRAPHNODE")

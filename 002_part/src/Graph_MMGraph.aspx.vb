@@ -142,11 +142,12 @@ Public Class Graph_MMGraph
         ' Exit For at the end of the match stops the scan.
         For rowloop = 0 To dtTblListMetaGroup.Rows.Count - 1
             If tabNo = dtTblListMetaGroup.Rows(rowloop).Item(0) And MetaGroup = dtTblListMetaGroup.Rows(rowloop).Item(1) Then
-                ' Every column definition of the group is returned here. In these rows Item(1) is
-                ' the column name, Item(2) its description and Item(4) the display code.
-                DbCredStr = dtMMColDef.Select("tableno='" & tabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "'")
+                ' The group's VALUE column definitions, the only ones queried, are returned here. In
+                ' these rows Item(1) is the column name, Item(2) its description and Item(4) the
+                ' display code.
+                DbCredStr = dtMMColDef.Select("tableno='" & tabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
                 For cntRowIdx = 0 To DbCredStr.Length - 1
-                    ' The display code always comes from the first definition row of the group,
+                    ' The display code always comes from the group's first VALUE definition row,
                     ' whichever row the loop is on.
                     DbRowList = CInt(DbCredStr(0).Item(4))
 
@@ -684,8 +685,9 @@ Public Class Graph_MMGraph
                 lblTimePeriod.Visible = True
                 Dim currYear As Integer
                 currYear = System.DateTime.Now.Year
-                ' Only weeks 01 to 52 of the current year are listed.
-                For inti As Integer = 1 To 52
+                ' Weeks 01 to 53 of the current year are listed: GetTimePeriod gives week 53 on
+                ' days 365 and 366.
+                For inti As Integer = 1 To 53
                     If inti < 10 Then
                         ddTimePeriod.Items.Add("0" & inti & "-" & currYear)
                     Else
@@ -887,10 +889,10 @@ Public Class Graph_MMGraph
                     arrMonthList = "'52-" & CStr(currYear - 1) & "'"
                 ElseIf lopeCounter > 0 And lopeCounter < 10 Then
                     arrMonthList = arrMonthList & ",'0" & CStr(lopeCounter) & "-" & CStr(currYear) & "'"
-                ElseIf lopeCounter >= 10 And lopeCounter < 52 Then
+                ElseIf lopeCounter >= 10 And lopeCounter <= 52 Then
                     arrMonthList = arrMonthList & ",'" & CStr(lopeCounter) & "-" & CStr(currYear) & "'"
                 ElseIf lopeCounter = 53 Then
-                    arrMonthList = arrMonthList & ",'53-" & CStr(currYear + 1) & "'"
+                    arrMonthList = arrMonthList & ",'01-" & CStr(currYear + 1) & "'"
                 End If
             Next
 
@@ -1086,7 +1088,7 @@ Public Class Graph_MMGraph
 
         For rowloop = 0 To dtTblListMetaGroup.Rows.Count - 1
             If TabNo = dtTblListMetaGroup.Rows(rowloop).Item(0) And MetaGroup = dtTblListMetaGroup.Rows(rowloop).Item(1) Then
-                DbCredStr = dtMMColDef.Select("tableno='" & TabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "'")
+                DbCredStr = dtMMColDef.Select("tableno='" & TabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
                 For cntRowIdx = 0 To DbCredStr.Length - 1
                     ' An empty value means the placeholder is selected, so the type stored in
                     ' hdnOriginalGraph is used. The result is the same on every pass of the loop.
@@ -1645,7 +1647,7 @@ Public Class Graph_MMGraph
 
         For rowloop = 0 To dtTblListMetaGroup.Rows.Count - 1
             If TabNo = dtTblListMetaGroup.Rows(rowloop).Item(0) And MetaGroup = dtTblListMetaGroup.Rows(rowloop).Item(1) Then
-                DbCredStr = dtMMColDef.Select("tableno='" & TabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "'")
+                DbCredStr = dtMMColDef.Select("tableno='" & TabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
                 For cntRowIdx = 0 To DbCredStr.Length - 1
                     If ddDisplayType.SelectedValue <> "" Then
                         intGraphType = ddDisplayType.SelectedValue

@@ -100,13 +100,14 @@ Partial Class Graph_MMNodalGraph
         For intRowCount As Integer = 0 To tblListGroupByMeta.Rows.Count - 1
             ' A row matches on column 0 (table number) and column 1 (meta group).
             If tabNo = tblListGroupByMeta.Rows(intRowCount).Item(0) And MetaGroup = tblListGroupByMeta.Rows(intRowCount).Item(1) Then
-                ' All column definitions of this table and meta group, in the order Select returns
-                ' them. This order fixes the order of slices, series, grid columns and colours.
-                dataRow = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "'")
+                ' The VALUE column definitions of this table and meta group, the only ones queried,
+                ' in the order Select returns them. This order fixes the order of slices, series,
+                ' grid columns and colours.
+                dataRow = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
                 For intColumnCount As Integer = 0 To dataRow.Length - 1
-                    ' The display type comes from column 4 of the group's first column definition,
-                    ' not from the query string. It uses the same codes as Fill_DDDisplayType: 1
-                    ' stack bar, 2 pie, 3 bar, 4 line, 5 grid.
+                    ' The display type comes from column 4 of the group's first VALUE column
+                    ' definition, not from the query string. It uses the same codes as
+                    ' Fill_DDDisplayType: 1 stack bar, 2 pie, 3 bar, 4 line, 5 grid.
                     strDataRowCount = dataRow(0).Item(4)
                     ' Only columns whose name starts with VALUE are queried. The length test keeps
                     ' Substring from throwing on names shorter than five characters. FinalQuery
@@ -545,7 +546,7 @@ Partial Class Graph_MMNodalGraph
                 ddTimePeriod.Visible = True
                 lblTimePeriod.Visible = True
                 CurrentYear = DateTime.Now.Year
-                For intWeek As Integer = 1 To 52
+                For intWeek As Integer = 1 To 53
                     If intWeek < 10 Then
                         ddTimePeriod.Items.Add("0" & intWeek & "-" & CurrentYear)
                     Else
@@ -751,10 +752,10 @@ Partial Class Graph_MMNodalGraph
                     strParentTP = "'52-" & intYear - 1 & "'"
                 ElseIf intWeekCounter > 0 And intWeekCounter < 10 Then
                     strParentTP = strParentTP & ",'0" & intWeekCounter & "-" & intYear & "'"
-                ElseIf intWeekCounter >= 10 And intWeekCounter < 52 Then
+                ElseIf intWeekCounter >= 10 And intWeekCounter <= 52 Then
                     strParentTP = strParentTP & ",'" & intWeekCounter & "-" & intYear & "'"
                 ElseIf intWeekCounter = 53 Then
-                    strParentTP = strParentTP & ",'53-" & intYear + 1 & "'"
+                    strParentTP = strParentTP & ",'01-" & intYear + 1 & "'"
                 End If
             Next
 
@@ -933,7 +934,7 @@ Partial Class Graph_MMNodalGraph
         sbHtml.Append("<table>")
         For intRowCount As Integer = 0 To tblListGroupByMeta.Rows.Count - 1
             If tabNo = tblListGroupByMeta.Rows(intRowCount).Item(0) And MetaGroup = tblListGroupByMeta.Rows(intRowCount).Item(1) Then
-                dataRow = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "'")
+                dataRow = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
                 For intColumnCount As Integer = 0 To dataRow.Length - 1
                     ' The display type chosen in the dropdown wins. With "--Select--" (value "")
                     ' the original type kept in hdnOriginalGraph is used. Codes are those of
@@ -1382,7 +1383,7 @@ Partial Class Graph_MMNodalGraph
         sbHtml.Append("<table>")
         For intRowCount As Integer = 0 To tblListGroupByMeta.Rows.Count - 1
             If tabNo = tblListGroupByMeta.Rows(intRowCount).Item(0) And MetaGroup = tblListGroupByMeta.Rows(intRowCount).Item(1) Then
-                dataRow = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "'")
+                dataRow = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
                 For intColumnCount As Integer = 0 To dataRow.Length - 1
                     If ddDisplayType.SelectedValue <> "" Then
                         strDataRowCount = CInt(ddDisplayType.SelectedValue)

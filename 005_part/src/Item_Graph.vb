@@ -36,14 +36,14 @@ Public Class Item_Graph
         If dt.Rows.Count > 0 Then
             For i As Integer = 0 To dt.Rows.Count - 1
                 ' Column 0 becomes MetaName and columns 1 to 6 become Val1 to Val6, so the table
-                ' needs at least seven columns. Each value is turned into text first, so a DBNull
-                ' arrives as an empty string, which CInt then rejects.
-                m_ListGraph.Add(New SelectGraph(dt.Rows(i).Item(1).ToString() _
-                , dt.Rows(i).Item(2).ToString() _
-                , dt.Rows(i).Item(3).ToString() _
-                , dt.Rows(i).Item(4).ToString() _
-                , dt.Rows(i).Item(5).ToString() _
-                , dt.Rows(i).Item(6).ToString() _
+                ' needs at least seven columns. Each value is turned into text first; a DBNull is
+                ' passed as Nothing, which leaves its field unset.
+                m_ListGraph.Add(New SelectGraph(IIf(IsDBNull(dt.Rows(i).Item(1)), Nothing, dt.Rows(i).Item(1).ToString()) _
+                , IIf(IsDBNull(dt.Rows(i).Item(2)), Nothing, dt.Rows(i).Item(2).ToString()) _
+                , IIf(IsDBNull(dt.Rows(i).Item(3)), Nothing, dt.Rows(i).Item(3).ToString()) _
+                , IIf(IsDBNull(dt.Rows(i).Item(4)), Nothing, dt.Rows(i).Item(4).ToString()) _
+                , IIf(IsDBNull(dt.Rows(i).Item(5)), Nothing, dt.Rows(i).Item(5).ToString()) _
+                , IIf(IsDBNull(dt.Rows(i).Item(6)), Nothing, dt.Rows(i).Item(6).ToString()) _
                 , dt.Rows(i).Item(0).ToString()))
             Next
         End If
