@@ -13,4 +13,21 @@ Public Class InstallerTests
             Assert.Equal(CBool(entered(1)), SQLDBGenerate.MSSQLDBCreate.Execp)
         Next
     End Sub
+
+    <Fact>
+    Public Sub InstallRollsBackWhenAStepFails()
+        Dim installer As New SQLDBGenerate.SQLDBInstaller
+        SQLDBGenerate.MSSQLDBCreate.Execp = False
+        SQLDBGenerate.MSSQLDBCreate.UserName = Nothing
+        ' No user name: the first registry write fails. OK on the dialog; close the message box.
+        Dim closer As New Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                        If TypeOf f Is SQLDBGenerate.MSSQLDBCreate Then f.DialogResult = DialogResult.OK Else f.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        Assert.Throws(Of Configuration.Install.InstallException)(Sub() installer.Install(New Hashtable))
+        closer.Stop()
+    End Sub
 End Class

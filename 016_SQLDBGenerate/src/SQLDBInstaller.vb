@@ -98,6 +98,7 @@ Imports System.Windows.Forms
 
 
                     MsgBox("Error performing Commit tasks - " & ex.ToString, MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation)
+                    Throw New InstallException("Error performing Commit tasks - " & ex.Message, ex)
                 End Try
             End If
         Else
