@@ -44,6 +44,7 @@ Public Class DocumentTests
         Assert.Equal(New Byte() {3}, Doc.DCT_GetNodeClassForNode(Node, "C" & Key).Rows(0)("TEMPLATE"))
         Assert.Equal(1, Doc.DCT_DELETE_MMNODECLASS(Node, "C" & Key))
         Assert.False(Doc.DCT_IsRecord_In_MMNODECLASS(Node, "C" & Key))
+        Assert.Equal("", Doc.DCT_GetCreationDetailForNodeClass(Node, "C" & Key))
     End Sub
 
     <Fact>

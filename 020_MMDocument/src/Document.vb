@@ -256,7 +256,7 @@ Public NotInheritable Class Document
         Request.AddParameter("DOC_CLASS", DOC_CLASS, DataRequest.datatype.typestring)
         Request.AddParameter("CREATE_DATE", CREATE_DATE, DataRequest.datatype.typedate)
         Request.AddParameter("DOC_STATUS", DOC_STATUS, DataRequest.datatype.typestring)
-        Request.AddParameter("CREATED_BY", CREATED_BY, DataRequest.datatype.typeboolean)
+        Request.AddParameter("CREATED_BY", CREATED_BY, DataRequest.datatype.typestring)
         Request.AddParameter("NODE_NUM", NODE_NUM, DataRequest.datatype.typenumeric)
         Request.AddParameter("VERSION", VERSION, DataRequest.datatype.typestring)
         Request.AddParameter("SYNOPSIS", SYNOPSIS, DataRequest.datatype.typememo)
@@ -1391,7 +1391,7 @@ Public NotInheritable Class Document
         Request.AddParameter("NODE_NUM", NODE_NUM, DataRequest.datatype.typenumeric)
         Request.AddParameter("DOC_CLASS", DOC_CLASS, DataRequest.datatype.typestring)
         DT_NodeClass = Me._Helper.ExecuteDataTable(Request)
-        If DT_NodeClass IsNot Nothing Then
+        If DT_NodeClass IsNot Nothing AndAlso DT_NodeClass.Rows.Count > 0 Then
             strResult = "Created By " & DT_NodeClass.Rows(0).Item("USER_NAME").ToString & " on " & DT_NodeClass.Rows(0).Item("CREATION_DETAIL").ToString
         End If
         Return strResult
@@ -1520,7 +1520,7 @@ Public NotInheritable Class Document
         objRequest.AddParameter("DOC_TYPE", IIf(IsDBNull(dtDocument.Rows(0).Item("DOC_TYPE")), Nothing, dtDocument.Rows(0).Item("DOC_TYPE")), DataRequest.datatype.typenumeric)
         objRequest.AddParameter("SYNOPSIS", IIf(IsDBNull(dtDocument.Rows(0).Item("SYNOPSIS")), Nothing, dtDocument.Rows(0).Item("SYNOPSIS")), DataRequest.datatype.typestring)
         objRequest.AddParameter("CREATE_DATE", IIf(IsDBNull(dtDocument.Rows(0).Item("CREATE_DATE")), Nothing, dtDocument.Rows(0).Item("CREATE_DATE")), DataRequest.datatype.typedate)
-        objRequest.AddParameter("CREATED_BY", IIf(IsDBNull(dtDocument.Rows(0).Item("CREATED_BY")), Nothing, dtDocument.Rows(0).Item("CREATED_BY")), DataRequest.datatype.typedate)
+        objRequest.AddParameter("CREATED_BY", IIf(IsDBNull(dtDocument.Rows(0).Item("CREATED_BY")), Nothing, dtDocument.Rows(0).Item("CREATED_BY")), DataRequest.datatype.typestring)
         objRequest.AddParameter("SUBMISSION_URL", IIf(IsDBNull(dtDocument.Rows(0).Item("SUBMISSION_URL")), Nothing, dtDocument.Rows(0).Item("SUBMISSION_URL")), DataRequest.datatype.typestring)
         objRequest.AddParameter("SUBMISSION_DATE", IIf(IsDBNull(dtDocument.Rows(0).Item("SUBMISSION_DATE")), Nothing, dtDocument.Rows(0).Item("SUBMISSION_DATE")), DataRequest.datatype.typedate)
         objRequest.AddParameter("SUBMISSION_BY", IIf(IsDBNull(dtDocument.Rows(0).Item("SUBMISSION_BY")), Nothing, dtDocument.Rows(0).Item("SUBMISSION_BY")), DataRequest.datatype.typestring)
@@ -2381,7 +2381,7 @@ Public NotInheritable Class Document
         Request.RequestCommand = "SEL_MMWATCHES_CHECK_WATCH"
         Request.RequestCommandType = CommandType.StoredProcedure
         Request.AddParameter("USER_ID", USER_ID, DataRequest.datatype.typenumeric)
-        Request.AddParameter("WATCH_TYPE", WATCH_TYPE, DataRequest.datatype.typeboolean)
+        Request.AddParameter("WATCH_TYPE", WATCH_TYPE, DataRequest.datatype.typestring)
         Request.AddParameter("ITEM_NO", ITEM_NO, DataRequest.datatype.typenumeric)
         Request.RequestTransactional = False
         dtTable = Me._Helper.ExecuteDataTable(Request)
