@@ -108,9 +108,10 @@ Public Class WebTests
     End Sub
 
     <Fact>
-    Public Sub MyAction_UnknownNodeLandsOnExceptionPage()
+    Public Sub MyAction_UnknownNodeShowsThePageBadIdLandsOnExceptionPage()
         Dim user As Integer = NewUser("ACTERR")
-        Dim r As HttpResponseMessage = Send(HttpMethod.Get, "FavouritesNodes/MyAction.aspx?Nodal_Id=999999", user)
+        Assert.Contains("<h3>Nodes</h3>", GetPage("FavouritesNodes/MyAction.aspx?Nodal_Id=999999", user))
+        Dim r As HttpResponseMessage = Send(HttpMethod.Get, "FavouritesNodes/MyAction.aspx?Nodal_Id=x", user)
         Assert.Equal("/External/Exception.aspx", r.Headers.Location.OriginalString)
         GetPage(r.Headers.Location.OriginalString, user)
     End Sub

@@ -288,14 +288,15 @@ public class FavouritesNodes_MyAction : System.Web.UI.Page, System.Web.SessionSt
             this.oNodes = new MM_Nodes.Nodes(this.Provider, this.Connection);
             IDataReader rec = this.oNodes.GetNodalDisplayInformationforNode(this.Nodal_Id);
             if ((rec != null)) {
-                // The return value of Read is ignored. If the reader has no rows, the indexer
-                // below throws and the request ends in Page_Error. The reader is never closed on
-                // any path.
-                rec.Read();
-                // A DBNull description leaves whatever text was set before: "General" for id 0,
-                // otherwise the markup's own text.
-                if (!Microsoft.VisualBasic.Information.IsDBNull(rec["Node_Desc"])) {
-                    this.sNodeName.InnerText = rec["Node_Desc"].ToString();
+                try {
+                    // No row or a DBNull description leaves whatever text was set before:
+                    // "General" for id 0, otherwise the markup's own text.
+                    if (rec.Read() && !Microsoft.VisualBasic.Information.IsDBNull(rec["Node_Desc"])) {
+                        this.sNodeName.InnerText = rec["Node_Desc"].ToString();
+                    }
+                }
+                finally {
+                    rec.Close();
                 }
             }
         }
