@@ -85,6 +85,17 @@ Public Class NodePagesTests
     End Sub
 
     <Fact>
+    Public Sub NewNode_DetailsShowTheUsersOwnNewNodeNotAnotherUsers()
+        Dim user As Integer = NewUser("NNMINE"), other As Integer = NewUser("NNOTHER")
+        NewNodeUnder(NewParent(user), user, "My new node")
+        Dim otherPages As New NodePagesTests(Site)
+        otherPages.NewNodeUnder(otherPages.NewParent(other), other, "Other new node")
+        Dim details As String = GetPage("Nodes/NewNodeDetails.aspx", user)
+        Assert.Contains("My new node", details)
+        Assert.DoesNotContain("Other new node", details)
+    End Sub
+
+    <Fact>
     Public Sub NewNode_WithEmptyDescriptionIsStillCreated()
         Dim user As Integer = NewUser("NNEMPTY")
         NewNodeUnder(NewParent(user), user, "")

@@ -72,8 +72,8 @@ Partial Class Nodes_NewNode
                                         CDate(Format(Now(), Multilingual.InsertDatePattern))) <> -1 Then
 
             Dim NewNodes As DataTable = ObjNodes.GetNewlyAddedNodes()
-            ' NewNodeDetails.aspx reads this table when its page is created.
-            SharedValues.NewNodeTable = NewNodes
+            ' NewNodeDetails.aspx reads this table from this user's session.
+            Session("NewNodeTable") = NewNodes
             If NewNodes.Rows.Count > 0 Then
                 Dim CS As ClientScriptManager = Page.ClientScript
                 If Not (CS.IsStartupScriptRegistered(Me.GetType, "NewGeneratedNodeWindow")) Then

@@ -5,12 +5,12 @@ Partial Class Nodes_NewNodeDetails
     Inherits System.Web.UI.Page
 
     ''' <summary>
-    ''' The table is read when the page instance is created, so the grid shows whatever NewNode.aspx
-    ''' stored last.
+    ''' The table NewNode.aspx stored in this user's session for the nodes it created last.
     ''' </summary>
-    Private Dt As DataTable = SharedValues.NewNodeTable
+    Private Dt As DataTable
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dt = Session("NewNodeTable")
         GrdNewNode.DataSource = Dt
         GrdNewNode.DataBind()
     End Sub
