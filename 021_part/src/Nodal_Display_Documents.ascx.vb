@@ -90,6 +90,7 @@ Partial Class Nodal_Display_Documents
             ElseIf drpDocumentAccess.SelectedValue.ToString = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-5" Then
                 ShowDocForTheNode()
             ElseIf drpDocumentAccess.SelectedValue.ToString = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-6" Then
+                ShowGrantedDocument()
             ElseIf drpDocumentAccess.SelectedValue.ToString = CStr(ViewState("DocumentNode")) Then
                 TraverseNodeTreeForNode()
             End If
@@ -170,7 +171,7 @@ Partial Class Nodal_Display_Documents
         NodeArrQue = New Queue
         ParentNodeStr = drpDocumentAccess.SelectedValue
         ChildnodeDt = oCommonFunction.SELECT_MMNODESTRUCTURE_CHILDNODES(drpDocumentAccess.SelectedValue, Nothing, False)
-        If Not ChildnodeDt Is Nothing And ChildnodeDt.Rows.Count > 0 Then
+        If Not ChildnodeDt Is Nothing AndAlso ChildnodeDt.Rows.Count > 0 Then
             ' The single-child branch and the loop produce the same path strings. Both push the
             ' path before recursing, so parents always come before their children.
             If ChildnodeDt.Rows.Count = 1 Then
@@ -201,7 +202,7 @@ Partial Class Nodal_Display_Documents
         Dim ChildnodeDt As DataTable
 
         ChildnodeDt = oCommonFunction.SELECT_MMNODESTRUCTURE_CHILDNODES(Node_Num, Nothing, False)
-        If Not ChildnodeDt Is Nothing And ChildnodeDt.Rows.Count > 0 Then
+        If Not ChildnodeDt Is Nothing AndAlso ChildnodeDt.Rows.Count > 0 Then
             If ChildnodeDt.Rows.Count = 1 Then
                 ParentString += "," + ChildnodeDt.Rows(0)("NODE_TO").ToString
                 NodeArrQue.Enqueue(ParentString)
@@ -261,7 +262,7 @@ Partial Class Nodal_Display_Documents
                 If drpDocumentType.SelectedValue = "-1" Then
                     tb = oDocument.SEL_GRANTED_DOC_DETAIL(DocArray(i), Nothing)
                 Else
-                    tb = oDocument.Select_Document_On_Nodes(DocArray(i), drpDocumentType.SelectedValue)
+                    tb = oDocument.SEL_GRANTED_DOC_DETAIL(DocArray(i), drpDocumentType.SelectedValue)
                 End If
                 MMDocGrd = New DocGrid
                 AddHandler MMDocGrd.ImageClick, AddressOf MMDocGrd_ImageClick
@@ -803,7 +804,7 @@ Partial Class Nodal_Display_Documents
         NodeArrQue = New Queue
         ParentNodeStr = CStr(Nodal_Id)
         ChildnodeDt = oCommonFunction.SELECT_MMNODESTRUCTURE_CHILDNODES(Nodal_Id, Nothing, False)
-        If Not ChildnodeDt Is Nothing And ChildnodeDt.Rows.Count > 0 Then
+        If Not ChildnodeDt Is Nothing AndAlso ChildnodeDt.Rows.Count > 0 Then
             If ChildnodeDt.Rows.Count = 1 Then
                 ParentNodeStr += "," + ChildnodeDt.Rows(0)("NODE_TO").ToString
                 NodeArrQue.Enqueue(ParentNodeStr)
