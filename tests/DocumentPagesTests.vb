@@ -120,6 +120,12 @@ Public Class DocumentPagesTests
         Dim list As String = Text.RegularExpressions.Regex.Match(GetPage(page, grantee), "name=""([^""]*drpDocumentAccess)""").Groups(1).Value
         Dim html As String = PostBack(page, grantee, New Dictionary(Of String, String) From {{"__EVENTTARGET", list}, {list, "-6"}}).Content.ReadAsStringAsync().Result
         Assert.Contains("RefNo=" & doc & """", html)
+        Dim button As String = Text.RegularExpressions.Regex.Match(html, "name=""([^""]*MMDocPropImg)""").Groups(1).Value
+        Dim fields As New Dictionary(Of String, String) From {{list, "-6"}, {button & ".x", "1"}, {button & ".y", "1"}}
+        For Each m As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(html, "name=""(__[A-Z]+)""[^>]*value=""([^""]*)""")
+            fields(m.Groups(1).Value) = WebUtility.HtmlDecode(m.Groups(2).Value)
+        Next
+        Assert.Equal("/Document/DocumentProperties.aspx?RefNo=" & doc, Send(HttpMethod.Post, page, grantee, fields).Headers.Location?.OriginalString)
     End Sub
 
     <Fact>
@@ -140,6 +146,16 @@ Public Class DocumentPagesTests
         Assert.Contains("WARNING: File selected is a different type than the catalogue assumes.", CheckIn(url, user, "pic.gif", {1}, "1").Content.ReadAsStringAsync().Result)
         Assert.Contains("Enter document version.", CheckIn(url, user, "a.txt", {1}, "").Content.ReadAsStringAsync().Result)
         Assert.Equal("N", Db.Scalar("SELECT DOC_STATUS FROM MMDOCUMENT WHERE DOC_NO = @p0", doc))
+    End Sub
+
+    <Fact>
+    Public Sub SubmitForApproval_VersionAlreadyInHistoryStaysWithError()
+        Dim user As Integer = NewUser("APPRHIST"), node As Integer
+        Dim url As String = "Document/DocumentCheckIn.aspx?DOC_NO=" & NewDocument(user, node)
+        For v As Integer = 1 To 3
+            CheckIn(url, user, v & ".txt", {CByte(v)}, v.ToString)
+        Next
+        Assert.Contains("Doc version 2 already in Document History", CheckIn(url, user, "c.txt", {9}, "2", "3").Content.ReadAsStringAsync().Result)
     End Sub
 
     <Fact>

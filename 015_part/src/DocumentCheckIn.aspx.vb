@@ -209,7 +209,7 @@ Partial Class Document_DocumentCheckIn
                 lblError.Visible = True
             Else
                 If UPLOAD_FILE_URL Is Nothing = False Then
-                    DOC_LAST_MODIFIED_DATE = File.GetLastWriteTime(FileUpd.FileName.ToString)
+                    DOC_LAST_MODIFIED_DATE = Now
                 End If
                 ObjDocument.UpdateMMDocumentForCheckIn(TransactionList, ParamDocNo, DOC_LAST_MODIFIED_DATE, Now, "I", UserID, UserID, FileUpd.PostedFile.FileName.ToString, DOC_VERSION, DOC_SYNOPSIS)
                 ReturnedValue = ObjDocument.ExecuteCheckInTransction(TransactionList)
@@ -288,7 +288,7 @@ Partial Class Document_DocumentCheckIn
             End If
 
             If UPLOAD_FILE_URL Is Nothing = False Then
-                DOC_LAST_MODIFIED_DATE = File.GetLastWriteTime(FileUpd.FileName.ToString)
+                DOC_LAST_MODIFIED_DATE = Now
             End If
             ObjDocument.UpdateMMDocumentForCheckIn(TransactionList, ParamDocNo, DOC_LAST_MODIFIED_DATE, Now, DtDocument.Rows(0).Item("DOC_STATUS"), UserID, UserID, UPLOAD_FILE_URL, DOC_VERSION, DOC_SYNOPSIS)
             ReturnedValue = ObjDocument.ExecuteCheckInTransction(TransactionList)
@@ -305,19 +305,22 @@ Partial Class Document_DocumentCheckIn
                 End If
             End If
         Catch ex As Exception
-
+            lblError.Text = "Error occured while processing your request"
+            lblError.Visible = True
         End Try
     End Sub
 
     Private Sub Action_SubmitForApproval()
         'Update the file. Set it the approval on hold . Do not allow the user to change the status to approved.User can only change to rejected/ Modify
         Action_CheckIn()
+        If lblError.Text.Length > 0 Then Exit Sub
         Response.Redirect("./DocumentReviewApproval.aspx?DOC_No=" & ParamDocNo & "&Action=A")
     End Sub
 
     Private Sub Action_SubmitForReview()
         'Update the file. Set it under review. 
         Action_CheckIn()
+        If lblError.Text.Length > 0 Then Exit Sub
         Response.Redirect("./DocumentReviewApproval.aspx?DOC_No=" & ParamDocNo & "&Action=R")
     End Sub
 
