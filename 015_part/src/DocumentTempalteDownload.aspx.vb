@@ -71,7 +71,7 @@ Public Partial Class Document_DocumentTempalteDownload
                 'Updation for the  CheckOut checkedoutBy  CheckOutDate
 
                 If (objDocument.UpdateMMDocumentForCheckOut(Request.QueryString("DOC_NO"), "O", Me.Page.User.Identity.Name, Now())) = -1 Then
-                    MsgBox("Error while processing your request for Check Out Process...", MsgBoxStyle.OkOnly)
+                    ClientScript.RegisterStartupScript(Me.GetType(), "CheckOutError", "alert('Error while processing your request for Check Out Process...');", True)
                     Exit Sub
                 End If
 

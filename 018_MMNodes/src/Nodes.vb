@@ -813,7 +813,7 @@ Public Class Nodes
         Table = _Helper.ExecuteDataTable(Request)
         ' An empty result comes back as Nothing, not as an empty table, so callers must test for
         ' Nothing.
-        If Table Is Nothing = False And Table.Rows.Count > 0 Then
+        If Table Is Nothing = False AndAlso Table.Rows.Count > 0 Then
             Return Table
         Else
             Return Nothing
@@ -941,7 +941,7 @@ Public Class Nodes
         request.RequestTransactional = False
         Table = _Helper.ExecuteDataTable(request)
         ' An empty result comes back as Nothing, not as an empty table.
-        If Table Is Nothing = False And Table.Rows.Count > 0 Then
+        If Table Is Nothing = False AndAlso Table.Rows.Count > 0 Then
             Return Table
         Else
             Return Nothing
