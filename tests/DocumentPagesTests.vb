@@ -74,7 +74,7 @@ Public Class DocumentPagesTests
         Assert.Equal("O", Db.Scalar("SELECT DOC_STATUS FROM MMDOCUMENT WHERE DOC_NO = @p0", doc))
         CheckIn(url, user, "second.txt", second, "2")
         Assert.Equal(second, Bytes("Document/DocumentTempalteDownload.aspx?DocPropDownload=Y&DOC_NO=" & doc, user))
-        Dim hist As String = Text.RegularExpressions.Regex.Match(GetPage("Document/DocumentProperties.aspx?RefNo=" & doc, user), "href=""(DocumentTempalteDownload.aspx\?DOCPROPDOCHIST[^""]*)""").Groups(1).Value
+        Dim hist As String = Text.RegularExpressions.Regex.Match(GetPage("Document/DocumentProperties.aspx?RefNo=" & doc, user), "href=""(DocumentTempalteDownload.aspx\?DOCPROPDOCHIST[^""]*VERSION=1)""").Groups(1).Value
         Assert.Equal(first, Bytes("Document/" & WebUtility.HtmlDecode(hist), user))
     End Sub
 

@@ -201,7 +201,7 @@ Partial Class Document_DocumentCheckIn
 
             SaveToMMDOCBLOB(ParamDocNo)
             If Not FirstCheckIn Then
-                ObjDocument.CopyMMdocumentToMmDocHistForCheckIn(ParamDocNo, TransactionList, txtDocumentVersion.Text.Trim)
+                ObjDocument.CopyMMdocumentToMmDocHistForCheckIn(ParamDocNo, TransactionList)
             End If
 
             If ReturnedValue = -1 Then
@@ -284,7 +284,7 @@ Partial Class Document_DocumentCheckIn
 
             SaveToMMDOCBLOB(ParamDocNo)
             If Not FirstCheckIn Then
-                ObjDocument.CopyMMdocumentToMmDocHistForCheckIn(ParamDocNo, TransactionList, txtDocumentVersion.Text.Trim)
+                ObjDocument.CopyMMdocumentToMmDocHistForCheckIn(ParamDocNo, TransactionList)
             End If
 
             If UPLOAD_FILE_URL Is Nothing = False Then
