@@ -63,4 +63,20 @@ Public Class ServiceTests
         Assert.Empty(Alerts().Rows)
         Assert.False(IsDBNull(Scalar("SELECT SERVICE_DONE FROM MMDOCUMENT WHERE DOC_NO = 9101")))
     End Sub
+
+    <Fact>
+    Public Sub CompletedReviewByInactiveReviewerAlertsTheSubmitter()
+        Review("N", "A", DBNull.Value)
+        MM_Service.DocumentApprover.DocumentApprovers()
+        Dim a As DataRow = Assert.Single(Alerts().Rows)
+        Assert.Equal({SUBMITTER, "D"}, {CInt(a("USER_ID")), a("ALERT_TYPE")})
+    End Sub
+
+    <Fact>
+    Public Sub CommentsOfInactiveReviewerAlertTheSubmitter()
+        Review("N", "C", DBNull.Value)
+        MM_Service.DocumentApprover.DocumentApprovers()
+        Dim a As DataRow = Assert.Single(Alerts().Rows)
+        Assert.Equal({SUBMITTER, "C"}, {CInt(a("USER_ID")), a("ALERT_TYPE")})
+    End Sub
 End Class

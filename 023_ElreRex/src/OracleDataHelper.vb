@@ -5,9 +5,9 @@ Imports System.IO
 
 ''' <summary>
 ''' Each call keeps its connection, command and transaction in instance fields, so one instance must
-''' not serve overlapping calls. Every Execute method except ExecuteNonQueryMultiInstance replaces
-''' those fields with new objects. Failures are stored on the request's RequestException instead of
-''' being thrown, so callers must check it after each call.
+''' not serve overlapping calls. Every Execute method replaces those fields with new objects, except
+''' ExecuteNonQueryMultiInstance's later calls in a sequence. Failures are stored on the request's
+''' RequestException instead of being thrown, so callers must check it after each call.
 ''' </summary>
 Public NotInheritable Class OracleDataHelper
     Implements IOracleDataHelper
@@ -48,7 +48,7 @@ Public NotInheritable Class OracleDataHelper
         Dim Result As Boolean = False
         Dim con As OracleConnection
 
-        Con = New OracleConnection(OracleConnectionString)
+        Con = New OracleConnection(ConnString)
 
         ' Only an OracleException gives False. Any other exception from opening propagates after
         ' the Finally block closes and disposes the connection.
@@ -241,9 +241,9 @@ Public NotInheritable Class OracleDataHelper
             Command.Parameters.Add("p_cursor", OracleDbType.RefCursor)
             Command.Parameters("p_cursor").Direction = ParameterDirection.Output
 
-            ' On success the connection is left open for the returned reader and is not disposed
-            ' here. On failure the caller gets Nothing.
-            dr = Command.ExecuteReader
+            ' On success the connection is left open for the returned reader, and closing the
+            ' reader closes it. On failure the caller gets Nothing.
+            dr = Command.ExecuteReader(CommandBehavior.CloseConnection)
 
         Catch oraEx As OracleException
             request.RequestException = oraEx
@@ -479,6 +479,7 @@ Public NotInheritable Class OracleDataHelper
         Try
             Connection = New OracleConnection
             Command = New OracleCommand
+            Transaction = Nothing
 
             Connection.ConnectionString = ConnectionString
             Connection.Open()
@@ -514,7 +515,7 @@ Public NotInheritable Class OracleDataHelper
 
         Catch ex As OracleException
             request.RequestException = ex
-            If request.RequestTransactional Then
+            If request.RequestTransactional AndAlso Transaction IsNot Nothing Then
                 Transaction.Rollback()
             End If
             ' -1 marks failure. Otherwise iResult holds the row count that the provider reports.
@@ -522,7 +523,7 @@ Public NotInheritable Class OracleDataHelper
 
         Catch ex As Exception
             request.RequestException = ex
-            If request.RequestTransactional Then
+            If request.RequestTransactional AndAlso Transaction IsNot Nothing Then
                 Transaction.Rollback()
             End If
             iResult = -1
@@ -580,10 +581,10 @@ Public NotInheritable Class OracleDataHelper
         Dim iResult As Integer
 
         Try
-            ' Only the begin call creates the connection, command and transaction. Every later
-            ' call in the sequence reuses that Command, so the begin call must come first on the
-            ' same instance.
-            If request.RequestTransactional And request.RequestTransBegin Then     ' Trans Begin and Transactional
+            ' Only the begin call creates the connection, command and transaction, and a
+            ' non-transactional call its own connection and command. Every later call in the
+            ' sequence reuses that Command, so the begin call must come first on the same instance.
+            If Not request.RequestTransactional Or request.RequestTransBegin Then     ' Trans Begin, or not Transactional
 
                 Connection = New OracleConnection
                 Command = New OracleCommand
@@ -591,7 +592,7 @@ Public NotInheritable Class OracleDataHelper
                 Connection.ConnectionString = ConnectionString
                 Connection.Open()
                 Command.Connection = Connection
-                Transaction = Connection.BeginTransaction
+                If request.RequestTransactional Then Transaction = Connection.BeginTransaction
 
             End If
 
@@ -641,7 +642,7 @@ Public NotInheritable Class OracleDataHelper
             request.RequestException = ex
             ' A failure in any call rolls back the whole sequence and closes the connection, so
             ' further calls need a new begin call.
-            If request.RequestTransactional Then
+            If request.RequestTransactional AndAlso Connection.State = ConnectionState.Open Then
                 Transaction.Rollback()
             End If
             If Connection.State <> ConnectionState.Closed Then
@@ -651,7 +652,7 @@ Public NotInheritable Class OracleDataHelper
 
         Catch ex As Exception
             request.RequestException = ex
-            If request.RequestTransactional Then
+            If request.RequestTransactional AndAlso Connection.State = ConnectionState.Open Then
                 Transaction.Rollback()
             End If
             If Connection.State <> ConnectionState.Closed Then
@@ -730,7 +731,7 @@ Public NotInheritable Class OracleDataHelper
 
 
             Case dtype._Clob_Text
-                Return Stream.Null
+                Return OracleClob.Null
 
             Case dtype._BLob_Image
                 Return OracleBinary.Null

@@ -75,13 +75,13 @@ Module DocumentApprover
                                 ' Return leaves the whole method, so the remaining review rows are
                                 ' not processed in this run.
                                 If objDocument.SERVICE_WATCH_DOC_DEL_MMALERT(CInt(DocumentReviewDR("DOC_NO")), CInt(DocumentReviewDR("USER_ID").ToString), "D") = RecordStatus.TRANSACTION_FAILED Then
-                                    MsgBox("Error occured while performing DB operation")
+                                    ObjEventLog.WriteEntry("Error occured while performing DB operation", EventLogEntryType.Error)
                                     Return
                                 End If
                             End If
                             objDocument.SERVICE_DOC_APPROV_UPD_MMDOCRVW(TransForApproveDoc, CStr(DocumentReviewDR("USER_ID")), CInt(DocumentReviewDR("DOC_NO")))
                             If objDocument.SERVICE_WATCH_DOC_EXECUTE_TRANS(TransForApproveDoc) = RecordStatus.TRANSACTION_FAILED Then
-                                MsgBox("Error while processig Transaction")
+                                ObjEventLog.WriteEntry("Error while processig Transaction", EventLogEntryType.Error)
                                 Return
                             End If
                         ElseIf DocumentReviewDR("NEXT_ACTION").ToString = "R" Then
@@ -92,7 +92,7 @@ Module DocumentApprover
                                 ' at once, before the new one is queued, so a repeated run does
                                 ' not leave two.
                                 If objDocument.SERVICE_WATCH_DOC_DEL_MMALERT(CInt(DocumentReviewDR("DOC_NO")), CInt(DocumentReviewDR("USER_ID").ToString), "R") = RecordStatus.TRANSACTION_FAILED Then
-                                    MsgBox("Error occured while performaing DB operation")
+                                    ObjEventLog.WriteEntry("Error occured while performaing DB operation", EventLogEntryType.Error)
                                     Return
 
                                 End If
@@ -114,16 +114,16 @@ Module DocumentApprover
                             objDocument.SERVICE_WATCH_DOC_UPD_MMDOC(TransForApproveDoc, CInt(DocumentReviewDR("DOC_NO")))
                             'execute sub processes
                             If objDocument.SERVICE_WATCH_NODE_EXECUTE_TRANS(TransForApproveDoc) = RecordStatus.TRANSACTION_FAILED Then
-                                MsgBox("Error occured while executing the pending transactions")
+                                ObjEventLog.WriteEntry("Error occured while executing the pending transactions", EventLogEntryType.Error)
                                 Return
                             End If
                         ElseIf DocumentReviewDR("NEXT_ACTION").ToString = "A" Then
                            
-                            ' A failed delete in this branch shows a message and continues to the
+                            ' A failed delete in this branch logs an error and continues to the
                             ' insert.
                             If objCommonFunc.SERVICE_RECORD_EXISTS_IN_MMALERT(CInt(DocumentReviewDR("USER_ID").ToString), "A", CInt(DocumentReviewDR("DOC_NO"))) Then
                                 If objDocument.SERVICE_WATCH_DOC_DEL_MMALERT(CInt(DocumentReviewDR("DOC_NO")), CInt(DocumentReviewDR("USER_ID").ToString), "A") = RecordStatus.TRANSACTION_FAILED Then
-                                    MsgBox("Error while performing DB operation")
+                                    ObjEventLog.WriteEntry("Error while performing DB operation", EventLogEntryType.Error)
 
                                 End If
                             End If
@@ -140,7 +140,7 @@ Module DocumentApprover
 
                             'execute sub processes
                             If objDocument.SERVICE_WATCH_NODE_EXECUTE_TRANS(TransForApproveDoc) = RecordStatus.TRANSACTION_FAILED Then
-                                MsgBox("Error occured while executing the pending transactions")
+                                ObjEventLog.WriteEntry("Error occured while executing the pending transactions", EventLogEntryType.Error)
                                 Return
                             End If
                         End If
@@ -162,9 +162,13 @@ Module DocumentApprover
                         If Not IsNothing(blnStatus) Then
 
                             ' While any review is still pending, only the document update is
-                            ' queued and no completion alert is raised.
+                            ' run and no completion alert is raised.
                             If blnStatus.Length > 0 Then
                                 objDocument.SERVICE_WATCH_DOC_UPD_MMDOC(TransForApproveDoc, CInt(DocumentReviewDR("DOC_NO")))
+                                If objDocument.SERVICE_WATCH_NODE_EXECUTE_TRANS(TransForApproveDoc) = RecordStatus.TRANSACTION_FAILED Then
+                                    ObjEventLog.WriteEntry("Error occured while executing the pending transactions", EventLogEntryType.Error)
+                                    Return
+                                End If
 
 
                             Else
@@ -172,13 +176,13 @@ Module DocumentApprover
                                 ' submitter, not to the reviewer.
                                 If objCommonFunc.SERVICE_RECORD_EXISTS_IN_MMALERT(CInt(SUBMISSION_BY), "D", CInt(DocumentReviewDR("DOC_NO"))) Then
                                     If objDocument.SERVICE_WATCH_DOC_DEL_MMALERT(CInt(DocumentReviewDR("DOC_NO")), CInt(SUBMISSION_BY), "D") = RecordStatus.TRANSACTION_FAILED Then
-                                        MsgBox("Error while performing DB operation")
+                                        ObjEventLog.WriteEntry("Error while performing DB operation", EventLogEntryType.Error)
                                     End If
                                 End If
 
-                                ' This active check reads UserDT, which holds the reviewer's
-                                ' record, while the alert goes to the submitter.
-                                If CStr(UserDT.Rows(0)("USER_ACTIVE").ToString) = "Y" Then
+                                ' The alert goes to the submitter, so the submitter's record
+                                ' is checked.
+                                If CStr(objDocument.SERVICE_WATCH_DOC_SEL_MMUSER(CInt(SUBMISSION_BY)).Rows(0)("USER_ACTIVE").ToString) = "Y" Then
                                     'Insert data in Alert
                                     ALERT_REF = CInt(DocumentReviewDR("DOC_NO"))
                                     ALERT_TYPE = "D"
@@ -193,7 +197,7 @@ Module DocumentApprover
 
                                 'execute sub processes
                                 If objDocument.SERVICE_WATCH_NODE_EXECUTE_TRANS(TransForApproveDoc) = RecordStatus.TRANSACTION_FAILED Then
-                                    MsgBox("Error occured while executing the pending transactions")
+                                    ObjEventLog.WriteEntry("Error occured while executing the pending transactions", EventLogEntryType.Error)
                                     Return
                                 End If
                             End If
@@ -207,13 +211,13 @@ Module DocumentApprover
                         ' reviews are still pending.
                         If objCommonFunc.SERVICE_RECORD_EXISTS_IN_MMALERT(CInt(SUBMISSION_BY), "D", CInt(DocumentReviewDR("DOC_NO"))) Then
                             If objDocument.SERVICE_WATCH_DOC_DEL_MMALERT(CInt(DocumentReviewDR("DOC_NO")), CInt(SUBMISSION_BY), "D") = RecordStatus.TRANSACTION_FAILED Then
-                                MsgBox("Error while performing DB operation")
+                                ObjEventLog.WriteEntry("Error while performing DB operation", EventLogEntryType.Error)
 
                             End If
                         End If
 
 
-                        If CStr(UserDT.Rows(0)("USER_ACTIVE").ToString) = "Y" Then
+                        If CStr(objDocument.SERVICE_WATCH_DOC_SEL_MMUSER(CInt(SUBMISSION_BY)).Rows(0)("USER_ACTIVE").ToString) = "Y" Then
                             'Insert data in Alert
                             ALERT_REF = CInt(DocumentReviewDR("DOC_NO"))
                             ALERT_TYPE = "C"
@@ -229,7 +233,7 @@ Module DocumentApprover
                         objDocument.SERVICE_WATCH_DOC_UPD_MMDOC(TransForApproveDoc, CInt(DocumentReviewDR("DOC_NO")))
 
                         If objDocument.SERVICE_WATCH_NODE_EXECUTE_TRANS(TransForApproveDoc) = RecordStatus.TRANSACTION_FAILED Then
-                            MsgBox("Error occured while executing the pending transactions")
+                            ObjEventLog.WriteEntry("Error occured while executing the pending transactions", EventLogEntryType.Error)
                             Return
                         End If
                     End If

@@ -138,7 +138,7 @@ Namespace Oracle.DataAccess.Client
                 If CommandType <> CommandType.StoredProcedure Then name = "@" & p.ParameterName
                 names.Add(name)
                 Dim value As Object = p.Value
-                If value Is Nothing OrElse value Is IO.Stream.Null OrElse (TypeOf value Is INullable AndAlso DirectCast(value, INullable).IsNull) Then value = DBNull.Value
+                If value Is Nothing OrElse (TypeOf value Is INullable AndAlso DirectCast(value, INullable).IsNull) Then value = DBNull.Value
                 cmd.Parameters.AddWithValue(name, value)
             Next
             If CommandType = CommandType.StoredProcedure Then
@@ -152,6 +152,14 @@ Namespace Oracle.DataAccess.Client
         Public Function ExecuteReader() As OracleDataReader
             Try
                 Return New OracleDataReader(Build().ExecuteReader())
+            Catch ex As MySqlException
+                Throw New OracleException(ex)
+            End Try
+        End Function
+
+        Public Function ExecuteReader(ByVal behavior As CommandBehavior) As OracleDataReader
+            Try
+                Return New OracleDataReader(Build().ExecuteReader(behavior))
             Catch ex As MySqlException
                 Throw New OracleException(ex)
             End Try

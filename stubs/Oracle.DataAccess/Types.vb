@@ -22,6 +22,16 @@ Namespace Oracle.DataAccess.Types
         End Property
     End Structure
 
+    Public Class OracleClob
+        Implements INullable
+        Public Shared ReadOnly Null As New OracleClob
+        Public ReadOnly Property IsNull As Boolean Implements INullable.IsNull
+            Get
+                Return True
+            End Get
+        End Property
+    End Class
+
     Public Structure OracleString
         Implements INullable
         Public Shared ReadOnly Null As New OracleString
