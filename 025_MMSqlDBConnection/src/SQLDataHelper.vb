@@ -165,7 +165,7 @@ Public NotInheritable Class SQLDataHelper
             If request.RequestTransactional Then Transaction.Commit()
         Catch ex As Exception
             request.RequestException = ex
-            If request.RequestTransactional AndAlso Transaction IsNot Nothing Then Transaction.Rollback()
+            If request.RequestTransactional AndAlso Transaction IsNot Nothing AndAlso Transaction.Connection IsNot Nothing Then Transaction.Rollback()
             iResult = -1
         Finally
             CloseCommand()
@@ -180,13 +180,15 @@ Public NotInheritable Class SQLDataHelper
     Public Function ExecuteNonQueryMultiInstance(ByVal request As DataRequest) As Integer Implements ISQLDataHelper.ExecuteNonQueryMultiInstance
         Dim iResult As Integer
         Try
-            If request.RequestTransactional And request.RequestTransBegin Then
+            If Not request.RequestTransactional Or request.RequestTransBegin Then
                 Connection = New SqlConnection(ConnectionString)
                 Command = New SqlCommand
                 Connection.Open()
                 Command.Connection = Connection
-                Transaction = Connection.BeginTransaction
-                Command.Transaction = Transaction
+                If request.RequestTransactional Then
+                    Transaction = Connection.BeginTransaction
+                    Command.Transaction = Transaction
+                End If
             End If
             Command.CommandText = request.RequestCommand
             Command.CommandType = request.RequestCommandType
@@ -201,7 +203,7 @@ Public NotInheritable Class SQLDataHelper
             End If
         Catch ex As Exception
             request.RequestException = ex
-            If request.RequestTransactional AndAlso Transaction IsNot Nothing Then Transaction.Rollback()
+            If request.RequestTransactional AndAlso Transaction IsNot Nothing AndAlso Transaction.Connection IsNot Nothing Then Transaction.Rollback()
             If Connection IsNot Nothing Then Connection.Close()
             iResult = -1
         End Try
