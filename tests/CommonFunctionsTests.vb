@@ -47,7 +47,7 @@ Public Class CommonFunctionsTests
         AddDoc(42011, 42011, 42011)
         Dim bases As DataTable = cf.SELECT_MMNODES_BASENODELIST(42011)
         Assert.Equal(New Object() {42011, 42013}, bases.Select("", "NODE_NUM").Select(Function(r) r("NODE_NUM")).ToArray())
-        Assert.Equal(2, cf.SELECT_ALL_NODES_INFO_USER(42011, "42012").Rows.Count)
+        Assert.Equal(New Object() {42011, 42013}, cf.SELECT_ALL_NODES_INFO_USER(42011, "42012").Select("", "NODE_NUM").Select(Function(r) r("NODE_NUM")).ToArray())
         Assert.Equal(42012, cf.SEL_CHILD_NODE_NP(42011).Rows(0)("NODE_NUM"))
         Assert.Equal(1, cf.GetNumOfCNode(42011, 42011))
         Assert.Equal(1, cf.GetNumOfDoc(42011, 42011))
@@ -78,6 +78,7 @@ Public Class CommonFunctionsTests
             Assert.Equal(1, cf.CheckRecordIsExist(42031, "2026", "1"))
             Assert.True(cf.UpdateRecordInMMdata("NAME,REF1", "'Beta','R2'", 42031, 42031, "1", "2026", 30, "5", Now))
             Assert.Equal("Beta", Db.Scalar("SELECT NAME FROM MMDATA WHERE TABLENO=42031 AND ID='1'"))
+            Assert.False(cf.UpdateRecordInMMdata("VALUE1", "'many'", 42031, 42031, "1", "2026", 30, "5", Now))
             Assert.Equal("REF1", cf.GetDataLinkCol(42031).Rows(0)("LINK_COLUMN"))
             cf.UpdateTableMMDEF(42031)
         Finally
@@ -103,6 +104,7 @@ Public Class CommonFunctionsTests
             Threading.Thread.CurrentThread.CurrentCulture = old
         End Try
         Assert.Equal(2, cf.GetNumOfAlert(42041))
+        Assert.Equal(CInt(Db.Scalar("SELECT MAX(REFNUMBER) FROM MMALERTS")) + 1, cf.GetMaxRefNoFromMMalerts())
         Assert.Equal(-1, cf.CHECK_ALERT_EXIST_FOR_ALERT_REF(42041, "V42041", "W"))
         Assert.Equal(1, cf.DEL_ALERT_EXIST_FOR_ALERT_REF(42041, "V42041"))
         Assert.Equal("Table changed", cf.Get_MM_Alerts(42041))

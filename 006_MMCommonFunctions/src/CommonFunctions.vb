@@ -911,7 +911,7 @@ Public Class CommonFunctions
         Dim strupdate As String = ""
         Dim strSQL As String
         Dim i As Integer
-        Dim count As Boolean
+        Dim count As Integer
         Dim dt As DateTime = Now
         strSQL = "update mmdata set "
         For i = 0 To arrCol.Length - 1
@@ -921,12 +921,15 @@ Public Class CommonFunctions
                 strupdate = strupdate & "," & arrCol(i) & " = " & arrVal(i)
             End If
         Next
-        strSQL = strSQL & strupdate & " where tableno=" & tabno & " and  TIMEPERIOD='" & Replace(TIME_PERIOD, "'", "''") & "' and id='" & Replace(ID, "'", "''") & "'"
+        strSQL = strSQL & strupdate & " where tableno=@TABLENO and  TIMEPERIOD=@TIMEPERIOD and id=@ID"
         dr.RequestCommand = strSQL
         dr.RequestCommandType = CommandType.Text
+        dr.AddParameter("TABLENO", tabno, DataRequest.datatype.Integer)
+        dr.AddParameter("TIMEPERIOD", TIME_PERIOD, DataRequest.datatype.varchar)
+        dr.AddParameter("ID", ID, DataRequest.datatype.varchar)
         Try
             count = _Helper.ExecuteNonQuery(dr)
-            If count = True Then
+            If count > 0 Then
                 Return True
             Else
                 Return False
@@ -990,15 +993,15 @@ Public Class CommonFunctions
     End Function
 
     Public Function GetMaxRefNoFromMMalerts() As Integer
-        Dim refNo As Integer
+        Dim refNo As Object
         Dim dr As DataRequest = New DataRequest(_Provider)
         Dim strsql As String = "Select max(refnumber) from MMALERTS"
 
         dr.RequestCommand = strsql
         dr.RequestCommandType = CommandType.Text
-        refNo = _Helper.ExecuteDataTable(dr)
+        refNo = _Helper.ExecuteDataTable(dr).Rows(0)(0)
 
-        If refNo = "" Or refNo = 0 Or IsDBNull(refNo) Then
+        If IsDBNull(refNo) OrElse refNo = 0 Then
             refNo = 1
         Else
             refNo += 1
@@ -1230,16 +1233,13 @@ Public Class CommonFunctions
         Dim result As Integer
 
         strSQL = "INSERT INTO MMALERTS(USER_ID, ALERT_REF, ALERT_TYPE, ALERT_DESC, CREATE_DATE, VERSION)"
-        strSQL = strSQL & " VALUES(" & USER_ID
-        strSQL = strSQL & ",'" & Replace(ALERT_REF, "'", "''") & "','" & Replace(ALERT_TYPE, "'", "''") & "'"
-        strSQL = strSQL & ",'" & Replace(ALERT_DESC, "'", "''") & "'"
-        strSQL = strSQL & ",'" & Now & "'"
-
-        If Not VERSION Is Nothing Then
-            strSQL = strSQL & ",'" & Replace(VERSION, "'", "''") & "')"
-        Else
-            strSQL = strSQL & ",NULL)"
-        End If
+        strSQL = strSQL & " VALUES(@USER_ID,@ALERT_REF,@ALERT_TYPE,@ALERT_DESC,@CREATE_DATE,@VERSION)"
+        dr.AddParameter("USER_ID", USER_ID, DataRequest.datatype.Integer)
+        dr.AddParameter("ALERT_REF", ALERT_REF, DataRequest.datatype.Char)
+        dr.AddParameter("ALERT_TYPE", ALERT_TYPE, DataRequest.datatype.Char)
+        dr.AddParameter("ALERT_DESC", ALERT_DESC, DataRequest.datatype.Char)
+        dr.AddParameter("CREATE_DATE", Now, DataRequest.datatype.date)
+        dr.AddParameter("VERSION", VERSION, DataRequest.datatype.Char)
 
 
         dr.RequestCommand = strSQL
