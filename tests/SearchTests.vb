@@ -25,6 +25,8 @@ Public Class SearchTests
         Assert.Equal({43001}, Nums(srch.Match_Doc_SpecResult("43001,43002", "quokka")))
         Assert.Equal({43001}, Nums(srch.Match_Tab_Result("43001", "quokka")))
         Assert.Equal({43001}, Nums(srch.Match_Tab_SpecResult(srch.MakeNodeList(srch.GetSerchItem(srch.Sel_TableList(New ArrayList From {43001}))), "quokka")))
+        Dim noNodes As DataTable = srch.Sel_TableList(New ArrayList)
+        Assert.True(noNodes.Columns.Contains("tableno") AndAlso noNodes.Rows.Count = 0)
     End Sub
 
     <Fact>

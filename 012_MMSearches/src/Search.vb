@@ -487,6 +487,7 @@ Public Class Search
     Function Sel_TableList(ByVal NodeList As ArrayList) As DataTable
         ' CheckInList throws ArgumentException if any node item is not a number or quoted string.
         Dim sNodeList As String = CheckInList(MakeNodeList(NodeList))
+        If sNodeList = "" Then sNodeList = "0"
         Dim tReq As New DataRequest(_Provider)
         tReq.RequestCommand = "select tableno from mmtabledef where node_no in (" & sNodeList & ")"
         tReq.RequestCommandType = CommandType.Text
