@@ -28,4 +28,22 @@ Public Class SetupTests
             Environment.CurrentDirectory = cwd
         End Try
     End Sub
+
+    <Fact>
+    Public Sub InstallBatchHasFinishedWhenItReturns()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "setup" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        IO.File.WriteAllText(IO.Path.Combine(dir, "MMServiceRegister.bat"), "#!/bin/sh" & vbLf & "sleep 1; touch " & IO.Path.Combine(dir, "registered") & vbLf)
+        Process.Start("chmod", "+x " & IO.Path.Combine(dir, "MMServiceRegister.bat")).WaitForExit()
+        Dim setup As Type = GetType(MMSetUpTest.Execute_MMService)
+        Dim sysDir As FieldInfo = setup.GetField("MM_SYS_DIR", BindingFlags.NonPublic Or BindingFlags.Static)
+        Dim old As Object = sysDir.GetValue(Nothing)
+        sysDir.SetValue(Nothing, dir)
+        Try
+            setup.GetMethod("RunMMServiceInstallBatch", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)
+            Assert.True(IO.File.Exists(IO.Path.Combine(dir, "registered")))
+        Finally
+            sysDir.SetValue(Nothing, old)
+        End Try
+    End Sub
 End Class

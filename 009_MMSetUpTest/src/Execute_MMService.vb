@@ -86,11 +86,10 @@ Public Module Execute_MMService
             MsgBox("Lanmetec Service started successfully", MsgBoxStyle.Information, MSG_TITLE)
 
         Catch ex As Exception
-            ' Only this exact inner message leads to installation. Any other failure shows the
-            ' error box and exits.
-            If ex.InnerException IsNot Nothing AndAlso (ex.InnerException.Message = "The specified service does not exist as an installed service") Then
-                ' The batch is launched but not awaited, so the four-second pause is the only wait
-                ' before Start.
+            ' Only the system's "service does not exist" error (1060) leads to installation. Any
+            ' other failure shows the error box and exits.
+            If TypeOf ex.InnerException Is ComponentModel.Win32Exception AndAlso CType(ex.InnerException, ComponentModel.Win32Exception).NativeErrorCode = 1060 Then
+                ' The batch has finished when it returns; the four-second pause follows before Start.
                 RunMMServiceInstallBatch()
                 MMService.ServiceName = "MMService"
                 If Not MMService Is Nothing Then
@@ -120,7 +119,7 @@ Public Module Execute_MMService
                 .UseShellExecute = True
                 .ErrorDialog = True
             End With
-            Diagnostics.Process.Start(mmProcess)
+            Diagnostics.Process.Start(mmProcess).WaitForExit()
         Catch ex As Exception
             MsgBox("Error:- Problem raised while runnign the Lanmetec Batch File for Service Installation", MsgBoxStyle.Critical, MSG_TITLE)
             Application.Exit()
