@@ -108,9 +108,16 @@ Public Class WebTests
     End Sub
 
     <Fact>
-    Public Sub MyAction_UnknownNodeLandsOnExceptionPage()
+    Public Sub NodePages_UnknownNodeShowsNoNode()
+        Dim user As Integer = NewUser("NONODE")
+        Assert.Contains("<h3>Data tables</h3>", GetPage("NodalDisplay.aspx?Nodal_Id=999999", user))
+        Assert.Contains(">General</h2>", GetPage("FavouritesNodes/MyAction.aspx?Nodal_Id=0", user))
+    End Sub
+
+    <Fact>
+    Public Sub MyAction_BadNodeIdLandsOnExceptionPage()
         Dim user As Integer = NewUser("ACTERR")
-        Dim r As HttpResponseMessage = Send(HttpMethod.Get, "FavouritesNodes/MyAction.aspx?Nodal_Id=999999", user)
+        Dim r As HttpResponseMessage = Send(HttpMethod.Get, "FavouritesNodes/MyAction.aspx?Nodal_Id=x", user)
         Assert.Equal("/External/Exception.aspx", r.Headers.Location.OriginalString)
         GetPage(r.Headers.Location.OriginalString, user)
     End Sub

@@ -51,10 +51,9 @@ public partial class NodalDisplayArea : System.Web.UI.UserControl
         DataIconSyn = oNodes.GetNodalDisplayInformationforNode(Nodal_Id);
         if (DataIconSyn != null)
         {
-            // Only the first row is used; the result of Read is not checked, so an empty result
-            // fails on the field access below.
-            DataIconSyn.Read();
-            if (!(Information.IsDBNull(DataIconSyn["Synopsis"])))
+            // Only the first row is used; with no row the synopsis and the icon are hidden.
+            bool hasRow = DataIconSyn.Read();
+            if (hasRow && !(Information.IsDBNull(DataIconSyn["Synopsis"])))
             {
                 sSynopsis.Text = DataIconSyn["Synopsis"].ToString();
                 // A non-null but empty synopsis hides the table the same way a null one does.
@@ -67,7 +66,7 @@ public partial class NodalDisplayArea : System.Web.UI.UserControl
             {
                 sSynTab.Style.Add("display", "none");
             }
-            if (!(Information.IsDBNull(DataIconSyn["ICON"])))
+            if (hasRow && !(Information.IsDBNull(DataIconSyn["ICON"])))
             {
                 // The icon bytes go into shared storage for showimage.aspx to serve, so the image
                 // URL only works after this is set.

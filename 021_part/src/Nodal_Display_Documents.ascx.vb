@@ -442,8 +442,9 @@ Partial Class Nodal_Display_Documents
             End If
         Next
 
-        ParentDs = mySearch.SELECT_MMNODES_INFO_FOR_NODE(Nodal_Id).Rows(0)
-        CurrPath = ParentDs("Node_Desc")
+        ' A node with no info row (an unknown id, or 0) keeps the blank path.
+        ParentDs = mySearch.SELECT_MMNODES_INFO_FOR_NODE(Nodal_Id).Select().FirstOrDefault()
+        If ParentDs IsNot Nothing Then CurrPath = ParentDs("Node_Desc")
         If tb.Rows.Count > 0 Then
 
 
@@ -451,7 +452,7 @@ Partial Class Nodal_Display_Documents
 
             AddHandler HeaderDG.ImageClick, AddressOf Me.MMDocGrd_ImageClick
             AddHandler HeaderDG.ICommand, AddressOf Me.MMDocGrd_ICommand
-            ParentDs = mySearch.SELECT_MMNODES_INFO_FOR_NODE(Nodal_Id).Rows(0)
+            ParentDs = mySearch.SELECT_MMNODES_INFO_FOR_NODE(Nodal_Id).Select().FirstOrDefault()
 
 
             DocNum = tb.Rows.Count
