@@ -37,6 +37,11 @@ Public Class WebTests
     End Sub
 
     <Fact>
+    Public Sub NodalDisplay_UnknownNodeShowsThePageWithoutTheNode()
+        Assert.Contains("<h3>Data tables</h3>", GetPage("NodalDisplay.aspx?Nodal_Id=999999", NewUser("NONODE")))
+    End Sub
+
+    <Fact>
     Public Sub MyPages_ShowTheirLists()
         Dim user As Integer = NewUser("LISTUSER")
         Db.Query("INSERT INTO MMALERTS (USER_ID, ALERT_TYPE, ALERT_REF, ALERT_DESC) VALUES (@p0, 'D', '1', 'Review due')", user)
@@ -108,16 +113,9 @@ Public Class WebTests
     End Sub
 
     <Fact>
-    Public Sub NodePages_UnknownNodeShowsNoNode()
-        Dim user As Integer = NewUser("NONODE")
-        Assert.Contains("<h3>Data tables</h3>", GetPage("NodalDisplay.aspx?Nodal_Id=999999", user))
-        Assert.Contains(">General</h2>", GetPage("FavouritesNodes/MyAction.aspx?Nodal_Id=0", user))
-    End Sub
-
-    <Fact>
-    Public Sub MyAction_BadNodeIdLandsOnExceptionPage()
+    Public Sub MyAction_UnknownNodeLandsOnExceptionPage()
         Dim user As Integer = NewUser("ACTERR")
-        Dim r As HttpResponseMessage = Send(HttpMethod.Get, "FavouritesNodes/MyAction.aspx?Nodal_Id=x", user)
+        Dim r As HttpResponseMessage = Send(HttpMethod.Get, "FavouritesNodes/MyAction.aspx?Nodal_Id=999999", user)
         Assert.Equal("/External/Exception.aspx", r.Headers.Location.OriginalString)
         GetPage(r.Headers.Location.OriginalString, user)
     End Sub

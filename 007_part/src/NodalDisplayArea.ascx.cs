@@ -51,7 +51,8 @@ public partial class NodalDisplayArea : System.Web.UI.UserControl
         DataIconSyn = oNodes.GetNodalDisplayInformationforNode(Nodal_Id);
         if (DataIconSyn != null)
         {
-            // Only the first row is used; with no row the synopsis and the icon are hidden.
+            // Only the first row is used; with no row the synopsis and icon are hidden, as for a
+            // node without them.
             bool hasRow = DataIconSyn.Read();
             if (hasRow && !(Information.IsDBNull(DataIconSyn["Synopsis"])))
             {

@@ -30,11 +30,14 @@ Public Class NodalDisplay
         Dim drInfo As IDataReader
         drInfo = oNodes.GetNodalDisplayInformationforNode(Nodal_Id)
         If Not drInfo Is Nothing Then
-            ' Only the first row is read. No row, or a null Node_Desc, leaves the heading unchanged.
-            If drInfo.Read() AndAlso IsDBNull(drInfo("Node_Desc")) = False Then
-                sNodeName.InnerText = drInfo("Node_Desc").ToString()
-            End If
-
+            ' Only the first row is read. No row or a null Node_Desc leaves the heading unchanged.
+            Try
+                If drInfo.Read() AndAlso IsDBNull(drInfo("Node_Desc")) = False Then
+                    sNodeName.InnerText = drInfo("Node_Desc").ToString()
+                End If
+            Finally
+                drInfo.Close()
+            End Try
         End If
     End Sub
 

@@ -287,8 +287,11 @@ public class FavouritesNodes_MyAction : System.Web.UI.Page, System.Web.SessionSt
             this.hdnNodeID.Value = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(this.Nodal_Id);
             this.oNodes = new MM_Nodes.Nodes(this.Provider, this.Connection);
             IDataReader rec = this.oNodes.GetNodalDisplayInformationforNode(this.Nodal_Id);
-            // With no row the heading stays as it is. The reader is never closed on any path.
-            if ((rec != null) && rec.Read()) {
+            if ((rec != null)) {
+                // The return value of Read is ignored. If the reader has no rows, the indexer
+                // below throws and the request ends in Page_Error. The reader is never closed on
+                // any path.
+                rec.Read();
                 // A DBNull description leaves whatever text was set before: "General" for id 0,
                 // otherwise the markup's own text.
                 if (!Microsoft.VisualBasic.Information.IsDBNull(rec["Node_Desc"])) {
