@@ -37,6 +37,11 @@ Public Class WebTests
     End Sub
 
     <Fact>
+    Public Sub NodalDisplay_UnknownNodeShowsThePageWithoutTheNode()
+        Assert.Contains("<h3>Data tables</h3>", GetPage("NodalDisplay.aspx?Nodal_Id=999999", NewUser("NONODE")))
+    End Sub
+
+    <Fact>
     Public Sub MyPages_ShowTheirLists()
         Dim user As Integer = NewUser("LISTUSER")
         Db.Query("INSERT INTO MMALERTS (USER_ID, ALERT_TYPE, ALERT_REF, ALERT_DESC) VALUES (@p0, 'D', '1', 'Review due')", user)
