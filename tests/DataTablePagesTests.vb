@@ -210,4 +210,46 @@ Public Class DataTablePagesTests
         Dim r As HttpResponseMessage = PostBack("Test.aspx", user, New Dictionary(Of String, String) From {{"Button1", "Row calculation"}})
         Assert.Contains("btnCalc", GetPage(r.Headers.Location.OriginalString.TrimStart("/"c), user))
     End Sub
+
+    <Fact>
+    Public Sub DataSummary_DeletesNoRowOfATableTheUserMayNotEdit()
+        Dim owner, node As Integer
+        Dim tab As Integer = NewTable("DELOWNER", owner, node)
+        Db.Query("INSERT INTO MMDATA (TABLENO, TIMEPERIOD, ID, NODE_NO, NAME) VALUES (@p0, 'I', 'a', @p1, 'Alpha')", tab, node)
+        Dim other As Integer = NewUser("DELOTHER")
+        GetPage("DataGridDataEntry/DataSummary.aspx?TabNo=" & tab, other)
+        Ajax(Summary, "Ajax_OnDelete", other, New With {.strDeleteRow = "1", .Cur_page = 1, .pageSize = 10, .intTabNo = tab})
+        Assert.Equal(1L, Db.Scalar("SELECT COUNT(*) FROM MMDATA WHERE TABLENO = @p0", tab))
+    End Sub
+
+    ''' <summary>Another user's save of an owner-only table is refused; the owner's save keeps the calculated cell.</summary>
+    <Fact>
+    Public Sub DataGridDataEntry_SavesNoCellTheUserMayNotEdit()
+        Dim owner, node As Integer
+        Dim tab As Integer = NewTable("SAVEOWNER", owner, node)
+        Db.Query("INSERT INTO MMDATA (TABLENO, TIMEPERIOD, ID, NODE_NO, NAME, VALUE1, VALUE2) VALUES (@p0, 'I', 'a', @p1, 'A', 3, 6)", tab, node)
+        Dim other As Integer = NewUser("SAVEOTHER")
+        ReloadGrid(other, node, tab)
+        Assert.Equal("ERROR: This does not belong to you.", SaveRows(other, node, tab, "A|9|"))
+        ReloadGrid(owner, node, tab)
+        Assert.Equal("", SaveRows(owner, node, tab, "A|4|99"))
+        Assert.Equal(4D, CDec(Db.Scalar("SELECT VALUE1 FROM MMDATA WHERE TABLENO = @p0", tab)))
+        Assert.Equal(6D, CDec(Db.Scalar("SELECT VALUE2 FROM MMDATA WHERE TABLENO = @p0", tab)))
+    End Sub
+
+    <Fact>
+    Public Sub DataSummary_ValidatesAColumnWithoutMaximumLength()
+        Dim user, node As Integer
+        Dim tab As Integer = NewTable("NOMAXUSER", user, node)
+        Db.Query("UPDATE MMCOLUMNDEF SET COLUMN_MAXLEN = NULL WHERE TABLENO = @p0 AND COLUMN_NAME = 'VALUE1'", tab)
+        Assert.Equal("", Ajax(Summary, "Column_Validation", user, New With {.tabNo = tab, .ColumnName = "VALUE1", .CtrlText = "3.5"}))
+    End Sub
+
+    <Fact>
+    Public Sub DataGridDataEntry_ValidatesQuotedFormatsAndTimes()
+        Dim user As Integer = NewUser("VALIDENTRYUSER")
+        Dim check = Function(txt As String, format As String, type As String) Ajax(Grid, "ajax_ValidEntry", user, New With {.txt = txt, .format = format, .type = type})
+        Assert.DoesNotContain("Entry does not match", check("1-23", "N""-""NN", "FT"))
+        Assert.Equal("Entry does not match format HH:MM", check("25:99", "HH:MM", "T"))
+    End Sub
 End Class

@@ -559,7 +559,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                             strDateVal = strvalue.ToString.Split("/")
                             strvalue = ((strDateVal(1) & " ") & MonthName(strDateVal(0)) & " ") & strDateVal(2)
                         ElseIf format(i) = "DD MMM YY" Then
-                            strDateVal = strvalue.ToString.Split(" ")
+                            strDateVal = strvalue.ToString.Split("/")
                             strvalue = ((strDateVal(1) & "/") & MonthName(strDateVal(0)) & "/") & strDateVal(2).ToString.Substring(2, 2)
                         End If
                     ElseIf gridFieldType(i) = "FT" And format(i) <> "" Then
@@ -957,6 +957,13 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         Dim CntColvalueInsert As Integer
         Dim Tperiod_CdInsert As String
 
+        'Edit Type and OwnedBy of the table, as the grid shows them: a table the user may not edit is not saved
+        oDgDe = New Data_Grid_Data_Entry(ConfigurationManager.AppSettings("Provider"), ConfigurationManager.AppSettings("ConnectionString"))
+        EditType = oDgDe.EDIT_TYPE_MMTABLEDEF(Table_No)
+        OwnedBY = oDgDe.OWNEDBY_MMNODES(Table_No)
+        UserID = HttpContext.Current.User.Identity.Name
+        If EditType = 0 Or (EditType = 1 And OwnedBY <> UserID) Then Return CheckEditable(Table_No, UserID, 0, 0, EditType, OwnedBY, Node_No)
+
         'Identifying the empty rows
         For rowNo = 0 To ColValueSplit.Length - 1
 
@@ -1037,7 +1044,9 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                         valueNo = valueNo + type.Length
                     End While
                     For colCal = 0 To SharedValues.SharedDgDe.Columns.Count - 4
-                        If ColValueSplit(valueNo) = "" Then
+                        If CheckEditable(Table_No, UserID, rowNo, colCal, EditType, OwnedBY, Node_No) <> "" Then
+                            'a cell the grid shows as not editable keeps its value
+                        ElseIf ColValueSplit(valueNo) = "" Then
                             SharedValues.SharedDgDe.Rows(rowNo).Item(colCal) = DBNull.Value
 
                         Else
@@ -1401,7 +1410,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                             Next i
                             innerCharFormat = innerCharFormat + ")?"
                             verifyformat = verifyformat + innerCharFormat
-                            j = j + i
+                            j = i
                     End Select
                 Next j
                 verifyformat = verifyformat + "$"
@@ -1410,7 +1419,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             regex1 = New System.Text.RegularExpressions.Regex(verifyformat, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             bResult = regex1.IsMatch(txt.ToString)
 
-        ElseIf type = "D" Then
+        ElseIf type = "D" Or type = "T" Then
 
             Select Case format.ToUpper
                 Case "HH:MM"

@@ -317,15 +317,15 @@ Public Class DataGridDataEntry_DataSummary
             Dim strcol As String = dtColumns.Rows(i)("COLUMN_NAME").ToString
             If strcol = "NAME" Or strcol = "ID" Then
                 strFieldTypeList = strFieldTypeList & "," & "FT"
-            ElseIf (IIf(strcol.Length >= 3, strcol.Substring(0, 3), strcol) = "FAX" Or _
-                  IIf(strcol.Length >= 3, strcol.Substring(0, 3), strcol) = "URL" Or _
-                IIf(strcol.Length >= 3, strcol.Substring(0, 3), strcol) = "REF") Then
+            ElseIf (If(strcol.Length >= 3, strcol.Substring(0, 3), strcol) = "FAX" Or _
+                  If(strcol.Length >= 3, strcol.Substring(0, 3), strcol) = "URL" Or _
+                If(strcol.Length >= 3, strcol.Substring(0, 3), strcol) = "REF") Then
                 strFieldTypeList = strFieldTypeList & "," & "FT"
-            ElseIf (strcol = "DONE_MARKER" Or IIf(strcol.Length >= 5, strcol.Substring(0, 5), strcol) = "FLAGS") Then
+            ElseIf (strcol = "DONE_MARKER" Or If(strcol.Length >= 5, strcol.Substring(0, 5), strcol) = "FLAGS") Then
                 strFieldTypeList = strFieldTypeList & "," & "F"
-            ElseIf ((strcol = "SCHEDULED_START" Or strcol = "SCHEDULED_FINISH")) Or IIf(strcol.Length >= 4, strcol.Substring(0, 4), strcol) = "DATE" Then
+            ElseIf ((strcol = "SCHEDULED_START" Or strcol = "SCHEDULED_FINISH")) Or If(strcol.Length >= 4, strcol.Substring(0, 4), strcol) = "DATE" Then
                 strFieldTypeList = strFieldTypeList & "," & "D"
-            ElseIf IIf(strcol.Length = 5, strcol.Substring(0, 4), strcol) = "TIME" Then
+            ElseIf If(strcol.Length = 5, strcol.Substring(0, 4), strcol) = "TIME" Then
                 strFieldTypeList = strFieldTypeList & "," & "T"
             Else
                 strFieldTypeList = strFieldTypeList & "," & "FT"
@@ -549,6 +549,12 @@ Public Class DataGridDataEntry_DataSummary
         Dim i As Integer
         Dim rowIndex As Integer
         oDgDe = New Data_Grid_Data_Entry(System.Configuration.ConfigurationManager.AppSettings("Provider"), System.Configuration.ConfigurationManager.AppSettings("ConnectionString"))
+        'The table must be active and editable by the user, as TableActiveType and CheckEditable show it on load
+        EditType = oDgDe.EDIT_TYPE_MMTABLEDEF(intTabNo)
+        UserID = HttpContext.Current.User.Identity.Name
+        If CheckTableActive(intTabNo) = 0 Or EditType = 0 Or (EditType = 1 And oDgDe.OWNEDBY_MMNODES(intTabNo) <> UserID) Then
+            Return "ERROR: Table data column cannot be changed"
+        End If
         For i = 0 To NewStrArray.Length - 1
             rowIndex = ((Cur_page - 1) * pageSize) + NewStrArray(i) - 1
             nodeNumber = intTabNo
@@ -661,7 +667,7 @@ Public Class DataGridDataEntry_DataSummary
         dr.Read()
         mandatory = IIf(IsDBNull(dr("Column_Mandatory")) = True, "", dr("Column_Mandatory"))
         valid_Format = IIf(IsDBNull(dr("Valid_Format")) = True, "", dr("Valid_Format"))
-        maxCharLen = IIf(IsDBNull(dr("Column_MaxLen")) = True, "", dr("Column_MaxLen"))
+        maxCharLen = IIf(IsDBNull(dr("Column_MaxLen")) = True, Integer.MaxValue, dr("Column_MaxLen"))
         dr.Dispose()
 
         If CtrlText = "" And mandatory = "Y" Then
