@@ -252,4 +252,15 @@ Public Class DataTablePagesTests
         Assert.DoesNotContain("Entry does not match", check("1-23", "N""-""NN", "FT"))
         Assert.Equal("Entry does not match format HH:MM", check("25:99", "HH:MM", "T"))
     End Sub
+
+    <Fact>
+    Public Sub DataGridDataEntry_AddsARowToATableOfNodeRows()
+        Dim user, node As Integer
+        Dim tab As Integer = NewTable("NODEROWUSER", user, node)
+        Db.Query("UPDATE MMTABLEDEF SET EDIT_TYPE = 2 WHERE TABLENO = @p0", tab)
+        GetPage("DataGridDataEntry/DataGridDataEntry.aspx?TabNo=" & tab, user)
+        Assert.Contains("<row id=""1"">", Ajax(Grid, "Addrow", user, New With {.Table_No = tab, .intEditType = 2, .intOwnedBY = user, .Nodeno = node, .RowCount = 0}))
+        Assert.Equal("", SaveRows(user, node, tab, "Bolts|3|"))
+        Assert.Equal(1L, Db.Scalar("SELECT COUNT(*) FROM MMDATA WHERE TABLENO = @p0", tab))
+    End Sub
 End Class

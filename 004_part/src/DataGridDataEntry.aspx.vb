@@ -766,7 +766,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                 strEdit = ""
             End If
         ElseIf intEditType = 2 Then
-            If SharedValues.SharedDgDe.Rows(rowId).Item("NODE_NO") <> Nodeno Then
+            If Not IsDBNull(SharedValues.SharedDgDe.Rows(rowId).Item("NODE_NO")) AndAlso SharedValues.SharedDgDe.Rows(rowId).Item("NODE_NO") <> Nodeno Then
                 If Not intOwnedBY = uid Then
                     strEdit = "ERROR: This row does not belong to you."
                 Else
