@@ -263,4 +263,16 @@ Public Class DataTablePagesTests
         Assert.Equal("", SaveRows(user, node, tab, "Bolts|3|"))
         Assert.Equal(1L, Db.Scalar("SELECT COUNT(*) FROM MMDATA WHERE TABLENO = @p0", tab))
     End Sub
+
+    <Fact>
+    Public Sub DataGridDataEntry_SkipsAnEmptyRowBetweenFilledRows()
+        Dim user, node As Integer
+        Dim tab As Integer = NewTable("GAPUSER", user, node)
+        GetPage("DataGridDataEntry/DataGridDataEntry.aspx?TabNo=" & tab, user)
+        For i As Integer = 0 To 2
+            AddRow(user, node, tab, i)
+        Next
+        Assert.Equal("", SaveRows(user, node, tab, "A|1|||||B|2|"))
+        Assert.Equal(2D, CDec(Db.Scalar("SELECT VALUE1 FROM MMDATA WHERE TABLENO = @p0 AND NAME = 'B'", tab)))
+    End Sub
 End Class
