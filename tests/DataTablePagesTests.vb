@@ -245,12 +245,17 @@ Public Class DataTablePagesTests
         Assert.Equal("", Ajax(Summary, "Column_Validation", user, New With {.tabNo = tab, .ColumnName = "VALUE1", .CtrlText = "3.5"}))
     End Sub
 
+    ''' <summary>A literal in quotes amid the format: an entry is accepted and shown with it, and so is a value stored without it.</summary>
     <Fact>
     Public Sub DataGridDataEntry_ValidatesQuotedFormatsAndTimes()
-        Dim user As Integer = NewUser("VALIDENTRYUSER")
+        Dim user, node As Integer
+        Dim tab As Integer = NewTable("QUOTEUSER", user, node)
         Dim check = Function(txt As String, format As String, type As String) Ajax(Grid, "ajax_ValidEntry", user, New With {.txt = txt, .format = format, .type = type})
-        Assert.DoesNotContain("Entry does not match", check("1-23", "N""-""NN", "FT"))
+        Assert.Equal("1-23", check("1-23", "N""-""NN", "FT"))
         Assert.Equal("Entry does not match format HH:MM", check("25:99", "HH:MM", "T"))
+        Db.Query("UPDATE MMCOLUMNDEF SET VALID_FORMAT = 'N""-""NN' WHERE TABLENO = @p0 AND COLUMN_NAME = 'NAME'", tab)
+        Db.Query("INSERT INTO MMDATA (TABLENO, TIMEPERIOD, ID, NODE_NO, NAME) VALUES (@p0, 'I', 'a', @p1, '123')", tab, node)
+        Assert.Contains("<cell>1-23</cell>", ReloadGrid(user, node, tab))
     End Sub
 
     <Fact>

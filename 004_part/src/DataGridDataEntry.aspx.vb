@@ -600,7 +600,9 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                         Else
 
                             While formatLen > 0
-                                If valLength > 0 Then
+                                If valueMatch(formatLen - 1).ToString = """" Then 'the quoted characters take no value
+                                    formatLen = valueMatch.Substring(0, formatLen - 1).LastIndexOf("""") + 1
+                                ElseIf valLength > 0 Then
                                     strFormatpart(formatLen - 1) = valPart(valLength - 1)
                                     valLength = valLength - 1
                                 Else
@@ -1472,7 +1474,9 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                     Else
 
                         While formatLen > 0
-                            If length > 0 Then
+                            If format(formatLen - 1).ToString = """" Then 'the quoted characters take no value
+                                formatLen = format.Substring(0, formatLen - 1).LastIndexOf("""") + 1
+                            ElseIf length > 0 Then
                                 strFormatpart(formatLen - 1) = valPart(length - 1)
                                 length = length - 1
                             Else
