@@ -238,11 +238,13 @@ Public Class DataTablePagesTests
     End Sub
 
     <Fact>
-    Public Sub DataSummary_ValidatesAColumnWithoutMaximumLength()
+    Public Sub DataPages_TakeAColumnWithoutMaximumLength()
         Dim user, node As Integer
         Dim tab As Integer = NewTable("NOMAXUSER", user, node)
         Db.Query("UPDATE MMCOLUMNDEF SET COLUMN_MAXLEN = NULL WHERE TABLENO = @p0 AND COLUMN_NAME = 'VALUE1'", tab)
         Assert.Equal("", Ajax(Summary, "Column_Validation", user, New With {.tabNo = tab, .ColumnName = "VALUE1", .CtrlText = "3.5"}))
+        Assert.Contains("Amount", GetPage("DataGridDataEntry/DataSummary.aspx?TabNo=" & tab, user))
+        Assert.Contains("Amount", GetPage("DataGridDataEntry/DataGridDataEntry.aspx?TabNo=" & tab, user))
     End Sub
 
     ''' <summary>A literal in quotes amid the format: an entry is accepted and shown with it, and so is a value stored without it.</summary>

@@ -123,6 +123,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         ColumnList = ""
         Dim i As Integer
         For i = 0 To dtColumns.Rows.Count - 1
+            If IsDBNull(dtColumns.Rows(i)("COLUMN_MAXLEN")) Then dtColumns.Rows(i)("COLUMN_MAXLEN") = Integer.MaxValue 'no maximum length
             If strLabelList = "" Then 'Column_Label
                 strLabelList = CStr(dtColumns.Rows(i)("COLUMN_LABEL"))
                 If dtColumns.Rows(i)("COLUMN_MAXLEN") < 10 Then

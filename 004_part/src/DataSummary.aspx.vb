@@ -294,6 +294,7 @@ Public Class DataGridDataEntry_DataSummary
         strFieldTypeList = "chk"
         strEditTypeList = "ch"
         For i As Integer = 0 To dtColumns.Rows.Count - 1
+            If IsDBNull(dtColumns.Rows(i)("COLUMN_MAXLEN")) Then dtColumns.Rows(i)("COLUMN_MAXLEN") = Integer.MaxValue 'no maximum length
             tmpCols = tmpCols & "," & dtColumns.Rows(i)("COLUMN_LABEL")
             If dtColumns.Rows(i)("COLUMN_MAXLEN") < 10 Then
                 ColumnWidthList = ColumnWidthList & "," & 60
