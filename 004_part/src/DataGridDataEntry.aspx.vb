@@ -123,6 +123,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         ColumnList = ""
         Dim i As Integer
         For i = 0 To dtColumns.Rows.Count - 1
+            If IsDBNull(dtColumns.Rows(i)("COLUMN_MAXLEN")) Then dtColumns.Rows(i)("COLUMN_MAXLEN") = Integer.MaxValue 'no maximum length
             If strLabelList = "" Then 'Column_Label
                 strLabelList = CStr(dtColumns.Rows(i)("COLUMN_LABEL"))
                 If dtColumns.Rows(i)("COLUMN_MAXLEN") < 10 Then
@@ -559,7 +560,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                             strDateVal = strvalue.ToString.Split("/")
                             strvalue = ((strDateVal(1) & " ") & MonthName(strDateVal(0)) & " ") & strDateVal(2)
                         ElseIf format(i) = "DD MMM YY" Then
-                            strDateVal = strvalue.ToString.Split(" ")
+                            strDateVal = strvalue.ToString.Split("/")
                             strvalue = ((strDateVal(1) & "/") & MonthName(strDateVal(0)) & "/") & strDateVal(2).ToString.Substring(2, 2)
                         End If
                     ElseIf gridFieldType(i) = "FT" And format(i) <> "" Then
@@ -600,7 +601,9 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                         Else
 
                             While formatLen > 0
-                                If valLength > 0 Then
+                                If valueMatch(formatLen - 1).ToString = """" Then 'the quoted characters take no value
+                                    formatLen = valueMatch.Substring(0, formatLen - 1).LastIndexOf("""") + 1
+                                ElseIf valLength > 0 Then
                                     strFormatpart(formatLen - 1) = valPart(valLength - 1)
                                     valLength = valLength - 1
                                 Else
@@ -766,7 +769,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                 strEdit = ""
             End If
         ElseIf intEditType = 2 Then
-            If SharedValues.SharedDgDe.Rows(rowId).Item("NODE_NO") <> Nodeno Then
+            If Not IsDBNull(SharedValues.SharedDgDe.Rows(rowId).Item("NODE_NO")) AndAlso SharedValues.SharedDgDe.Rows(rowId).Item("NODE_NO") <> Nodeno Then
                 If Not intOwnedBY = uid Then
                     strEdit = "ERROR: This row does not belong to you."
                 Else
@@ -957,6 +960,13 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         Dim CntColvalueInsert As Integer
         Dim Tperiod_CdInsert As String
 
+        'Edit Type and OwnedBy of the table, as the grid shows them: a table the user may not edit is not saved
+        oDgDe = New Data_Grid_Data_Entry(ConfigurationManager.AppSettings("Provider"), ConfigurationManager.AppSettings("ConnectionString"))
+        EditType = oDgDe.EDIT_TYPE_MMTABLEDEF(Table_No)
+        OwnedBY = oDgDe.OWNEDBY_MMNODES(Table_No)
+        UserID = HttpContext.Current.User.Identity.Name
+        If EditType = 0 Or (EditType = 1 And OwnedBY <> UserID) Then Return CheckEditable(Table_No, UserID, 0, 0, EditType, OwnedBY, Node_No)
+
         'Identifying the empty rows
         For rowNo = 0 To ColValueSplit.Length - 1
 
@@ -1037,7 +1047,9 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                         valueNo = valueNo + type.Length
                     End While
                     For colCal = 0 To SharedValues.SharedDgDe.Columns.Count - 4
-                        If ColValueSplit(valueNo) = "" Then
+                        If CheckEditable(Table_No, UserID, rowNo, colCal, EditType, OwnedBY, Node_No) <> "" Then
+                            'a cell the grid shows as not editable keeps its value
+                        ElseIf ColValueSplit(valueNo) = "" Then
                             SharedValues.SharedDgDe.Rows(rowNo).Item(colCal) = DBNull.Value
 
                         Else
@@ -1401,7 +1413,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                             Next i
                             innerCharFormat = innerCharFormat + ")?"
                             verifyformat = verifyformat + innerCharFormat
-                            j = j + i
+                            j = i
                     End Select
                 Next j
                 verifyformat = verifyformat + "$"
@@ -1410,7 +1422,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             regex1 = New System.Text.RegularExpressions.Regex(verifyformat, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             bResult = regex1.IsMatch(txt.ToString)
 
-        ElseIf type = "D" Then
+        ElseIf type = "D" Or type = "T" Then
 
             Select Case format.ToUpper
                 Case "HH:MM"
@@ -1463,7 +1475,9 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                     Else
 
                         While formatLen > 0
-                            If length > 0 Then
+                            If format(formatLen - 1).ToString = """" Then 'the quoted characters take no value
+                                formatLen = format.Substring(0, formatLen - 1).LastIndexOf("""") + 1
+                            ElseIf length > 0 Then
                                 strFormatpart(formatLen - 1) = valPart(length - 1)
                                 length = length - 1
                             Else
