@@ -14,10 +14,10 @@ Public Class UserPagesTests
     End Function
 
     ''' <summary>Fills the user form and clicks Save as the given user.</summary>
-    Private Function Save(ByVal url As String, ByVal user As Integer, ByVal code As String, ByVal name As String, Optional ByVal status As String = "Y") As HttpResponseMessage
+    Private Function Save(ByVal url As String, ByVal user As Integer, ByVal code As String, ByVal name As String, Optional ByVal status As String = "Y", Optional ByVal password As String = "pass1") As HttpResponseMessage
         Return PostBack(url, user, New Dictionary(Of String, String) From {
             {F & "txtUserCode", code}, {F & "txtUserName", name}, {F & "drpDepartments", "Other"}, {F & "txtDepartment", "Sales"},
-            {F & "txtUserPassword", "pass1"}, {F & "txtVerifyPassword", "pass1"}, {F & "drpStatus", status},
+            {F & "txtUserPassword", password}, {F & "txtVerifyPassword", password}, {F & "drpStatus", status},
             {F & "drpUserType", "U"}, {F & "txtUserEmail", "a@example.org"}, {F & "btnSave", "Save"}})
     End Function
 
@@ -65,6 +65,15 @@ Public Class UserPagesTests
         Dim row As DataRow = Db.Query("SELECT * FROM MMUSER WHERE USER_ID = @p0", id).Rows(0)
         Assert.Equal({"Renamed", "N"}, {row("USER_NAME"), row("USER_ACTIVE")})
         Assert.Equal(-1, New MM_User.Authentication(Db.Provider, Db.Connection).AuthenticateUser(code, "Pass1"))
+    End Sub
+
+    <Fact>
+    Public Sub Edit_NeitherSendsNorLosesThePassword()
+        Dim code As String = NewCode()
+        Dim id As Integer = AddThroughPage(code)
+        Assert.DoesNotContain("PASS1", GetPage(Page & "?uid=" & id, id))
+        Assert.Equal("/User/UserList.aspx", Save(Page & "?uid=" & id, id, code, "Renamed", password:="").Headers.Location.OriginalString)
+        Assert.Equal(id, New MM_User.Authentication(Db.Provider, Db.Connection).AuthenticateUser(code, "pass1"))
     End Sub
 
     <Fact>

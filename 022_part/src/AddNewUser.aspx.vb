@@ -116,6 +116,17 @@ Public Class AddNewUser
         End If
 
         Password = txtUserPassword.Text.Trim.ToUpper
+        If Request.QueryString("uid") IsNot Nothing AndAlso Password = "" AndAlso txtVerifyPassword.Text.Trim = "" Then
+            ' Both password boxes left blank on an edit keep the stored password, which the page never sends.
+            Dim dr As IDataReader = oUser.GetUserDetailsForUserID(UserID)
+            dr.Read()
+            DBPassword = dr.Item("USER_PASSWORD").ToString()
+            dr.Close()
+            If DBPassword <> "" Then
+                Password = EncMgr.DecodeEncryption(DBPassword)
+                txtVerifyPassword.Text = Password
+            End If
+        End If
         UserType = drpUserType.SelectedValue
         Status = drpStatus.SelectedValue
         Email = txtUserEmail.Text.Trim
@@ -214,8 +225,6 @@ Public Class AddNewUser
                 drpDepartments.SelectedValue = CType(dr.Item("DEPARTMENT").ToString(), String)
             End If
 
-            txtUserPassword.Attributes.Add("value", EncMgr.DecodeEncryption(CType(dr.Item("USER_PASSWORD").ToString(), String)))
-            txtVerifyPassword.Attributes.Add("value", EncMgr.DecodeEncryption(CType(dr.Item("USER_PASSWORD").ToString(), String)))
             drpStatus.SelectedValue = CType(dr.Item("USER_ACTIVE").ToString(), String)
             drpUserType.SelectedValue = CType(dr.Item("USER_TYPE").ToString(), String)
             txtUserEmail.Text = CType(dr.Item("EMAIL").ToString(), String)
