@@ -200,4 +200,9 @@ Public Class DocumentPagesTests
         Assert.Null(Db.Scalar(level, doc, grantee))
     End Sub
 
+    <Fact>
+    Public Sub Grants_TitleShowsTheReferenceAsText()
+        Assert.Contains("(1&lt;2)", GetPage("Common/Grant.aspx?GrantRef=1%3C2&GrantType=X", NewUser("GRANTTITLE")))
+    End Sub
+
 End Class

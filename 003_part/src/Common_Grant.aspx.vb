@@ -85,7 +85,7 @@ Partial Public Class Common_Grant
             Me.lblGrantSetOn.Text = "Tables"
             lblDescription.Text = ocomfunction.SELECT_WATCH_DESCRIPTION(CInt(GrantRef), GrantType)
         End If
-        lblWindowTitle.Text = "Define Grant Access for : - " + lblGrantSetOn.Text + "(" + GrantRef + ")" + "-" + lblDescription.Text
+        lblWindowTitle.Text = "Define Grant Access for : - " + lblGrantSetOn.Text + "(" + HttpUtility.HtmlEncode(GrantRef) + ")" + "-" + lblDescription.Text
     End Sub
     Sub FillUserCodeDropDown()
 
