@@ -332,7 +332,11 @@ Public Class User : Implements IDisposable
 
         Dim rqst As DataRequest = New DataRequest(_Provider)
         With rqst
-            .RequestCommand = "use Master select count(*) as ConCount  from sysprocesses where dbid = (select dbid from sysdatabases where name='Lanmetec')"
+            If _Provider = "Oracle" Then
+                .RequestCommand = "SELECT COUNT(*) AS ConCount FROM V$SESSION WHERE USERNAME = USER"
+            Else
+                .RequestCommand = "use Master select count(*) as ConCount  from sysprocesses where dbid = (select dbid from sysdatabases where name='Lanmetec')"
+            End If
             .RequestCommandType = System.Data.CommandType.Text
         End With
         Dim no = _Helper.ExecuteAndReadInteger(rqst, "ConCount")
