@@ -59,6 +59,27 @@ Public Class DataTablePagesTests
         Assert.Equal("3.50", check("VALUE1", "3.5"))
     End Sub
 
+    ''' <summary>A column with no maximum length and a mask with quoted text, on both data sheet pages: the text goes in its place; left empty it passes.</summary>
+    <Theory>
+    <InlineData("Table_TestforDatasheet,Part001")>
+    <InlineData("Table_Editdatasheet,Part001")>
+    Public Sub Datasheets_FormatQuotedMasksAndLetOptionalEntriesBeEmpty(ByVal page As String)
+        Dim user, node As Integer
+        Dim tab As Integer = NewTable("MASKUSER", user, node)
+        Db.Query("INSERT INTO MMCOLUMNDEF (TABLENO, COLUMN_NAME, COLUMN_LABEL, COLUMN_MAXLEN, COLUMN_MANDATORY, VALID_FORMAT) VALUES (@p0, 'CODE', 'Code', NULL, 'N', 'NN""X""N')", tab)
+        Dim check = Function(text As String) Ajax(page, "Column_Validation", user, New With {.tabNo = tab, .ColumnName = "CODE", .CtrlText = text})
+        Assert.Equal("12X3", check("12X3"))
+        Assert.Equal("", check(""))
+    End Sub
+
+    <Fact>
+    Public Sub Editdatasheet_KeepsEntriesForANodeNotListed()
+        Dim user, node As Integer
+        Dim tab As Integer = NewTable("SUBGRIDUSER", user, node)
+        GetPage("Table/Editdatasheet.aspx?TableNo=" & tab & "&NodeNo=-1&TimePeriod=I&ID=a", user)
+        Assert.Equal("", Ajax("Table_Editdatasheet,Part001", "StoreSubGrid", user, New With {.tabno = tab, .tid = "a", .TP = "I", .ColName = "NAME", .ColValue = "A", .nodeno = "-1"}))
+    End Sub
+
     <Fact>
     Public Sub DataGridDataEntry_AddsSavesAndReloadsRows()
         Dim user, node As Integer
@@ -116,6 +137,7 @@ Public Class DataTablePagesTests
         html = GetPage("Table/DataTableDefinition.aspx?RefNo=" & tab, user)
         Assert.Contains("<a href=""GroupOrderNo.aspx?Item=VALUE1"" target=""_blank"">VALUE1</a></td><td>Main</td><td>1</td>", html)
         Assert.DoesNotContain("Other", html)
+        Assert.Contains("drpDataEditMode", GetPage("Table/DataTableDefinition.aspx", user))
     End Sub
 
     <Fact>

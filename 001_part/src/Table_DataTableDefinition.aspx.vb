@@ -23,12 +23,13 @@ Public Class Table_DataTableDefinition
 
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        ParamString = IIf(Not Request.Params("RefNo") Is Nothing, CInt(Request.Params("RefNo").ToString), "")
+        ParamString = If(Not Request.Params("RefNo") Is Nothing, CInt(Request.Params("RefNo").ToString), 0)
         Dim oPseudoTables As New MM_PseudoTables.PseudoTables(System.Configuration.ConfigurationManager.AppSettings("Provider"), System.Configuration.ConfigurationManager.AppSettings("ConnectionString"))
         Des.Text = oPseudoTables.GetTableDescription(ParamString)
         drpRecordType.SelectedValue = oPseudoTables.GetTimePeriod(ParamString)
         txtSynopsis.Text = oPseudoTables.GetSynopsis(ParamString)
-        drpDataEditMode.SelectedValue = oPseudoTables.SelectEditTypeAndStatus(ParamString).Rows(0).Item("EDIT_TYPE").ToString
+        Dim dtEditType As System.Data.DataTable = oPseudoTables.SelectEditTypeAndStatus(ParamString)
+        If dtEditType.Rows.Count > 0 Then drpDataEditMode.SelectedValue = dtEditType.Rows(0).Item("EDIT_TYPE").ToString
         ' The table's columns, their groups and group orders, for Table/GroupOrderNo.aspx to change.
         ' Loaded again only for another table, so the changes made there show here.
         If SharedValues.SharedTableLayoutdt Is Nothing OrElse SharedValues.SharedTableLayoutdt.Select("TABLENO = " & ParamString).Length = 0 Then

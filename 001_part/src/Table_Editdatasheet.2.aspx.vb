@@ -184,8 +184,13 @@ Partial Public Class Table_Editdatasheet
                 End If
 
             Else
-                While (i > 0)      'stores characters in Temp array
-                    If (charLen > 0) Then
+                While (i > 0)      'stores characters in Temp array, past the quoted text's slots
+                    If (Valid_Format.Chars(i - 1).ToString = """") Then
+                        i = i - 1
+                        While (i > 0 AndAlso Valid_Format.Chars(i - 1).ToString <> """")
+                            i = i - 1
+                        End While
+                    ElseIf (charLen > 0) Then
                         TempArray(i - 1) = ValueChars((charLen - 1))
                         charLen = charLen - 1
                     End If
@@ -199,10 +204,10 @@ Partial Public Class Table_Editdatasheet
                         Case """"
                             i = i - 1
                             While (i > 0)
-                                If (Format(i - 1) = """") Then
+                                If (Valid_Format.Chars(i - 1).ToString = """") Then
                                     Exit While
                                 End If
-                                TempArray(i) = ""
+                                TempArray(i - 1) = ""
                                 i = i - 1
                             End While
                     End Select

@@ -39,7 +39,15 @@ Partial Public Class Table_Editdatasheet
     Private DT As Data.DataTable
     Private tPeriod As String
     Private Tbl_ID As String
-    Public Shared SubGridTD As System.Data.DataTable
+    ' Each user's own sub-grid, kept in the session.
+    Public Shared Property SubGridTD() As System.Data.DataTable
+        Get
+            Return HttpContext.Current.Session("SubGridTD")
+        End Get
+        Set(ByVal value As System.Data.DataTable)
+            HttpContext.Current.Session("SubGridTD") = value
+        End Set
+    End Property
 
     Public Sub New()
     End Sub
@@ -115,18 +123,18 @@ Partial Public Class Table_Editdatasheet
 
                 Me.DrpDataNode.SelectedValue = nodeno
                 Me.DrpDataNode.DataBind()
-
-                DOCXMLDataSource = Nothing
-
-                SubGridTD = New System.Data.DataTable()
-                SubGridTD.Columns.Add("TableNo")
-                SubGridTD.Columns.Add("ColumnName")
-                SubGridTD.Columns.Add("ColId")
-                SubGridTD.Columns.Add("ColTimePeriod")
-                SubGridTD.Columns.Add("ColumnValue")
-                SubGridTD.Columns.Add("NodeNo")
             Catch ex As Exception
             End Try
+
+            DOCXMLDataSource = Nothing
+
+            SubGridTD = New System.Data.DataTable()
+            SubGridTD.Columns.Add("TableNo")
+            SubGridTD.Columns.Add("ColumnName")
+            SubGridTD.Columns.Add("ColId")
+            SubGridTD.Columns.Add("ColTimePeriod")
+            SubGridTD.Columns.Add("ColumnValue")
+            SubGridTD.Columns.Add("NodeNo")
         End If
     End Sub
 
@@ -146,14 +154,14 @@ Partial Public Class Table_Editdatasheet
 
         Mandatory = IIf(IsDBNull(dr("Column_Mandatory")) = True, "", dr("Column_Mandatory"))
         Format = IIf(IsDBNull(dr("Valid_Format")) = True, "", dr("Valid_Format"))
-        MaxLen = IIf(IsDBNull(dr("Column_MaxLen")) = True, "", dr("Column_MaxLen"))
+        MaxLen = IIf(IsDBNull(dr("Column_MaxLen")) = True, Integer.MaxValue, dr("Column_MaxLen"))
         dr.Dispose()
         '*******************Validation starts here******************
         If CtrlText = "" And Mandatory = "Y" Then
             Message = "Error: Mandatory Error !!!"
         ElseIf CtrlText.Length > MaxLen Then
             Message = "Error: Entry exceeds maximum length of " & MaxLen & "characters -entry truncated."
-        ElseIf Format <> "" Then
+        ElseIf Format <> "" And CtrlText <> "" Then
             If Format IsNot DBNull.Value Then
                 If Trim(Format.ToString) = "MM/DD/YY" Or Trim(Format) = "MM/DD/YYYY" Or Trim(Format) = "DD/MM/YY" Or Trim(Format) = "DD/MM/YYYY" Or Trim(Format) = "HH:MM" Or _
                 Trim(Format) = "HH:MM:SS" Or Trim(Format) = "DD MMM YY" Or Trim(Format) = "DD MMM YYYY" Or Trim(Format) = "MM DDD YY" Or Trim(Format) = "MM DDD YYYY" Then

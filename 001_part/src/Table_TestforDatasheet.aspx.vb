@@ -96,11 +96,10 @@ Partial Public Class Table_TestforDatasheet
         dr.Read()
         strMlandatory = IIf(IsDBNull(dr("Column_Mandatory")), "", dr("Column_Mandatory"))
         strFormat = IIf(IsDBNull(dr("Valid_Format")), "", dr("Valid_Format"))
-        strMaxLength = IIf(IsDBNull(dr("Column_MaxLen")), "", dr("Column_MaxLen"))
+        strMaxLength = IIf(IsDBNull(dr("Column_MaxLen")), Integer.MaxValue, dr("Column_MaxLen"))
         dr.Dispose()
 
-        ' Only an exact "Y" makes the column mandatory. Empty text in an optional column goes on
-        ' to the length and format checks.
+        ' Only an exact "Y" makes the column mandatory. Empty text in an optional column passes.
         If CtrlText = "" And strMlandatory = "Y" Then
             Msg = "Error: Mandatory error !!!"
         Else
@@ -109,7 +108,7 @@ Partial Public Class Table_TestforDatasheet
                 Msg = "Error: Entry exceeds maximum length of (" & strMaxLength & ") Characters - entry truncated."
             Else
 
-                If strFormat = "" Then
+                If strFormat = "" Or CtrlText = "" Then
                 ElseIf strFormat Is DBNull.Value Then
                 Else
 
@@ -162,10 +161,15 @@ Partial Public Class Table_TestforDatasheet
 
                                     Msg = SernoValue
                                 Else
-                                    ' Copies the entry into the slots right-aligned, so a short
-                                    ' entry leaves the leading slots unset.
+                                    ' Copies the entry into the slots right-aligned, past the quoted
+                                    ' text's slots, so a short entry leaves the leading slots unset.
                                     While i > 0
-                                        If intSource > 0 Then
+                                        If strFormat(i - 1).ToString() = """" Then
+                                            i -= 1
+                                            While i > 0 AndAlso strFormat(i - 1).ToString() <> """"
+                                                i -= 1
+                                            End While
+                                        ElseIf intSource > 0 Then
                                             charWord(i - 1) = charValue(intSource - 1)
                                             intSource -= 1
                                         End If
@@ -176,10 +180,10 @@ Partial Public Class Table_TestforDatasheet
                                         If strFormat(i - 1).ToString() = """" Then
                                             i -= 1
                                             While i > 0
-                                                If Format((i - 1), "").ToString = """" Then
+                                                If strFormat(i - 1).ToString() = """" Then
                                                     Exit While
                                                 Else
-                                                    charWord(i) = ""
+                                                    charWord(i - 1) = ""
                                                 End If
                                                 i -= 1
                                             End While
