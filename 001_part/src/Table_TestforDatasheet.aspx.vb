@@ -202,8 +202,7 @@ Partial Public Class Table_TestforDatasheet
                                                     charWord(i - 1) = 0
                                                 End If
                                             ' Quoted text is written into its slots from the mask
-                                            ' itself, replacing whatever part of the entry landed
-                                            ' there.
+                                            ' itself.
                                             Case """"
                                                 i -= 1
                                                 While i > 0
