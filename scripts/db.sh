@@ -1,7 +1,7 @@
 #!/usr/bin/env bash
 # MariaDB for the project: scripts/db.sh start | create [NAME] | stop
 # Runs its own server on 127.0.0.1:${MM_DB_PORT:-3307} with its data in .data/mariadb, and creates
-# database NAME (default lanmetec) from 016_SQLDBGenerate/src/MMDBScript.sql.
+# database NAME (default lanmetec) from SQLDBGenerate/src/MMDBScript.sql.
 set -e
 cd "$(dirname "$0")/.."
 ROOT=$PWD
@@ -28,7 +28,7 @@ start)
 create)
   NAME=${2:-lanmetec}
   client -e "DROP DATABASE IF EXISTS \`$NAME\`; CREATE DATABASE \`$NAME\`;"
-  client "$NAME" < 016_SQLDBGenerate/src/MMDBScript.sql
+  client "$NAME" < SQLDBGenerate/src/MMDBScript.sql
   ;;
 stop)
   [ -f "$ROOT/.data/mariadb.pid" ] && kill "$(cat "$ROOT/.data/mariadb.pid")" 2>/dev/null || true

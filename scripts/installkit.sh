@@ -7,6 +7,6 @@ cd "$(dirname "$0")/.."
 KIT=/Lanmetec
 mkdir -p "$KIT/MMInstallTemp"
 ln -sf "$PWD/stubs/osql.sh" "$KIT/MMInstallTemp/osql.exe"
-ln -sf "$PWD/016_SQLDBGenerate/src/MMDBScript.sql" "$KIT/MMInstallTemp/MMDBScript.sql"
+ln -sf "$PWD/SQLDBGenerate/src/MMDBScript.sql" "$KIT/MMInstallTemp/MMDBScript.sql"
 ln -sf "$PWD/stubs/UpdateWebConfig/bin/Debug/UpdateWebConfig.exe" "$KIT/MMInstallTemp/UpdateWebConfig.exe"
 ln -sf "$PWD/stubs/MMServiceRegister.sh" "$KIT/MMServiceRegister.exe"

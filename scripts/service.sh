@@ -1,7 +1,7 @@
 #!/usr/bin/env bash
 # The service under Mono: scripts/service.sh start [DBNAME] | stop
 # start writes the service's settings (HKLM\SOFTWARE\ValriVan\Lanmetec) into Mono's file registry
-# in .data/registry (MONO_REGISTRY_PATH) and starts 024_MMService with mono-service, its event log
+# in .data/registry (MONO_REGISTRY_PATH) and starts MM_Service with mono-service, its event log
 # kept in .data/eventlog (MONO_EVENTLOG_TYPE); stop ends it.
 # SLEEP_TIME (seconds between runs, default 1800) and MM_DB_PORT (default 3307) may be set.
 set -e
@@ -22,7 +22,7 @@ start)
     echo "</values>"
   } > "$KEY/values.xml"
   export MONO_EVENTLOG_TYPE=local:$ROOT/.data/eventlog
-  mono-service -l:"$LOCK" -d:"$ROOT/024_MMService/src/bin/Debug" -n:MMService "$ROOT/024_MMService/src/bin/Debug/MMService.exe"
+  mono-service -l:"$LOCK" -d:"$ROOT/MM_Service/src/bin/Debug" -n:MMService "$ROOT/MM_Service/src/bin/Debug/MMService.exe"
   ;;
 stop)
   PID=$(cat "$LOCK" 2>/dev/null) || exit 0

@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # Stand-in for MMServiceRegister.exe of the install kit: starts the service MMService
-# (024_MMService) under mono-service, with the lock file scripts/service.sh stop uses.
+# (MM_Service) under mono-service, with the lock file scripts/service.sh stop uses.
 ROOT=$(cd "$(dirname "$(readlink -f "$0")")/.." && pwd)
-BIN=$ROOT/024_MMService/src/bin/Debug
+BIN=$ROOT/MM_Service/src/bin/Debug
 exec mono-service -l:"$ROOT/.data/MMService.lock" -d:"$BIN" -n:MMService "$BIN/MMService.exe"

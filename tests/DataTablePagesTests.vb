@@ -29,8 +29,8 @@ Public Class DataTablePagesTests
         Return json.Deserialize(Of Dictionary(Of String, Object))(r.Content.ReadAsStringAsync().Result)("value").ToString
     End Function
 
-    Private Const Grid As String = "DataGridDataEntry_DataGridDataEntry,Part004"
-    Private Const Summary As String = "DataGridDataEntry_DataSummary,Part004"
+    Private Const Grid As String = "DataGridDataEntry_DataGridDataEntry,Web.DataGridDataEntry"
+    Private Const Summary As String = "DataGridDataEntry_DataSummary,Web.DataGridDataEntry"
 
     ''' <summary>The grid script's calls on a table of NewTable: New row, Save (cells joined by |) and reload.</summary>
     Private Function AddRow(ByVal user As Integer, ByVal node As Integer, ByVal tab As Integer, ByVal rowCount As Integer) As String
@@ -52,7 +52,7 @@ Public Class DataTablePagesTests
         Dim html As String = GetPage("Table/TestforDatasheet.aspx?TableNo=" & tab, user)
         Assert.Contains("Amount", html)
         Assert.Contains("ColumnChange(this, 'VALUE1')", html)
-        Dim check = Function(col As String, text As String) Ajax("Table_TestforDatasheet,Part001", "Column_Validation", user, New With {.tabNo = tab, .ColumnName = col, .CtrlText = text})
+        Dim check = Function(col As String, text As String) Ajax("Table_TestforDatasheet,Web.Table", "Column_Validation", user, New With {.tabNo = tab, .ColumnName = col, .CtrlText = text})
         Assert.StartsWith("Error: Entry does not match format", check("VALUE1", "abc"))
         Assert.StartsWith("Error: Entry exceeds maximum length", check("NAME", "much too long"))
         Assert.StartsWith("Error: Mandatory", check("NAME", ""))
@@ -61,8 +61,8 @@ Public Class DataTablePagesTests
 
     ''' <summary>A column with no maximum length and a mask with quoted text, on both data sheet pages: the text goes in its place; left empty it passes.</summary>
     <Theory>
-    <InlineData("Table_TestforDatasheet,Part001")>
-    <InlineData("Table_Editdatasheet,Part001")>
+    <InlineData("Table_TestforDatasheet,Web.Table")>
+    <InlineData("Table_Editdatasheet,Web.Table")>
     Public Sub Datasheets_FormatQuotedMasksAndLetOptionalEntriesBeEmpty(ByVal page As String)
         Dim user, node As Integer
         Dim tab As Integer = NewTable("MASKUSER", user, node)
@@ -77,7 +77,7 @@ Public Class DataTablePagesTests
         Dim user, node As Integer
         Dim tab As Integer = NewTable("SUBGRIDUSER", user, node)
         GetPage("Table/Editdatasheet.aspx?TableNo=" & tab & "&NodeNo=-1&TimePeriod=I&ID=a", user)
-        Assert.Equal("", Ajax("Table_Editdatasheet,Part001", "StoreSubGrid", user, New With {.tabno = tab, .tid = "a", .TP = "I", .ColName = "NAME", .ColValue = "A", .nodeno = "-1"}))
+        Assert.Equal("", Ajax("Table_Editdatasheet,Web.Table", "StoreSubGrid", user, New With {.tabno = tab, .tid = "a", .TP = "I", .ColName = "NAME", .ColValue = "A", .nodeno = "-1"}))
     End Sub
 
     <Fact>
@@ -130,7 +130,7 @@ Public Class DataTablePagesTests
         Assert.Contains("Parts in store</textarea>", html)
         Assert.Contains("selected=""selected"" value=""1""", html)
         Assert.Contains("value=""VALUE1""", GetPage("Table/GroupOrderNo.aspx?Item=VALUE1", user))
-        Dim setGroup = Function(col As String, group As String) Ajax("Table_GroupOrderNo,Part001", "Ajax_UpdateSharedTable", user, New With {.ColumnName = col, .Groupname = group, .Grouporder = "1"})
+        Dim setGroup = Function(col As String, group As String) Ajax("Table_GroupOrderNo,Web.Table", "Ajax_UpdateSharedTable", user, New With {.ColumnName = col, .Groupname = group, .Grouporder = "1"})
         Assert.Equal("1", setGroup("NAME", "Main"))
         Assert.Equal("0", setGroup("VALUE1", "Other"))
         Assert.Equal("1", setGroup("VALUE1", "Main"))

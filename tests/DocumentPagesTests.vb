@@ -1,4 +1,4 @@
-''' <summary>The document pages (015_part, the node page's document actions, Common/Grant.aspx) through HTTP.</summary>
+''' <summary>The document pages (Web.Document, the node page's document actions, Common/Grant.aspx) through HTTP.</summary>
 Public Class DocumentPagesTests
     Inherits WebTestBase
 
@@ -187,7 +187,7 @@ Public Class DocumentPagesTests
     ''' <summary>Opens the grant page, runs one of its AjaxMethods as its script does, then clicks Save.</summary>
     Private Sub GrantStep(ByVal url As String, ByVal user As Integer, ByVal method As String, ByVal args As String, ByVal shows As String)
         Dim html As String = GetPage(url, user)
-        Dim ajax As New HttpRequestMessage(HttpMethod.Post, "ajaxpro/Common_Grant,Part003.ashx") With {.Content = New StringContent(args)}
+        Dim ajax As New HttpRequestMessage(HttpMethod.Post, "ajaxpro/Common_Grant,Web.Common.ashx") With {.Content = New StringContent(args)}
         ajax.Headers.Add("X-Test-User", user.ToString)
         ajax.Headers.Add("X-AjaxPro-Method", method)
         Assert.Contains(shows, Text.RegularExpressions.Regex.Unescape(Http.SendAsync(ajax).Result.Content.ReadAsStringAsync().Result))
@@ -205,8 +205,8 @@ Public Class DocumentPagesTests
         Dim code As String = "GR" & owner
         Dim grantee As Integer = NewUser(code)
         Dim url As String = "Common/Grant.aspx?GrantRef=" & doc & "&GrantType=D"
-        Assert.Contains("ajaxpro/Common_Grant,Part003.ashx", GetPage(url, owner))
-        Assert.Contains("Common_Grant.DrawAjaxGrid = function", GetPage("ajaxpro/Common_Grant,Part003.ashx", owner))
+        Assert.Contains("ajaxpro/Common_Grant,Web.Common.ashx", GetPage(url, owner))
+        Assert.Contains("Common_Grant.DrawAjaxGrid = function", GetPage("ajaxpro/Common_Grant,Web.Common.ashx", owner))
         Dim level As String = "SELECT GRANT_LEVEL FROM MMGRANTS WHERE GRANT_TYPE = 'D' AND GRANT_REF = @p0 AND USER_NO = @p1"
         GrantStep(url, owner, "DrawAjaxGrid", "{""id"":""" & code & """,""uname"":""" & code & """,""Level"":""R"",""flow"":""N"",""uid"":""" & owner & """,""gref"":""" & doc & """,""gtype"":""D""}", code)
         Assert.Equal("R", Db.Scalar(level, doc, grantee))

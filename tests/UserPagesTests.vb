@@ -1,4 +1,4 @@
-''' <summary>The user pages (022_part): User/AddNewUser.aspx and User/UserList.aspx, through HTTP.</summary>
+''' <summary>The user pages (Web.User): User/AddNewUser.aspx and User/UserList.aspx, through HTTP.</summary>
 Public Class UserPagesTests
     Inherits WebTestBase
 
