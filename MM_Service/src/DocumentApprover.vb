@@ -100,7 +100,7 @@ Module DocumentApprover
 
                             ' Alerts go only to users marked active, but the document update below
                             ' is queued either way.
-                            If CStr(UserDT.Rows(0)("USER_ACTIVE").ToString) = "Y" Then
+                            If UserDT.Rows(0)("USER_ACTIVE").ToString = "Y" Then
                                 'Insert data in Alert
                                 ALERT_REF = CInt(DocumentReviewDR("DOC_NO"))
                                 ALERT_TYPE = "R"
@@ -127,7 +127,7 @@ Module DocumentApprover
 
                                 End If
                             End If
-                            If CStr(UserDT.Rows(0)("USER_ACTIVE").ToString) = "Y" Then
+                            If UserDT.Rows(0)("USER_ACTIVE").ToString = "Y" Then
                                 'Insert data in Alert
                                 ALERT_REF = CInt(DocumentReviewDR("DOC_NO"))
                                 ALERT_TYPE = "A"
@@ -182,7 +182,7 @@ Module DocumentApprover
 
                                 ' The alert goes to the submitter, so the submitter's record
                                 ' is checked.
-                                If CStr(objDocument.SERVICE_WATCH_DOC_SEL_MMUSER(CInt(SUBMISSION_BY)).Rows(0)("USER_ACTIVE").ToString) = "Y" Then
+                                If objDocument.SERVICE_WATCH_DOC_SEL_MMUSER(CInt(SUBMISSION_BY)).Rows(0)("USER_ACTIVE").ToString = "Y" Then
                                     'Insert data in Alert
                                     ALERT_REF = CInt(DocumentReviewDR("DOC_NO"))
                                     ALERT_TYPE = "D"
@@ -217,7 +217,7 @@ Module DocumentApprover
                         End If
 
 
-                        If CStr(objDocument.SERVICE_WATCH_DOC_SEL_MMUSER(CInt(SUBMISSION_BY)).Rows(0)("USER_ACTIVE").ToString) = "Y" Then
+                        If objDocument.SERVICE_WATCH_DOC_SEL_MMUSER(CInt(SUBMISSION_BY)).Rows(0)("USER_ACTIVE").ToString = "Y" Then
                             'Insert data in Alert
                             ALERT_REF = CInt(DocumentReviewDR("DOC_NO"))
                             ALERT_TYPE = "C"
