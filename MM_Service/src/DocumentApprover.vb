@@ -146,24 +146,24 @@ Module DocumentApprover
                         End If
 
                     ElseIf DocumentReviewDR("STATUS").ToString = "D" Or DocumentReviewDR("STATUS").ToString = "A" Or DocumentReviewDR("STATUS").ToString = "R" Then
-                        Dim retdt As DataTable
-                        Dim blnStatus As DataRow()
+                        Dim ReviewsForDocDT As DataTable
+                        Dim PendingReviews As DataRow()
                         'first check for approval status in mmdocreview
-                        retdt = New DataTable
+                        ReviewsForDocDT = New DataTable
                         ' Reads every review row of this document, not just the current one.
-                        retdt = objCommonFunc.SERVICE_DOC_APPRPV_SEL_MMDOCREVIEW_FOR_DOC(CInt(doc_no))
+                        ReviewsForDocDT = objCommonFunc.SERVICE_DOC_APPRPV_SEL_MMDOCREVIEW_FOR_DOC(CInt(doc_no))
 
-                        If Not retdt Is Nothing Then
-                            ' If the lookup returns Nothing, blnStatus stays Nothing and nothing
+                        If Not ReviewsForDocDT Is Nothing Then
+                            ' If the lookup returns Nothing, PendingReviews stays Nothing and nothing
                             ' is queued for this row.
-                            blnStatus = retdt.Select("STATUS = 'P'")
+                            PendingReviews = ReviewsForDocDT.Select("STATUS = 'P'")
                         End If
 
-                        If Not IsNothing(blnStatus) Then
+                        If Not IsNothing(PendingReviews) Then
 
                             ' While any review is still pending, only the document update is
                             ' run and no completion alert is raised.
-                            If blnStatus.Length > 0 Then
+                            If PendingReviews.Length > 0 Then
                                 objDocument.SERVICE_WATCH_DOC_UPD_MMDOC(TransForApproveDoc, CInt(DocumentReviewDR("DOC_NO")))
                                 If objDocument.SERVICE_WATCH_NODE_EXECUTE_TRANS(TransForApproveDoc) = RecordStatus.TRANSACTION_FAILED Then
                                     ObjEventLog.WriteEntry("Error occured while executing the pending transactions", EventLogEntryType.Error)
