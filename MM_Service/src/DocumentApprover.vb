@@ -149,7 +149,6 @@ Module DocumentApprover
                         Dim ReviewsForDocDT As DataTable
                         Dim PendingReviews As DataRow()
                         'first check for approval status in mmdocreview
-                        ReviewsForDocDT = New DataTable
                         ' Reads every review row of this document, not just the current one.
                         ReviewsForDocDT = objCommonFunc.SERVICE_DOC_APPRPV_SEL_MMDOCREVIEW_FOR_DOC(CInt(doc_no))
 
