@@ -100,7 +100,7 @@ Public Module Execute_MMService
                 End If
 
             End If
-            MsgBox("Error:- Some Problem rasied while restarting the lanmetec service" & Chr(13) & Chr(10) & "Please verify the Lanmetec Service status", MsgBoxStyle.Critical, MSG_TITLE)
+            MsgBox("Error:- Some Problem rasied while restarting the lanmetec service" & vbCrLf & "Please verify the Lanmetec Service status", MsgBoxStyle.Critical, MSG_TITLE)
             Application.Exit()
 
         End Try
