@@ -790,13 +790,13 @@ Public NotInheritable Class Document
     ''' </summary>
     Public Function GetChildNodeForNode(ByVal NODE_NUM As Integer) As Integer
         Dim Request As New DataRequest(_Provider)
-        Dim dt_Parent As New DataTable
+        Dim dt_Child As New DataTable
         Request.RequestCommand = "SELECT NODE_TO from MMNODESTRUCTURE Where NODE_FROM = " & NODE_NUM & " AND LINK_TYPE= 'P'"
         Request.RequestCommandType = CommandType.Text
-        dt_Parent = Me._Helper.ExecuteDataTable(Request)
-        If Not dt_Parent Is Nothing And dt_Parent.Rows.Count > 0 Then
-            If dt_Parent.Rows.Count > 0 Then
-                Return dt_Parent.Rows(0).Item("NODE_TO")
+        dt_Child = Me._Helper.ExecuteDataTable(Request)
+        If Not dt_Child Is Nothing And dt_Child.Rows.Count > 0 Then
+            If dt_Child.Rows.Count > 0 Then
+                Return dt_Child.Rows(0).Item("NODE_TO")
             End If
         Else
             Return 0
@@ -830,16 +830,16 @@ Public NotInheritable Class Document
     ''' called on it.
     ''' </summary>
     Public Function DOCExistsInMMDOCHIST(ByVal DOC_NO As Integer, Optional ByVal VERSION As String = "") As Boolean
-        Dim strCriteria As String = ""
+        Dim strSQL As String = ""
         Dim bln_DocExists As Boolean = False
         Dim dt_Table = New DataTable
         Dim Request As New DataRequest(_Provider)
         If VERSION.Trim.Length > 0 Then
-            strCriteria = "Select * from MMDOCHIST Where DOC_NO = " & DOC_NO & " AND VERSION = '" & VERSION.Trim.Replace("'", "''") & "'"
+            strSQL = "Select * from MMDOCHIST Where DOC_NO = " & DOC_NO & " AND VERSION = '" & VERSION.Trim.Replace("'", "''") & "'"
         Else
-            strCriteria = "Select * from MMDOCHIST Where DOC_NO = " & DOC_NO
+            strSQL = "Select * from MMDOCHIST Where DOC_NO = " & DOC_NO
         End If
-        Request.RequestCommand = strCriteria
+        Request.RequestCommand = strSQL
         Request.RequestCommandType = CommandType.Text
         dt_Table = Me._Helper.ExecuteDataTable(Request)
         If dt_Table IsNot Nothing Then
@@ -1765,16 +1765,16 @@ Public NotInheritable Class Document
     ''' USER_ID is optional and is sent as Nothing when omitted. A Nothing table stays Nothing.
     ''' </summary>
     Public Function SELECT_DOC_REVIEW_BLOB(ByVal DOC_NO As Integer, ByVal VERSION As String, Optional ByVal USER_ID As Object = Nothing) As DataTable
-        Dim dtSet As DataTable = Nothing
+        Dim dtBlob As DataTable = Nothing
         Dim Request As New DataRequest(_Provider)
         Request.RequestCommand = "SEL_DOC_REVIEW_BLOB"
         Request.RequestCommandType = CommandType.StoredProcedure
         Request.AddParameter("USER_ID", USER_ID, DataRequest.datatype.typestring)
         Request.AddParameter("DOC_NO", DOC_NO, DataRequest.datatype.typenumeric)
         Request.AddParameter("VERSION", VERSION, DataRequest.datatype.typestring)
-        dtSet = Me._Helper.ExecuteDataTable(Request)
-        If dtSet IsNot Nothing Then
-            Return dtSet
+        dtBlob = Me._Helper.ExecuteDataTable(Request)
+        If dtBlob IsNot Nothing Then
+            Return dtBlob
         End If
         Return Nothing
     End Function
@@ -1882,7 +1882,7 @@ Public NotInheritable Class Document
     ''' returns 0 only when the helper gives back no table or no row.
     ''' </summary>
     Public Function SELECT_MAX_COMMENTNO_IN_DOCREVIEWCOMMENT(ByVal USER_ID As String, ByVal VERSION As String, ByVal DOC_NO As Integer) As Integer
-        Dim intCommentCount As Integer = 0
+        Dim intNextCommentNo As Integer = 0
         Dim dt_MaxComment As DataTable
         Dim Request As New DataRequest(_Provider)
         ' DOC_NO is an Integer. USER_ID and VERSION have their quotes doubled, so each stays a
@@ -1895,12 +1895,12 @@ Public NotInheritable Class Document
             ' MAX over no matching rows still yields one row, holding NULL. That is why DBNull
             ' leads to starting at 1.
             If Not IsDBNull(dt_MaxComment.Rows(0).Item("MAX_COMMENTNO")) Then
-                intCommentCount = dt_MaxComment.Rows(0).Item("MAX_COMMENTNO") + 1
+                intNextCommentNo = dt_MaxComment.Rows(0).Item("MAX_COMMENTNO") + 1
             Else
-                intCommentCount = 1
+                intNextCommentNo = 1
             End If
         End If
-        Return intCommentCount
+        Return intNextCommentNo
     End Function
 #End Region 'SELECT_MAX_COMMENTNO_IN_DOCREVIEWCOMMENT
 
@@ -1963,15 +1963,15 @@ Public NotInheritable Class Document
     ''' Returns the helper's table unchanged, Nothing included.
     ''' </summary>
     Public Function SELECT_DOCRVWCOMMENT_FOR_REVIEWER(ByVal DOC_NO As Integer, ByVal VERSION As String) As DataTable
-        Dim dtAlert As DataTable = Nothing
+        Dim dtComment As DataTable = Nothing
         Dim Request As New DataRequest(_Provider)
         Request.RequestCommand = "SEL_DOCRVWCOMNT_FOR_UNQ_RVWR"
         Request.RequestCommandType = CommandType.StoredProcedure
         Request.AddParameter("DOC_NO", DOC_NO, DataRequest.datatype.typenumeric)
         Request.AddParameter("VERSION", VERSION, DataRequest.datatype.typestring)
-        dtAlert = Me._Helper.ExecuteDataTable(Request)
+        dtComment = Me._Helper.ExecuteDataTable(Request)
 
-        Return dtAlert
+        Return dtComment
     End Function
 #End Region 'SELECT_DOCRVWCOMMENT_FOR_REVIEWER
 
