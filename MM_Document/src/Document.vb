@@ -2070,10 +2070,9 @@ Public NotInheritable Class Document
         Request.RequestCommand = "DEL_ALERT_FORDOCRVW_NOPENDING"
         Request.RequestCommandType = CommandType.StoredProcedure
         Request.AddParameter("USER_ID", USER_ID, DataRequest.datatype.typestring)
-        Dim rowCount As Integer = Me._Helper.ExecuteNonQuery(Request)
 
 
-        Return rowCount
+        Return Me._Helper.ExecuteNonQuery(Request)
     End Function
 #End Region 'DELETE_MMALERT_FOR_DOC_REVIEW_NOPENDING_BYAUTHOR
 
@@ -2112,9 +2111,8 @@ Public NotInheritable Class Document
         Request.AddParameter("ALERT_DESC", ALERT_DESC, DataRequest.datatype.typestring)
         Request.AddParameter("CREATE_DATE", CREATE_DATE, DataRequest.datatype.typedate)
         Request.AddParameter("VERSION", VERSION, DataRequest.datatype.typestring)
-        Dim rowCount As Integer = Me._Helper.ExecuteNonQuery(Request)
 
-        Return rowCount
+        Return Me._Helper.ExecuteNonQuery(Request)
     End Function
 #End Region 'INSERT_MMALERT_FOR_DOC_REVIEW_BYAUTHOR
 
