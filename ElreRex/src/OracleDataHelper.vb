@@ -610,10 +610,9 @@ Public NotInheritable Class OracleDataHelper
                         Command.Parameters.Add(p.ParamName, Me.CheckDatatype(p.ParamType)).Value = Me.EmptyDataValue(p.ParamType)
 
                     Else
-                        Dim oraParameter As OracleParameter
                         ' Without a type argument, the provider infers the Oracle type from the
                         ' .NET value. The null branch instead uses CheckDatatype.
-                        oraParameter = Command.Parameters.Add(p.ParamName, p.ParamValue)
+                        Command.Parameters.Add(p.ParamName, p.ParamValue)
 
                     End If
                 Next
