@@ -46,7 +46,7 @@ Public NotInheritable Class OracleDataHelper
     ''' <remarks></remarks>
     Public Function TestConnectionString(ByVal ConnString As String) As Boolean Implements IOracleDataHelper.TestConnectionString
         Dim Result As Boolean = False
-        Dim con As OracleConnection
+        Dim Con As OracleConnection
 
         Con = New OracleConnection(ConnString)
 
