@@ -1,4 +1,5 @@
 Imports MM_DataRequest
+Imports MM_Exceptions.Database
 Imports System.Data.SqlClient
 Public Interface ISQLDataHelper
     Property ConnectionString() As String
