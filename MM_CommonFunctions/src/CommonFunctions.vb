@@ -446,11 +446,11 @@ Public Class CommonFunctions
             Return Nothing
         End If
     End Function
-    Public Function GET_GRANTLAVEL_FOR_NODE(ByVal NoDeNo As Integer, ByVal USER_NO As Integer) As String
+    Public Function GET_GRANTLAVEL_FOR_NODE(ByVal NodeNo As Integer, ByVal USER_NO As Integer) As String
         Dim dr As DataRequest = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_GRANTLAVEL"
         dr.RequestCommandType = CommandType.StoredProcedure
-        dr.AddParameter("nodevalue", NoDeNo, DataRequest.datatype.Integer)
+        dr.AddParameter("nodevalue", NodeNo, DataRequest.datatype.Integer)
         dr.AddParameter("USER_NO", USER_NO, DataRequest.datatype.Integer)
         Dim GranLevel As String = _Helper.ExecuteAndReadString(dr, "ReturnValue")
         Return GranLevel
@@ -471,14 +471,14 @@ Public Class CommonFunctions
         Dim nodeno As Integer = _Helper.ExecuteAndReadInteger(dr, "NODE_NO")
         Return nodeno
     End Function
-    Public Function GET_GRANT_FOR_NODE(ByVal UID As Integer, ByVal GreantLevel As String, ByVal Nodal_Id As Integer) As String
+    Public Function GET_GRANT_FOR_NODE(ByVal USER_NO As Integer, ByVal GRANT_TYPE As String, ByVal GRANT_REF As Integer) As String
         Dim dr As DataRequest = New DataRequest(_Provider)
-        If GreantLevel = "N" Then
-            dr.RequestCommand = "SELECT GRANT_LEVEL FROM MMGRANTS WHERE USER_NO= '" & UID & "' AND GRANT_REF=" & Nodal_Id & " and GRANT_TYPE='N'"
-        ElseIf GreantLevel = "D" Then
-            dr.RequestCommand = "SELECT GRANT_LEVEL FROM MMGRANTS WHERE USER_NO= '" & UID & "' AND GRANT_REF=" & Nodal_Id & " and GRANT_TYPE='D'"
+        If GRANT_TYPE = "N" Then
+            dr.RequestCommand = "SELECT GRANT_LEVEL FROM MMGRANTS WHERE USER_NO= '" & USER_NO & "' AND GRANT_REF=" & GRANT_REF & " and GRANT_TYPE='N'"
+        ElseIf GRANT_TYPE = "D" Then
+            dr.RequestCommand = "SELECT GRANT_LEVEL FROM MMGRANTS WHERE USER_NO= '" & USER_NO & "' AND GRANT_REF=" & GRANT_REF & " and GRANT_TYPE='D'"
         Else
-            If GreantLevel = "N" Then
+            If GRANT_TYPE = "N" Then
 
             End If
         End If
