@@ -839,10 +839,10 @@ Public Class CommonFunctions
 
         dr.RequestCommand = strsql
         dr.RequestCommandType = CommandType.Text
-        Dim s As Integer
-        s = _Helper.ExecuteNonQuery(dr)
+        Dim rowsAffected As Integer
+        rowsAffected = _Helper.ExecuteNonQuery(dr)
 
-        If s > 0 Then
+        If rowsAffected > 0 Then
             Return True
         Else
             Return False
@@ -855,10 +855,10 @@ Public Class CommonFunctions
 
         dr.RequestCommand = strinsert
         dr.RequestCommandType = CommandType.Text
-        Dim s As Integer
-        s = _Helper.ExecuteNonQuery(dr)
+        Dim rowsAffected As Integer
+        rowsAffected = _Helper.ExecuteNonQuery(dr)
 
-        If s > 0 Then
+        If rowsAffected > 0 Then
             Return True
         Else
             Return False
@@ -892,9 +892,9 @@ Public Class CommonFunctions
     Public Sub UpdateTableMMDEF(ByVal tableno As Integer)
         Dim dr As DataRequest = New DataRequest(_Provider)
         Dim count As Integer
-        Dim dt As DateTime = Now
-        Dim strCount As String = "update mmtabledef set service_done=null,recalc_needed='y',data_connect_last_refresh='" & dt & "' where tableno=" & tableno
-        dr.RequestCommand = strCount
+        Dim refreshTime As DateTime = Now
+        Dim strsql As String = "update mmtabledef set service_done=null,recalc_needed='y',data_connect_last_refresh='" & refreshTime & "' where tableno=" & tableno
+        dr.RequestCommand = strsql
         dr.RequestCommandType = CommandType.Text
         Try
             count = _Helper.ExecuteNonQuery(dr)
@@ -967,11 +967,11 @@ Public Class CommonFunctions
     Public Sub DeleteFromMMalert(ByVal tableno As String)
         Dim dr As DataRequest = New DataRequest(_Provider)
         Dim strsql As String = "delete from MMALERTS WHERE ALERT_REF='" & Replace(tableno, "'", "''") & "'"
-        Dim i As Integer
+        Dim rowsAffected As Integer
         dr.RequestCommand = strsql
         dr.RequestCommandType = CommandType.Text
         Try
-            i = _Helper.ExecuteNonQuery(dr)
+            rowsAffected = _Helper.ExecuteNonQuery(dr)
         Catch ex As Exception
 
         End Try
@@ -981,11 +981,11 @@ Public Class CommonFunctions
         Dim dr As DataRequest = New DataRequest(_Provider)
         Dim nowTime As DateTime = Now
         Dim strinsert As String = "INSERT INTO MMalerts(USER_ID,ALERT_TYPE,ALERT_REF,ALERT_DESC,CREATE_DATE) values (" & uid & ",'E','" & Replace(alertRef, "'", "''") & "','" & Replace(alertDesc, "'", "''") & "','" & nowTime & "')"
-        Dim i As Integer
+        Dim rowsAffected As Integer
         dr.RequestCommand = strinsert
         dr.RequestCommandType = CommandType.Text
-        i = _Helper.ExecuteNonQuery(dr)
-        If i > 0 Then
+        rowsAffected = _Helper.ExecuteNonQuery(dr)
+        If rowsAffected > 0 Then
             Return True
         Else
             Return False
