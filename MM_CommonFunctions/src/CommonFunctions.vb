@@ -452,24 +452,21 @@ Public Class CommonFunctions
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("nodevalue", NodeNo, DataRequest.datatype.Integer)
         dr.AddParameter("USER_NO", USER_NO, DataRequest.datatype.Integer)
-        Dim GranLevel As String = _Helper.ExecuteAndReadString(dr, "ReturnValue")
-        Return GranLevel
+        Return _Helper.ExecuteAndReadString(dr, "ReturnValue")
     End Function
     Public Function GET_NODENO_FOR_DOC(ByVal DocNo As Integer) As Integer
         Dim dr As DataRequest = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_NODENUM_DOC"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("DOCNO", DocNo, DataRequest.datatype.Integer)
-        Dim nodeno As Integer = _Helper.ExecuteAndReadInteger(dr, "NODE_NUM")
-        Return nodeno
+        Return _Helper.ExecuteAndReadInteger(dr, "NODE_NUM")
     End Function
     Public Function GET_NODENO_FOR_TABLE(ByVal TabNo As Integer) As Integer
         Dim dr As DataRequest = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_NODENUM_TABLE"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("TABLENO", TabNo, DataRequest.datatype.Integer)
-        Dim nodeno As Integer = _Helper.ExecuteAndReadInteger(dr, "NODE_NO")
-        Return nodeno
+        Return _Helper.ExecuteAndReadInteger(dr, "NODE_NO")
     End Function
     Public Function GET_GRANT_FOR_NODE(ByVal USER_NO As Integer, ByVal GRANT_TYPE As String, ByVal GRANT_REF As Integer) As String
         Dim dr As DataRequest = New DataRequest(_Provider)
@@ -483,15 +480,13 @@ Public Class CommonFunctions
             End If
         End If
         dr.RequestCommandType = CommandType.Text
-        Dim strGrantLevel As String = _Helper.ExecuteAndReadString(dr, "GRANT_LEVEL")
-        Return strGrantLevel
+        Return _Helper.ExecuteAndReadString(dr, "GRANT_LEVEL")
     End Function
     Public Function GRANT_GET_USERID(ByVal usercode As String) As Integer
         Dim dr As DataRequest = New DataRequest(_Provider)
         dr.RequestCommand = "SELECT USER_ID FROM MMUSER WHERE USER_CODE= '" & Replace(usercode.Trim, "'", "''") & "'"
         dr.RequestCommandType = CommandType.Text
-        Dim intUserID As Integer = _Helper.ExecuteAndReadInteger(dr, "USER_ID")
-        Return intUserID
+        Return _Helper.ExecuteAndReadInteger(dr, "USER_ID")
     End Function
     Public Function SEL_GRANTED_RESOURCE_FOR_USER(ByVal UserID As String, ByVal GrantType As String) As DataTable
 
@@ -615,7 +610,6 @@ Public Class CommonFunctions
     End Function
 
     Public Sub GRANT_UPDATE_MMGRANT(ByRef TransactionList As ArrayList, ByVal USER_NO As String, ByVal GRANT_TYPE As String, ByVal GRANT_REF As String, ByVal GRANT_LEVEL As String, ByVal GRANT_DOWN As String, ByVal G_USER As String)
-        Dim dataaffected As Integer = 0
         Dim dr As DataRequest = New DataRequest(_Provider)
         dr.RequestCommand = "DEL_MMGRANTS"
         dr.RequestCommandType = CommandType.StoredProcedure
@@ -912,7 +906,6 @@ Public Class CommonFunctions
         Dim strSQL As String
         Dim i As Integer
         Dim count As Integer
-        Dim dt As DateTime = Now
         strSQL = "update mmdata set "
         For i = 0 To arrCol.Length - 1
             If strupdate = "" Then
