@@ -1127,11 +1127,11 @@ Public Class Nodes
                             nodedesc = dt_nodedetail.Rows(0)("NODE_DESC")
                             user_nodenum = dt_nodedetail.Rows(0)("NODE_NUM")
 
-                            Dim cnt_ALERT_EXISTS_FOR_NODE_STATUS As Boolean
+                            Dim alertExists As Boolean
                             ' The child's node number as text is the alert reference, which ties
                             ' the alert to that node.
-                            cnt_ALERT_EXISTS_FOR_NODE_STATUS = ALERT_EXISTS_FOR_NODE_STATUS(user_nodenum.ToString, userToAlert)
-                            If cnt_ALERT_EXISTS_FOR_NODE_STATUS = True Then
+                            alertExists = ALERT_EXISTS_FOR_NODE_STATUS(user_nodenum.ToString, userToAlert)
+                            If alertExists = True Then
                                 result = DELETE_ALERT_FOR_NODE_STATUS(user_nodenum.ToString, userToAlert)
                                 If result = -1 Then
                                     ProcessNodeStatusRequest = result
@@ -1220,15 +1220,15 @@ EXIT_FUN:
     End Function
     '6. Delte all alert with ALERT_REF = nodenum and USER_ID = userid
     Public Function DELETE_ALERT_FOR_NODE_STATUS(ByVal ALERT_REF As String, ByVal USER_ID As Integer) As Integer
-        Dim retStr As Integer
+        Dim retVal As Integer
         Dim Request As New DataRequest(_Provider)
         ' Only 'S' alerts are removed. Other alert types with the same reference and user are left
         ' alone.
         Request.RequestCommand = "DELETE FROM MMALERTS WHERE ALERT_REF = '" & Replace(ALERT_REF, "'", "''") & "' AND ALERT_TYPE='S' AND USER_ID = " & USER_ID
         Request.RequestCommandType = CommandType.Text
-        retStr = _Helper.ExecuteNonQuery(Request)
-        ' If retStr is > 0 the delete is successfully performed
-        Return retStr
+        retVal = _Helper.ExecuteNonQuery(Request)
+        ' If retVal is > 0 the delete is successfully performed
+        Return retVal
     End Function
     '7. Store alert in MMALERTS
     Public Function INSERT_ALERT_FOR_NODE_STATUS(ByVal ALERT_REF As String, ByVal USER_ID As Integer, ByVal ALERT_DESC As String) As Integer
