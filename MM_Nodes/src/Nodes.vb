@@ -395,7 +395,6 @@ Public Class Nodes
     '*******************************************************
     Public Function AddNodeToFavorite(ByVal USER_ID As Integer, ByVal NODE_NUM As Integer) As Integer
         Dim retVal As Integer = 0
-        Dim result As Integer
         Dim request As New DataRequest(_Provider)
         request.RequestCommand = "INS_MMFAVORITES"
         request.RequestCommandType = CommandType.StoredProcedure
@@ -1236,7 +1235,7 @@ EXIT_FUN:
         Dim strsql As String
         ' In a custom date format "/" is the culture's date separator, so on a machine that uses
         ' "." the text has dots. The month always comes first.
-        Dim currentdate As String = Format(Now, "MM/dd/yyyy").ToString
+        Dim currentdate As String = Format(Now, "MM/dd/yyyy")
         Dim Request As New DataRequest(_Provider)
         strsql = "INSERT INTO MMALERTS(ALERT_REF, ALERT_TYPE, USER_ID, ALERT_DESC, CREATE_DATE, VERSION) VALUES ("
         strsql = strsql & "'" & Replace(ALERT_REF, "'", "''") & "',"
@@ -1301,12 +1300,11 @@ EXIT_FUN:
 
     Public Function INS_UPD_NODE_STATUS_FOR_NODE(ByVal NODE_NUM As Integer, ByVal STATUS_DATE As String, ByVal STATUS_BY As Integer, ByVal STATUS As String, ByVal ACTION As String) As Integer
         Dim Result As Integer
-        Dim FSTATUS_DATE As String = STATUS_DATE
         Dim Request As New DataRequest(_Provider)
         Request.RequestCommand = "INS_UPD_NODE_STAT_FOR_NODE"
         Request.RequestCommandType = CommandType.StoredProcedure
         Request.AddParameter("NODE_NUM", NODE_NUM, DataRequest.datatype.typeInteger)
-        Request.AddParameter("STATUS_DATE", FSTATUS_DATE, DataRequest.datatype.typeString)
+        Request.AddParameter("STATUS_DATE", STATUS_DATE, DataRequest.datatype.typeString)
         Request.AddParameter("STATUS_BY", STATUS_BY, DataRequest.datatype.typeInteger)
         Request.AddParameter("STATUS", STATUS, DataRequest.datatype.typeText)
         Request.AddParameter("ACTION", ACTION, DataRequest.datatype.typeString)
