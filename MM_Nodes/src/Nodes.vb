@@ -1168,7 +1168,7 @@ EXIT_FUN:
         Catch ex As Exception
         End Try
     End Function
-    '2. Select one level down childs
+    'Select one level down childs
     Private Function SELECT_ONE_LEVEL_CHILDS(ByVal NODE_NUM As Integer) As DataTable
         Dim dt As DataTable = Nothing
         Dim Request As New DataRequest(_Provider)
@@ -1180,7 +1180,7 @@ EXIT_FUN:
 
         Return dt
     End Function
-    '3. Select node owner id for one node
+    'Select node owner id for one node
     Public Function SELECT_NODE_DETAIL_FOR_NODE(ByVal NODE_NUM As Integer) As DataTable
         Dim dt As DataTable = Nothing
         Dim Request As New DataRequest(_Provider)
@@ -1190,7 +1190,7 @@ EXIT_FUN:
         dt = _Helper.ExecuteDataTable(Request)
         Return dt
     End Function
-    '4. Select user information for nodeowenerid
+    'Select user information for nodeowenerid
     Public Function SELECT_USER_DETAIL_FOR_USER(ByVal USER_ID As String) As DataTable
         Dim dt As DataTable = Nothing
         Dim Request As New DataRequest(_Provider)
@@ -1200,7 +1200,7 @@ EXIT_FUN:
         dt = _Helper.ExecuteDataTable(Request)
         Return dt
     End Function
-    '5. Check if alert exits of node status for child
+    'Check if alert exits of node status for child
     Public Function ALERT_EXISTS_FOR_NODE_STATUS(ByVal ALERT_REF As String, ByVal USER_ID As Integer) As Boolean
         ' The result starts True and turns False only when a table comes back with no rows. A
         ' Nothing result therefore counts as an existing alert and leads the caller to delete.
@@ -1217,7 +1217,7 @@ EXIT_FUN:
         End If
         Return retVal
     End Function
-    '6. Delte all alert with ALERT_REF = nodenum and USER_ID = userid
+    'Delte all alert with ALERT_REF = nodenum and USER_ID = userid
     Public Function DELETE_ALERT_FOR_NODE_STATUS(ByVal ALERT_REF As String, ByVal USER_ID As Integer) As Integer
         Dim retVal As Integer
         Dim Request As New DataRequest(_Provider)
@@ -1229,7 +1229,7 @@ EXIT_FUN:
         ' If retVal is > 0 the delete is successfully performed
         Return retVal
     End Function
-    '7. Store alert in MMALERTS
+    'Store alert in MMALERTS
     Public Function INSERT_ALERT_FOR_NODE_STATUS(ByVal ALERT_REF As String, ByVal USER_ID As Integer, ByVal ALERT_DESC As String) As Integer
         Dim result As Integer
         Dim strsql As String
@@ -1250,7 +1250,7 @@ EXIT_FUN:
         Return result
     End Function
 
-    '1. Get node status history for a node
+    'Get node status history for a node
     Public Function SELECT_NODE_STATUS_FOR_NODE(ByVal NODE_NUM As Integer) As DataTable
         Dim dt As DataTable = Nothing
         Dim Request As New DataRequest(_Provider)
@@ -1273,7 +1273,7 @@ EXIT_FUN:
         Return dt
     End Function
 
-    '2. Select node desc from nodenum
+    'Select node desc from nodenum
     Public Function SEL_NODE_DESC_FOR_NODE_STATUS(ByVal NODE_NUM As Integer) As DataTable
         Dim dt As DataTable = Nothing
         Dim Request As New DataRequest(_Provider)
@@ -1329,7 +1329,7 @@ EXIT_FUN:
         Return retVal
     End Function
 
-    '2. Select node parent for one node
+    'Select node parent for one node
     Public Function SEL_NODE_STATUS_PARENT_FOR_NODE(ByVal NODE_NUM As Integer) As DataTable
         Dim strsql As String
         Dim dt As DataTable = Nothing
