@@ -221,7 +221,6 @@ Public Class CommonFunctions
     Public Function SELECT_CHILDNODES_OF_BASE(ByVal OWNEDBY As Integer, Optional ByVal TYPE As String = Nothing) As DataTable
         Dim dt As DataTable
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_CHILDS_OF_BASE"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("OWNED_BY", OWNEDBY, DataRequest.datatype.Integer)
@@ -332,7 +331,6 @@ Public Class CommonFunctions
     Public Function SELECT_MMNODESTRUCTURE_CHILDNODES(ByVal NODE_NUM As Integer, ByVal User_ID As String, Optional ByVal IsNodeIAccess As Boolean = False) As DataTable
         Dim dt As DataTable
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_MMNODESTRUC_CHILDNODES"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("NODE_NUM", NODE_NUM, DataRequest.datatype.Integer)
@@ -344,7 +342,6 @@ Public Class CommonFunctions
     Public Function SELECT_MMNODESTRUCTURE_ACTIVE_CHILDNODES(ByVal NODE_NUM As Integer, ByVal User_ID As String) As DataTable
         Dim dt As DataTable
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_ACTV_CHLDNODE_FOR_NODE"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("NODE_NUM", NODE_NUM, DataRequest.datatype.Integer)
@@ -356,7 +353,6 @@ Public Class CommonFunctions
     Public Function SELECT_MMNODESTRUCTURE_PARENTNODES(ByVal NODE_NUM As Integer, ByVal User_ID As String) As DataTable
         Dim dt As DataTable
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_MMNODESTRUC_PARENTNODES"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("NODE_NUM", NODE_NUM, DataRequest.datatype.Integer)
@@ -368,7 +364,6 @@ Public Class CommonFunctions
     Public Function SELECT_MMNODESTRUCTURE_TYPE_CHILDNODES(ByVal NODE_NUM As Integer, ByVal NODE_TYPE As String) As DataTable
         Dim dt As DataTable
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_MMNODESTRUC_T_CHILDNODES"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("NODE_NUM", NODE_NUM, DataRequest.datatype.Integer)
@@ -380,7 +375,6 @@ Public Class CommonFunctions
     Public Function SELECT_MMNODES_INFO_FOR_NODE(ByVal NODE_NUM As Integer) As DataTable
         Dim dt As DataTable
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_MMNODES_INFO_FOR_NODE"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("NODE_NUM", NODE_NUM, DataRequest.datatype.Integer)
@@ -391,7 +385,6 @@ Public Class CommonFunctions
     Public Function SELECT_MMNODES_INFO_WITH_GRANTS(ByVal NODE_NUM As Integer) As DataTable
         Dim dt As DataTable
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_NODESWITHGRANT_INFO"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("NODE_NUM", NODE_NUM, DataRequest.datatype.Integer)
@@ -402,7 +395,6 @@ Public Class CommonFunctions
     Public Function SELECT_BASE_NODES_OF_ZEROTH_DEPTH(ByVal OWNEDBY As Integer, Optional ByVal TYPE As String = Nothing) As DataTable
         Dim dt As DataTable
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_ZEROTH_DEPTH_NODES"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("OWNED_BY", OWNEDBY, DataRequest.datatype.Integer)
@@ -732,7 +724,6 @@ Public Class CommonFunctions
 
     Public Function INSERT_DELETE_MMFAVORITES(ByVal UserID As String, ByVal NODE_NUM As String) As Integer
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "INS_DELETE_MMFAVORITES"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("USER_ID", CInt(UserID), DataRequest.datatype.Integer)
