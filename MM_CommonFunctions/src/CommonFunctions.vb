@@ -221,7 +221,6 @@ Public Class CommonFunctions
     Public Function SELECT_CHILDNODES_OF_BASE(ByVal OWNEDBY As Integer, Optional ByVal TYPE As String = Nothing) As DataTable
         Dim dt As DataTable
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_CHILDS_OF_BASE"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("OWNED_BY", OWNEDBY, DataRequest.datatype.Integer)
@@ -332,7 +331,6 @@ Public Class CommonFunctions
     Public Function SELECT_MMNODESTRUCTURE_CHILDNODES(ByVal NODE_NUM As Integer, ByVal User_ID As String, Optional ByVal IsNodeIAccess As Boolean = False) As DataTable
         Dim dt As DataTable
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_MMNODESTRUC_CHILDNODES"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("NODE_NUM", NODE_NUM, DataRequest.datatype.Integer)
@@ -344,7 +342,6 @@ Public Class CommonFunctions
     Public Function SELECT_MMNODESTRUCTURE_ACTIVE_CHILDNODES(ByVal NODE_NUM As Integer, ByVal User_ID As String) As DataTable
         Dim dt As DataTable
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_ACTV_CHLDNODE_FOR_NODE"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("NODE_NUM", NODE_NUM, DataRequest.datatype.Integer)
@@ -356,7 +353,6 @@ Public Class CommonFunctions
     Public Function SELECT_MMNODESTRUCTURE_PARENTNODES(ByVal NODE_NUM As Integer, ByVal User_ID As String) As DataTable
         Dim dt As DataTable
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_MMNODESTRUC_PARENTNODES"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("NODE_NUM", NODE_NUM, DataRequest.datatype.Integer)
@@ -368,7 +364,6 @@ Public Class CommonFunctions
     Public Function SELECT_MMNODESTRUCTURE_TYPE_CHILDNODES(ByVal NODE_NUM As Integer, ByVal NODE_TYPE As String) As DataTable
         Dim dt As DataTable
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_MMNODESTRUC_T_CHILDNODES"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("NODE_NUM", NODE_NUM, DataRequest.datatype.Integer)
@@ -380,7 +375,6 @@ Public Class CommonFunctions
     Public Function SELECT_MMNODES_INFO_FOR_NODE(ByVal NODE_NUM As Integer) As DataTable
         Dim dt As DataTable
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_MMNODES_INFO_FOR_NODE"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("NODE_NUM", NODE_NUM, DataRequest.datatype.Integer)
@@ -391,7 +385,6 @@ Public Class CommonFunctions
     Public Function SELECT_MMNODES_INFO_WITH_GRANTS(ByVal NODE_NUM As Integer) As DataTable
         Dim dt As DataTable
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_NODESWITHGRANT_INFO"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("NODE_NUM", NODE_NUM, DataRequest.datatype.Integer)
@@ -402,7 +395,6 @@ Public Class CommonFunctions
     Public Function SELECT_BASE_NODES_OF_ZEROTH_DEPTH(ByVal OWNEDBY As Integer, Optional ByVal TYPE As String = Nothing) As DataTable
         Dim dt As DataTable
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_ZEROTH_DEPTH_NODES"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("OWNED_BY", OWNEDBY, DataRequest.datatype.Integer)
@@ -446,52 +438,47 @@ Public Class CommonFunctions
             Return Nothing
         End If
     End Function
-    Public Function GET_GRANTLAVEL_FOR_NODE(ByVal NoDeNo As Integer, ByVal USER_NO As Integer) As String
+    Public Function GET_GRANTLAVEL_FOR_NODE(ByVal NodeNo As Integer, ByVal USER_NO As Integer) As String
         Dim dr As DataRequest = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_GRANTLAVEL"
         dr.RequestCommandType = CommandType.StoredProcedure
-        dr.AddParameter("nodevalue", NoDeNo, DataRequest.datatype.Integer)
+        dr.AddParameter("nodevalue", NodeNo, DataRequest.datatype.Integer)
         dr.AddParameter("USER_NO", USER_NO, DataRequest.datatype.Integer)
-        Dim GranLevel As String = _Helper.ExecuteAndReadString(dr, "ReturnValue")
-        Return GranLevel
+        Return _Helper.ExecuteAndReadString(dr, "ReturnValue")
     End Function
     Public Function GET_NODENO_FOR_DOC(ByVal DocNo As Integer) As Integer
         Dim dr As DataRequest = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_NODENUM_DOC"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("DOCNO", DocNo, DataRequest.datatype.Integer)
-        Dim nodeno As Integer = _Helper.ExecuteAndReadInteger(dr, "NODE_NUM")
-        Return nodeno
+        Return _Helper.ExecuteAndReadInteger(dr, "NODE_NUM")
     End Function
     Public Function GET_NODENO_FOR_TABLE(ByVal TabNo As Integer) As Integer
         Dim dr As DataRequest = New DataRequest(_Provider)
         dr.RequestCommand = "SEL_NODENUM_TABLE"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("TABLENO", TabNo, DataRequest.datatype.Integer)
-        Dim nodeno As Integer = _Helper.ExecuteAndReadInteger(dr, "NODE_NO")
-        Return nodeno
+        Return _Helper.ExecuteAndReadInteger(dr, "NODE_NO")
     End Function
-    Public Function GET_GRANT_FOR_NODE(ByVal UID As Integer, ByVal GreantLevel As String, ByVal Nodal_Id As Integer) As String
+    Public Function GET_GRANT_FOR_NODE(ByVal USER_NO As Integer, ByVal GRANT_TYPE As String, ByVal GRANT_REF As Integer) As String
         Dim dr As DataRequest = New DataRequest(_Provider)
-        If GreantLevel = "N" Then
-            dr.RequestCommand = "SELECT GRANT_LEVEL FROM MMGRANTS WHERE USER_NO= '" & UID & "' AND GRANT_REF=" & Nodal_Id & " and GRANT_TYPE='N'"
-        ElseIf GreantLevel = "D" Then
-            dr.RequestCommand = "SELECT GRANT_LEVEL FROM MMGRANTS WHERE USER_NO= '" & UID & "' AND GRANT_REF=" & Nodal_Id & " and GRANT_TYPE='D'"
+        If GRANT_TYPE = "N" Then
+            dr.RequestCommand = "SELECT GRANT_LEVEL FROM MMGRANTS WHERE USER_NO= '" & USER_NO & "' AND GRANT_REF=" & GRANT_REF & " and GRANT_TYPE='N'"
+        ElseIf GRANT_TYPE = "D" Then
+            dr.RequestCommand = "SELECT GRANT_LEVEL FROM MMGRANTS WHERE USER_NO= '" & USER_NO & "' AND GRANT_REF=" & GRANT_REF & " and GRANT_TYPE='D'"
         Else
-            If GreantLevel = "N" Then
+            If GRANT_TYPE = "N" Then
 
             End If
         End If
         dr.RequestCommandType = CommandType.Text
-        Dim strGrantLevel As String = _Helper.ExecuteAndReadString(dr, "GRANT_LEVEL")
-        Return strGrantLevel
+        Return _Helper.ExecuteAndReadString(dr, "GRANT_LEVEL")
     End Function
     Public Function GRANT_GET_USERID(ByVal usercode As String) As Integer
         Dim dr As DataRequest = New DataRequest(_Provider)
         dr.RequestCommand = "SELECT USER_ID FROM MMUSER WHERE USER_CODE= '" & Replace(usercode.Trim, "'", "''") & "'"
         dr.RequestCommandType = CommandType.Text
-        Dim intUserID As Integer = _Helper.ExecuteAndReadInteger(dr, "USER_ID")
-        Return intUserID
+        Return _Helper.ExecuteAndReadInteger(dr, "USER_ID")
     End Function
     Public Function SEL_GRANTED_RESOURCE_FOR_USER(ByVal UserID As String, ByVal GrantType As String) As DataTable
 
@@ -615,7 +602,6 @@ Public Class CommonFunctions
     End Function
 
     Public Sub GRANT_UPDATE_MMGRANT(ByRef TransactionList As ArrayList, ByVal USER_NO As String, ByVal GRANT_TYPE As String, ByVal GRANT_REF As String, ByVal GRANT_LEVEL As String, ByVal GRANT_DOWN As String, ByVal G_USER As String)
-        Dim dataaffected As Integer = 0
         Dim dr As DataRequest = New DataRequest(_Provider)
         dr.RequestCommand = "DEL_MMGRANTS"
         dr.RequestCommandType = CommandType.StoredProcedure
@@ -738,7 +724,6 @@ Public Class CommonFunctions
 
     Public Function INSERT_DELETE_MMFAVORITES(ByVal UserID As String, ByVal NODE_NUM As String) As Integer
         Dim dr As DataRequest = New DataRequest(_Provider)
-        dr = New DataRequest(_Provider)
         dr.RequestCommand = "INS_DELETE_MMFAVORITES"
         dr.RequestCommandType = CommandType.StoredProcedure
         dr.AddParameter("USER_ID", CInt(UserID), DataRequest.datatype.Integer)
@@ -839,10 +824,10 @@ Public Class CommonFunctions
 
         dr.RequestCommand = strsql
         dr.RequestCommandType = CommandType.Text
-        Dim s As Integer
-        s = _Helper.ExecuteNonQuery(dr)
+        Dim rowsAffected As Integer
+        rowsAffected = _Helper.ExecuteNonQuery(dr)
 
-        If s > 0 Then
+        If rowsAffected > 0 Then
             Return True
         Else
             Return False
@@ -855,10 +840,10 @@ Public Class CommonFunctions
 
         dr.RequestCommand = strinsert
         dr.RequestCommandType = CommandType.Text
-        Dim s As Integer
-        s = _Helper.ExecuteNonQuery(dr)
+        Dim rowsAffected As Integer
+        rowsAffected = _Helper.ExecuteNonQuery(dr)
 
-        If s > 0 Then
+        If rowsAffected > 0 Then
             Return True
         Else
             Return False
@@ -892,9 +877,9 @@ Public Class CommonFunctions
     Public Sub UpdateTableMMDEF(ByVal tableno As Integer)
         Dim dr As DataRequest = New DataRequest(_Provider)
         Dim count As Integer
-        Dim dt As DateTime = Now
-        Dim strCount As String = "update mmtabledef set service_done=null,recalc_needed='y',data_connect_last_refresh='" & dt & "' where tableno=" & tableno
-        dr.RequestCommand = strCount
+        Dim refreshTime As DateTime = Now
+        Dim strsql As String = "update mmtabledef set service_done=null,recalc_needed='y',data_connect_last_refresh='" & refreshTime & "' where tableno=" & tableno
+        dr.RequestCommand = strsql
         dr.RequestCommandType = CommandType.Text
         Try
             count = _Helper.ExecuteNonQuery(dr)
@@ -912,7 +897,6 @@ Public Class CommonFunctions
         Dim strSQL As String
         Dim i As Integer
         Dim count As Integer
-        Dim dt As DateTime = Now
         strSQL = "update mmdata set "
         For i = 0 To arrCol.Length - 1
             If strupdate = "" Then
@@ -967,11 +951,11 @@ Public Class CommonFunctions
     Public Sub DeleteFromMMalert(ByVal tableno As String)
         Dim dr As DataRequest = New DataRequest(_Provider)
         Dim strsql As String = "delete from MMALERTS WHERE ALERT_REF='" & Replace(tableno, "'", "''") & "'"
-        Dim i As Integer
+        Dim rowsAffected As Integer
         dr.RequestCommand = strsql
         dr.RequestCommandType = CommandType.Text
         Try
-            i = _Helper.ExecuteNonQuery(dr)
+            rowsAffected = _Helper.ExecuteNonQuery(dr)
         Catch ex As Exception
 
         End Try
@@ -981,11 +965,11 @@ Public Class CommonFunctions
         Dim dr As DataRequest = New DataRequest(_Provider)
         Dim nowTime As DateTime = Now
         Dim strinsert As String = "INSERT INTO MMalerts(USER_ID,ALERT_TYPE,ALERT_REF,ALERT_DESC,CREATE_DATE) values (" & uid & ",'E','" & Replace(alertRef, "'", "''") & "','" & Replace(alertDesc, "'", "''") & "','" & nowTime & "')"
-        Dim i As Integer
+        Dim rowsAffected As Integer
         dr.RequestCommand = strinsert
         dr.RequestCommandType = CommandType.Text
-        i = _Helper.ExecuteNonQuery(dr)
-        If i > 0 Then
+        rowsAffected = _Helper.ExecuteNonQuery(dr)
+        If rowsAffected > 0 Then
             Return True
         Else
             Return False

@@ -395,7 +395,6 @@ Public Class Nodes
     '*******************************************************
     Public Function AddNodeToFavorite(ByVal USER_ID As Integer, ByVal NODE_NUM As Integer) As Integer
         Dim retVal As Integer = 0
-        Dim result As Integer
         Dim request As New DataRequest(_Provider)
         request.RequestCommand = "INS_MMFAVORITES"
         request.RequestCommandType = CommandType.StoredProcedure
@@ -1127,11 +1126,11 @@ Public Class Nodes
                             nodedesc = dt_nodedetail.Rows(0)("NODE_DESC")
                             user_nodenum = dt_nodedetail.Rows(0)("NODE_NUM")
 
-                            Dim cnt_ALERT_EXISTS_FOR_NODE_STATUS As Boolean
+                            Dim alertExists As Boolean
                             ' The child's node number as text is the alert reference, which ties
                             ' the alert to that node.
-                            cnt_ALERT_EXISTS_FOR_NODE_STATUS = ALERT_EXISTS_FOR_NODE_STATUS(user_nodenum.ToString, userToAlert)
-                            If cnt_ALERT_EXISTS_FOR_NODE_STATUS = True Then
+                            alertExists = ALERT_EXISTS_FOR_NODE_STATUS(user_nodenum.ToString, userToAlert)
+                            If alertExists = True Then
                                 result = DELETE_ALERT_FOR_NODE_STATUS(user_nodenum.ToString, userToAlert)
                                 If result = -1 Then
                                     ProcessNodeStatusRequest = result
@@ -1169,7 +1168,7 @@ EXIT_FUN:
         Catch ex As Exception
         End Try
     End Function
-    '2. Select one level down childs
+    'Select one level down childs
     Private Function SELECT_ONE_LEVEL_CHILDS(ByVal NODE_NUM As Integer) As DataTable
         Dim dt As DataTable = Nothing
         Dim Request As New DataRequest(_Provider)
@@ -1181,7 +1180,7 @@ EXIT_FUN:
 
         Return dt
     End Function
-    '3. Select node owner id for one node
+    'Select node owner id for one node
     Public Function SELECT_NODE_DETAIL_FOR_NODE(ByVal NODE_NUM As Integer) As DataTable
         Dim dt As DataTable = Nothing
         Dim Request As New DataRequest(_Provider)
@@ -1191,7 +1190,7 @@ EXIT_FUN:
         dt = _Helper.ExecuteDataTable(Request)
         Return dt
     End Function
-    '4. Select user information for nodeowenerid
+    'Select user information for nodeowenerid
     Public Function SELECT_USER_DETAIL_FOR_USER(ByVal USER_ID As String) As DataTable
         Dim dt As DataTable = Nothing
         Dim Request As New DataRequest(_Provider)
@@ -1201,7 +1200,7 @@ EXIT_FUN:
         dt = _Helper.ExecuteDataTable(Request)
         Return dt
     End Function
-    '5. Check if alert exits of node status for child
+    'Check if alert exits of node status for child
     Public Function ALERT_EXISTS_FOR_NODE_STATUS(ByVal ALERT_REF As String, ByVal USER_ID As Integer) As Boolean
         ' The result starts True and turns False only when a table comes back with no rows. A
         ' Nothing result therefore counts as an existing alert and leads the caller to delete.
@@ -1218,25 +1217,25 @@ EXIT_FUN:
         End If
         Return retVal
     End Function
-    '6. Delte all alert with ALERT_REF = nodenum and USER_ID = userid
+    'Delte all alert with ALERT_REF = nodenum and USER_ID = userid
     Public Function DELETE_ALERT_FOR_NODE_STATUS(ByVal ALERT_REF As String, ByVal USER_ID As Integer) As Integer
-        Dim retStr As Integer
+        Dim retVal As Integer
         Dim Request As New DataRequest(_Provider)
         ' Only 'S' alerts are removed. Other alert types with the same reference and user are left
         ' alone.
         Request.RequestCommand = "DELETE FROM MMALERTS WHERE ALERT_REF = '" & Replace(ALERT_REF, "'", "''") & "' AND ALERT_TYPE='S' AND USER_ID = " & USER_ID
         Request.RequestCommandType = CommandType.Text
-        retStr = _Helper.ExecuteNonQuery(Request)
-        ' If retStr is > 0 the delete is successfully performed
-        Return retStr
+        retVal = _Helper.ExecuteNonQuery(Request)
+        ' If retVal is > 0 the delete is successfully performed
+        Return retVal
     End Function
-    '7. Store alert in MMALERTS
+    'Store alert in MMALERTS
     Public Function INSERT_ALERT_FOR_NODE_STATUS(ByVal ALERT_REF As String, ByVal USER_ID As Integer, ByVal ALERT_DESC As String) As Integer
         Dim result As Integer
         Dim strsql As String
         ' In a custom date format "/" is the culture's date separator, so on a machine that uses
         ' "." the text has dots. The month always comes first.
-        Dim currentdate As String = Format(Now, "MM/dd/yyyy").ToString
+        Dim currentdate As String = Format(Now, "MM/dd/yyyy")
         Dim Request As New DataRequest(_Provider)
         strsql = "INSERT INTO MMALERTS(ALERT_REF, ALERT_TYPE, USER_ID, ALERT_DESC, CREATE_DATE, VERSION) VALUES ("
         strsql = strsql & "'" & Replace(ALERT_REF, "'", "''") & "',"
@@ -1251,7 +1250,7 @@ EXIT_FUN:
         Return result
     End Function
 
-    '1. Get node status history for a node
+    'Get node status history for a node
     Public Function SELECT_NODE_STATUS_FOR_NODE(ByVal NODE_NUM As Integer) As DataTable
         Dim dt As DataTable = Nothing
         Dim Request As New DataRequest(_Provider)
@@ -1274,7 +1273,7 @@ EXIT_FUN:
         Return dt
     End Function
 
-    '2. Select node desc from nodenum
+    'Select node desc from nodenum
     Public Function SEL_NODE_DESC_FOR_NODE_STATUS(ByVal NODE_NUM As Integer) As DataTable
         Dim dt As DataTable = Nothing
         Dim Request As New DataRequest(_Provider)
@@ -1301,12 +1300,11 @@ EXIT_FUN:
 
     Public Function INS_UPD_NODE_STATUS_FOR_NODE(ByVal NODE_NUM As Integer, ByVal STATUS_DATE As String, ByVal STATUS_BY As Integer, ByVal STATUS As String, ByVal ACTION As String) As Integer
         Dim Result As Integer
-        Dim FSTATUS_DATE As String = STATUS_DATE
         Dim Request As New DataRequest(_Provider)
         Request.RequestCommand = "INS_UPD_NODE_STAT_FOR_NODE"
         Request.RequestCommandType = CommandType.StoredProcedure
         Request.AddParameter("NODE_NUM", NODE_NUM, DataRequest.datatype.typeInteger)
-        Request.AddParameter("STATUS_DATE", FSTATUS_DATE, DataRequest.datatype.typeString)
+        Request.AddParameter("STATUS_DATE", STATUS_DATE, DataRequest.datatype.typeString)
         Request.AddParameter("STATUS_BY", STATUS_BY, DataRequest.datatype.typeInteger)
         Request.AddParameter("STATUS", STATUS, DataRequest.datatype.typeText)
         Request.AddParameter("ACTION", ACTION, DataRequest.datatype.typeString)
@@ -1331,7 +1329,7 @@ EXIT_FUN:
         Return retVal
     End Function
 
-    '2. Select node parent for one node
+    'Select node parent for one node
     Public Function SEL_NODE_STATUS_PARENT_FOR_NODE(ByVal NODE_NUM As Integer) As DataTable
         Dim strsql As String
         Dim dt As DataTable = Nothing
