@@ -435,24 +435,24 @@ Public Class Graph_MMGraph
                         dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, tabNo, TPList)
 
                         If dtFilterSTr.Rows.Count > 0 Then
-                            Dim arrotgrp As ArrayList = New ArrayList
+                            Dim nodeNumbers As ArrayList = New ArrayList
                             For grprow As Integer = 0 To dtFilterSTr.Rows.Count - 1
                                 ' Collects the distinct NODE_NO values in first-seen order. There
                                 ' is one line chart per node.
-                                If Not arrotgrp.Contains(dtFilterSTr.Rows(grprow)(0)) Then
-                                    arrotgrp.Add(dtFilterSTr.Rows(grprow)(0))
+                                If Not nodeNumbers.Contains(dtFilterSTr.Rows(grprow)(0)) Then
+                                    nodeNumbers.Add(dtFilterSTr.Rows(grprow)(0))
 
                                 End If
 
                             Next grprow
-                            For grouploop As Integer = 0 To arrotgrp.Count - 1
-                                Dim dimbcr As DataRow()
+                            For grouploop As Integer = 0 To nodeNumbers.Count - 1
+                                Dim nodeRows As DataRow()
                                 ' The filter assumes NODE_NO is numeric, since the value is
                                 ' inserted without quotes.
-                                dimbcr = dtFilterSTr.Select("NODE_NO=" & arrotgrp(grouploop))
+                                nodeRows = dtFilterSTr.Select("NODE_NO=" & nodeNumbers(grouploop))
 
                                 GraphReport = New StringBuilder
-                                GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(dimbcr(0)(0))) & """>")
+                                GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(nodeRows(0)(0))) & """>")
                                 GraphReport.Append("<categories>")
                                 ' Quotes are removed only for the category labels. Calling Replace
                                 ' again on later passes changes nothing.
@@ -483,9 +483,9 @@ Public Class Graph_MMGraph
 
 
                                     'Chart Value
-                                    For MainTable As Integer = 0 To dimbcr.Length - 1
+                                    For MainTable As Integer = 0 To nodeRows.Length - 1
                                         ' One point per returned row of this node, in row order.
-                                        GraphReport.Append("<set value=""" & dimbcr(MainTable)(colloop + 1) & """/>")
+                                        GraphReport.Append("<set value=""" & nodeRows(MainTable)(colloop + 1) & """/>")
 
 
                                     Next
@@ -501,7 +501,7 @@ Public Class Graph_MMGraph
                                 strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & tabNo & CInt(grouploop) & ".xml"
                                 filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & tabNo & CInt(grouploop) & ".xml"
 
-                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo & "_" & CInt(grouploop) & "_" & arrotgrp.Count
+                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo & "_" & CInt(grouploop) & "_" & nodeNumbers.Count
 
 
                                 If File.Exists(strPath) = True Then
@@ -1478,20 +1478,20 @@ Public Class Graph_MMGraph
                         dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
 
                         If dtFilterSTr.Rows.Count > 0 Then
-                            Dim arrotgrp As ArrayList = New ArrayList
+                            Dim nodeNumbers As ArrayList = New ArrayList
                             For grprow As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                                If Not arrotgrp.Contains(dtFilterSTr.Rows(grprow)(0)) Then
-                                    arrotgrp.Add(dtFilterSTr.Rows(grprow)(0))
+                                If Not nodeNumbers.Contains(dtFilterSTr.Rows(grprow)(0)) Then
+                                    nodeNumbers.Add(dtFilterSTr.Rows(grprow)(0))
 
                                 End If
 
                             Next grprow
-                            For grouploop As Integer = 0 To arrotgrp.Count - 1
-                                Dim dimbcr As DataRow()
-                                dimbcr = dtFilterSTr.Select("NODE_NO=" & arrotgrp(grouploop))
+                            For grouploop As Integer = 0 To nodeNumbers.Count - 1
+                                Dim nodeRows As DataRow()
+                                nodeRows = dtFilterSTr.Select("NODE_NO=" & nodeNumbers(grouploop))
 
                                 GraphReport = New StringBuilder
-                                GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(dimbcr(0)(0))) & """>")
+                                GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(nodeRows(0)(0))) & """>")
                                 GraphReport.Append("<categories>")
                                 TPList = TPList.Replace("'", "")
                                 arrTP = TPList.Split(",")
@@ -1516,8 +1516,8 @@ Public Class Graph_MMGraph
 
 
                                     'Chart Value
-                                    For MainTable As Integer = 0 To dimbcr.Length - 1
-                                        GraphReport.Append("<set value=""" & dimbcr(MainTable)(colloop + 1) & """/>")
+                                    For MainTable As Integer = 0 To nodeRows.Length - 1
+                                        GraphReport.Append("<set value=""" & nodeRows(MainTable)(colloop + 1) & """/>")
 
 
                                     Next
@@ -1531,7 +1531,7 @@ Public Class Graph_MMGraph
                                 strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & TabNo & CInt(grouploop) & ".xml"
                                 filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & TabNo & CInt(grouploop) & ".xml"
 
-                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & CInt(grouploop) & "_" & arrotgrp.Count
+                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & CInt(grouploop) & "_" & nodeNumbers.Count
 
 
                                 If File.Exists(strPath) = True Then
@@ -2003,20 +2003,20 @@ Public Class Graph_MMGraph
                         dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
 
                         If dtFilterSTr.Rows.Count > 0 Then
-                            Dim arrotgrp As ArrayList = New ArrayList
+                            Dim nodeNumbers As ArrayList = New ArrayList
                             For grprow As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                                If Not arrotgrp.Contains(dtFilterSTr.Rows(grprow)(0)) Then
-                                    arrotgrp.Add(dtFilterSTr.Rows(grprow)(0))
+                                If Not nodeNumbers.Contains(dtFilterSTr.Rows(grprow)(0)) Then
+                                    nodeNumbers.Add(dtFilterSTr.Rows(grprow)(0))
 
                                 End If
 
                             Next grprow
-                            For grouploop As Integer = 0 To arrotgrp.Count - 1
-                                Dim dimbcr As DataRow()
-                                dimbcr = dtFilterSTr.Select("NODE_NO=" & arrotgrp(grouploop))
+                            For grouploop As Integer = 0 To nodeNumbers.Count - 1
+                                Dim nodeRows As DataRow()
+                                nodeRows = dtFilterSTr.Select("NODE_NO=" & nodeNumbers(grouploop))
 
                                 GraphReport = New StringBuilder
-                                GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(dimbcr(0)(0))) & """>")
+                                GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(nodeRows(0)(0))) & """>")
                                 GraphReport.Append("<categories>")
                                 TPList = TPList.Replace("'", "")
                                 arrTP = TPList.Split(",")
@@ -2041,8 +2041,8 @@ Public Class Graph_MMGraph
 
 
                                     'Chart Value
-                                    For MainTable As Integer = 0 To dimbcr.Length - 1
-                                        GraphReport.Append("<set value=""" & dimbcr(MainTable)(colloop + 1) & """/>")
+                                    For MainTable As Integer = 0 To nodeRows.Length - 1
+                                        GraphReport.Append("<set value=""" & nodeRows(MainTable)(colloop + 1) & """/>")
 
 
                                     Next
@@ -2056,7 +2056,7 @@ Public Class Graph_MMGraph
                                 strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & TabNo & CInt(grouploop) & ".xml"
                                 filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & TabNo & CInt(grouploop) & ".xml"
 
-                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & CInt(grouploop) & "_" & arrotgrp.Count
+                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & CInt(grouploop) & "_" & nodeNumbers.Count
 
 
                                 If File.Exists(strPath) = True Then
