@@ -92,7 +92,7 @@ Public Class Graph_MMGraph
 
         Dim dbstr As String
         Dim DbRow As Integer
-        Dim DbCredStr As System.Data.DataRow()
+        Dim valueColumnDefs As System.Data.DataRow()
         Dim DbDescStr As System.Data.DataRow()
         Dim cntRowIdx As Integer
         Dim DbRowList As Integer
@@ -145,22 +145,22 @@ Public Class Graph_MMGraph
                 ' The group's VALUE column definitions, the only ones queried, are returned here. In
                 ' these rows Item(1) is the column name, Item(2) its description and Item(4) the
                 ' display code.
-                DbCredStr = dtMMColDef.Select("tableno='" & tabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
-                For cntRowIdx = 0 To DbCredStr.Length - 1
+                valueColumnDefs = dtMMColDef.Select("tableno='" & tabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
+                For cntRowIdx = 0 To valueColumnDefs.Length - 1
                     ' The display code always comes from the group's first VALUE definition row,
                     ' whichever row the loop is on.
-                    DbRowList = CInt(DbCredStr(0).Item(4))
+                    DbRowList = CInt(valueColumnDefs(0).Item(4))
 
                     ' Only columns whose names start with "VALUE" are queried, joined with commas
                     ' in definition order, for example "VALUE1,VALUE2". Names shorter than five
                     ' characters are skipped before Substring can throw.
-                    If DbCredStr(cntRowIdx).Item(1).ToString().Length >= 5 Then
-                        If DbCredStr(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
+                    If valueColumnDefs(cntRowIdx).Item(1).ToString().Length >= 5 Then
+                        If valueColumnDefs(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
                             If dbstr = "" Then
-                                dbstr = DbCredStr(cntRowIdx).Item(1).ToString()
+                                dbstr = valueColumnDefs(cntRowIdx).Item(1).ToString()
                             Else
 
-                                dbstr = dbstr & "," & DbCredStr(cntRowIdx).Item(1).ToString()
+                                dbstr = dbstr & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
 
 
                             End If
@@ -201,9 +201,9 @@ Public Class Graph_MMGraph
                             ' and the current period. CurTP still carries its quotes here.
                             GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(dtFilterSTr.Rows(pieRow)(0))) & "-" & IIf(CurTP = "'I'", "", CurTP) & """ showNames=""1"">")
 
-                            For colloop As Integer = 0 To DbCredStr.Length - 1
+                            For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 ' One slice per value column. The color depends only on the column
                                 ' position, so a series keeps the same color in every chart type.
                                 GraphReport.Append("<set name=""" & DbDescStr(0).Item(2) & """ value=""" & dtFilterSTr.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
@@ -280,9 +280,9 @@ Public Class Graph_MMGraph
 
                             ' Each value column is one dataset. Its points follow the category
                             ' order because both loops walk the same rows.
-                            For colloop As Integer = 0 To DbCredStr.Length - 1
+                            For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
 
 
@@ -360,16 +360,16 @@ Public Class Graph_MMGraph
                                 strHTML.Append("<td><table width='100%'>")
                                 ' The 'I' code has no period heading.
                                 If CurTP <> "'I'" Then
-                                    strHTML.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & DbCredStr.Length & "'>" & timeperiod(intloop).Replace("'", "") & "</td></tr>")
+                                    strHTML.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & valueColumnDefs.Length & "'>" & timeperiod(intloop).Replace("'", "") & "</td></tr>")
                                 End If
 
                                 strHTML.Append("<tr>")
 
                                 strHTML.Append("<td class='TDBorder'>&nbsp;</td>")
 
-                                For colloop As Integer = 0 To DbCredStr.Length - 1
+                                For colloop As Integer = 0 To valueColumnDefs.Length - 1
 
-                                    DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                    DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                     strHTML.Append("<td class='TDColorBorder'>" & DbDescStr(0).Item(2) & "</td>")
                                 Next colloop
                                 strHTML.Append("</tr>")
@@ -378,7 +378,7 @@ Public Class Graph_MMGraph
                                     strHTML.Append("<tr>")
                                     ' Every row carries its node description.
                                     strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(dtFilterSTr.Rows(MainTable)(0))) & "</td>")
-                                    For colloop As Integer = 0 To DbCredStr.Length - 1
+                                    For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                         ' The column for the current period is shaded
                                         ' TDYelloShadow. The other periods use TDBorder.
                                         If CurTP = timeperiod(intloop) And CurTP <> "'I'" Then
@@ -402,7 +402,7 @@ Public Class Graph_MMGraph
                                 ' The footer holds one total per value column over all node rows
                                 ' of this period. DBNull cells are skipped, and totsub is a Double
                                 ' so fractional values are kept.
-                                For TotalLoop As Integer = 0 To DbCredStr.Length - 1
+                                For TotalLoop As Integer = 0 To valueColumnDefs.Length - 1
                                     For InternalLoop As Integer = 0 To dtFilterSTr.Rows.Count - 1
                                         If (Not IsDBNull(dtFilterSTr.Rows(InternalLoop)(TotalLoop + 1))) Then
                                             totsub = totsub + dtFilterSTr.Rows(InternalLoop)(TotalLoop + 1)
@@ -476,9 +476,9 @@ Public Class Graph_MMGraph
                                 End If
 
 
-                                For colloop As Integer = 0 To DbCredStr.Length - 1
+                                For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                     'get description value according to tabno and meta group.
-                                    DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                    DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                     GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
 
 
@@ -1035,7 +1035,7 @@ Public Class Graph_MMGraph
 
         Dim dbstr As String
         Dim DbRow As Integer
-        Dim DbCredStr As System.Data.DataRow()
+        Dim valueColumnDefs As System.Data.DataRow()
         Dim DbDescStr As System.Data.DataRow()
         Dim cntRowIdx As Integer
 
@@ -1088,8 +1088,8 @@ Public Class Graph_MMGraph
 
         For rowloop = 0 To dtTblListMetaGroup.Rows.Count - 1
             If TabNo = dtTblListMetaGroup.Rows(rowloop).Item(0) And MetaGroup = dtTblListMetaGroup.Rows(rowloop).Item(1) Then
-                DbCredStr = dtMMColDef.Select("tableno='" & TabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
-                For cntRowIdx = 0 To DbCredStr.Length - 1
+                valueColumnDefs = dtMMColDef.Select("tableno='" & TabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
+                For cntRowIdx = 0 To valueColumnDefs.Length - 1
                     ' An empty value means the placeholder is selected, so the type stored in
                     ' hdnOriginalGraph is used. The result is the same on every pass of the loop.
                     If ddDisplayType.SelectedValue <> "" Then
@@ -1098,13 +1098,13 @@ Public Class Graph_MMGraph
                         intGraphType = hdnOriginalGraph.Value
                     End If
 
-                    If DbCredStr(cntRowIdx).Item(1).ToString().Length >= 5 Then
-                        If DbCredStr(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
+                    If valueColumnDefs(cntRowIdx).Item(1).ToString().Length >= 5 Then
+                        If valueColumnDefs(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
                             If dbstr = "" Then
-                                dbstr = DbCredStr(cntRowIdx).Item(1).ToString()
+                                dbstr = valueColumnDefs(cntRowIdx).Item(1).ToString()
                             Else
 
-                                dbstr = dbstr & "," & DbCredStr(cntRowIdx).Item(1).ToString()
+                                dbstr = dbstr & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
 
 
                             End If
@@ -1192,10 +1192,10 @@ Public Class Graph_MMGraph
                             ' If operator skips reading SelectedItem for the 'I' code.
                             GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(TableNew.Rows(pieRow)(0))) & If(CurTP = "'I'", "", "-" & ddTimePeriod.SelectedItem.Text) & """ showNames=""1"">")
 
-                            For colloop As Integer = 0 To DbCredStr.Length - 1
+                            For colloop As Integer = 0 To valueColumnDefs.Length - 1
 
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 GraphReport.Append("<set name=""" & DbDescStr(0).Item(2) & """ value=""" & TableNew.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
                             Next colloop
 
@@ -1303,9 +1303,9 @@ Public Class Graph_MMGraph
                             Next catloop
                             GraphReport.Append("</categories>")
 
-                            For colloop As Integer = 0 To DbCredStr.Length - 1
+                            For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
 
 
@@ -1416,16 +1416,16 @@ Public Class Graph_MMGraph
 
                             ' The heading shows CurTP without its quotes.
                             If CurTP <> "'I'" Then
-                                strHTML.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & DbCredStr.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
+                                strHTML.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & valueColumnDefs.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
                             End If
 
                             strHTML.Append("<tr>")
 
                             strHTML.Append("<td class='TDBorder'>&nbsp;</td>")
 
-                            For colloop As Integer = 0 To DbCredStr.Length - 1
+                            For colloop As Integer = 0 To valueColumnDefs.Length - 1
 
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 strHTML.Append("<td class='TDColorBorder'>" & DbDescStr(0).Item(2) & "</td>")
                             Next colloop
                             strHTML.Append("</tr>")
@@ -1436,7 +1436,7 @@ Public Class Graph_MMGraph
                                 strHTML.Append("<tr>")
                                 strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(TableNew.Rows(MainTable)(0))) & "</td>")
 
-                                For colloop As Integer = 0 To DbCredStr.Length - 1
+                                For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                     strHTML.Append("<td class='TDBorder'>" & TableNew.Rows(MainTable)(colloop + 1) & "</td>")
                                 Next colloop
                                 strHTML.Append("</tr>")
@@ -1448,7 +1448,7 @@ Public Class Graph_MMGraph
 
                             totsub = 0
 
-                            For TotalLoop As Integer = 0 To DbCredStr.Length - 1
+                            For TotalLoop As Integer = 0 To valueColumnDefs.Length - 1
                                 For InternalLoop As Integer = 0 To TableNew.Rows.Count - 1
                                     If (Not IsDBNull(TableNew.Rows(InternalLoop)(TotalLoop + 1))) Then
                                         totsub = totsub + TableNew.Rows(InternalLoop)(TotalLoop + 1)
@@ -1509,9 +1509,9 @@ Public Class Graph_MMGraph
                                 End If
 
 
-                                For colloop As Integer = 0 To DbCredStr.Length - 1
+                                For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                     'get description value according to tabno and meta group.
-                                    DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                    DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                     GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
 
 
@@ -1591,7 +1591,7 @@ Public Class Graph_MMGraph
 
         Dim dbstr As String
         Dim DbRow As Integer
-        Dim DbCredStr As System.Data.DataRow()
+        Dim valueColumnDefs As System.Data.DataRow()
         Dim DbDescStr As System.Data.DataRow()
         Dim cntRowIdx As Integer
 
@@ -1647,21 +1647,21 @@ Public Class Graph_MMGraph
 
         For rowloop = 0 To dtTblListMetaGroup.Rows.Count - 1
             If TabNo = dtTblListMetaGroup.Rows(rowloop).Item(0) And MetaGroup = dtTblListMetaGroup.Rows(rowloop).Item(1) Then
-                DbCredStr = dtMMColDef.Select("tableno='" & TabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
-                For cntRowIdx = 0 To DbCredStr.Length - 1
+                valueColumnDefs = dtMMColDef.Select("tableno='" & TabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
+                For cntRowIdx = 0 To valueColumnDefs.Length - 1
                     If ddDisplayType.SelectedValue <> "" Then
                         intGraphType = ddDisplayType.SelectedValue
                     Else
                         intGraphType = hdnOriginalGraph.Value
                     End If
 
-                    If DbCredStr(cntRowIdx).Item(1).ToString().Length >= 5 Then
-                        If DbCredStr(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
+                    If valueColumnDefs(cntRowIdx).Item(1).ToString().Length >= 5 Then
+                        If valueColumnDefs(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
                             If dbstr = "" Then
-                                dbstr = DbCredStr(cntRowIdx).Item(1).ToString()
+                                dbstr = valueColumnDefs(cntRowIdx).Item(1).ToString()
                             Else
 
-                                dbstr = dbstr & "," & DbCredStr(cntRowIdx).Item(1).ToString()
+                                dbstr = dbstr & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
 
 
                             End If
@@ -1727,9 +1727,9 @@ Public Class Graph_MMGraph
 
                             GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(TableNew.Rows(pieRow)(0))) & CurTP & """ showNames=""1"">")
 
-                            For colloop As Integer = 0 To DbCredStr.Length - 1
+                            For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 GraphReport.Append("<set name=""" & DbDescStr(0).Item(2) & """ value=""" & TableNew.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
                             Next colloop
 
@@ -1827,9 +1827,9 @@ Public Class Graph_MMGraph
                             Next catloop
                             GraphReport.Append("</categories>")
 
-                            For colloop As Integer = 0 To DbCredStr.Length - 1
+                            For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
 
 
@@ -1944,16 +1944,16 @@ Public Class Graph_MMGraph
                             strHTML.Append("<br><div width=""400px"" height=""260px"" id=""" & gaugeNumber & """  style=""position:relative;""><table >")
 
                             If CurTP <> "'I'" Then
-                                strHTML.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & DbCredStr.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
+                                strHTML.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & valueColumnDefs.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
                             End If
 
                             strHTML.Append("<tr>")
 
                             strHTML.Append("<td class='TDBorder'>&nbsp;</td>")
 
-                            For colloop As Integer = 0 To DbCredStr.Length - 1
+                            For colloop As Integer = 0 To valueColumnDefs.Length - 1
 
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 strHTML.Append("<td class='TDColorBorder'>" & DbDescStr(0).Item(2) & "</td>")
                             Next colloop
                             strHTML.Append("</tr>")
@@ -1962,7 +1962,7 @@ Public Class Graph_MMGraph
                                 strHTML.Append("<tr>")
                                 strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(TableNew.Rows(MainTable)(0))) & "</td>")
 
-                                For colloop As Integer = 0 To DbCredStr.Length - 1
+                                For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                     strHTML.Append("<td class='TDBorder'>" & TableNew.Rows(MainTable)(colloop + 1) & "</td>")
                                 Next colloop
                                 strHTML.Append("</tr>")
@@ -1974,7 +1974,7 @@ Public Class Graph_MMGraph
 
                             totsub = 0
 
-                            For TotalLoop As Integer = 0 To DbCredStr.Length - 1
+                            For TotalLoop As Integer = 0 To valueColumnDefs.Length - 1
                                 For InternalLoop As Integer = 0 To TableNew.Rows.Count - 1
                                     If (Not IsDBNull(TableNew.Rows(InternalLoop)(TotalLoop + 1))) Then
                                         totsub = totsub + TableNew.Rows(InternalLoop)(TotalLoop + 1)
@@ -2034,9 +2034,9 @@ Public Class Graph_MMGraph
                                 End If
 
 
-                                For colloop As Integer = 0 To DbCredStr.Length - 1
+                                For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                     'get description value according to tabno and meta group.
-                                    DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                    DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                     GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
 
 
