@@ -95,7 +95,7 @@ Public Class Graph_MMGraph
         Dim valueColumnDefs As System.Data.DataRow()
         Dim DbDescStr As System.Data.DataRow()
         Dim cntRowIdx As Integer
-        Dim DbRowList As Integer
+        Dim intGraphType As Integer
 
         Dim TPList As String
 
@@ -149,7 +149,7 @@ Public Class Graph_MMGraph
                 For cntRowIdx = 0 To valueColumnDefs.Length - 1
                     ' The display code always comes from the group's first VALUE definition row,
                     ' whichever row the loop is on.
-                    DbRowList = CInt(valueColumnDefs(0).Item(4))
+                    intGraphType = CInt(valueColumnDefs(0).Item(4))
 
                     ' Only columns whose names start with "VALUE" are queried, joined with commas
                     ' in definition order, for example "VALUE1,VALUE2". Names shorter than five
@@ -179,7 +179,7 @@ Public Class Graph_MMGraph
                     ' below then query only the current period through CurTP.
                     TPList = TimePeriodList(TPList)
 
-                    If DbRowList = 2 Then
+                    If intGraphType = 2 Then
                         ' Column 0 of the result is NODE_NO and columns 1 onward follow the dbstr
                         ' order. Below, definition row colloop is paired with result column
                         ' colloop + 1, so both orders must agree.
@@ -249,7 +249,7 @@ Public Class Graph_MMGraph
                             End If
                         Next pieRow
 
-                    ElseIf DbRowList = 3 Or DbRowList = 1 Then
+                    ElseIf intGraphType = 3 Or intGraphType = 1 Then
                         ' barchart; code 1, the stack bar, draws the same data with the columns stacked
 
                         dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, tabNo, CurTP)
@@ -314,7 +314,7 @@ Public Class Graph_MMGraph
                             File.WriteAllText(strPath, GraphReport.ToString)
 
                             strHTML.Append("<div width=""450px"" height=""400px"" id=""" & gaugeNumber & """ >" & _
-                                             "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(DbRowList = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
+                                             "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                               " quality=high bgcolor=#FFFFFF  menu=""false"" wmode=""transparent"" width=""450px"" height=""400px"" " & _
                                               "NAME=""FusionCharts"" ALIGN="""" " & _
                                               "TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
@@ -330,7 +330,7 @@ Public Class Graph_MMGraph
 
                         End If
 
-                    ElseIf DbRowList = 5 Then
+                    ElseIf intGraphType = 5 Then
                         TPList = obj_Matrix.GetTimePeriod(tabNo)
                         ' TP_DataGrid resets CurTP and returns five quoted periods around the
                         ' current one. For Y they are currYear-2 to currYear+2.
@@ -428,7 +428,7 @@ Public Class Graph_MMGraph
                             rowcount = 0
                         End If
 
-                    ElseIf DbRowList = 4 Then
+                    ElseIf intGraphType = 4 Then
 
                         ' Line charts query every period in TPList rather than only CurTP, so each
                         ' node gets one point per period returned.

@@ -74,7 +74,7 @@ Partial Class Graph_MMNodalGraph
         Dim dataRow() As DataRow
         Dim METArrStr As String
         Dim tblMMCOlumnDefData As DataTable
-        Dim strDataRowCount As Integer
+        Dim intGraphType As Integer
         Dim strColumnName, strColumnType As String
         Dim strColumnValue As Integer
         Dim dataRowColumn() As DataRow
@@ -108,7 +108,7 @@ Partial Class Graph_MMNodalGraph
                     ' The display type comes from column 4 of the group's first VALUE column
                     ' definition, not from the query string. It uses the same codes as
                     ' Fill_DDDisplayType: 1 stack bar, 2 pie, 3 bar, 4 line, 5 grid.
-                    strDataRowCount = dataRow(0).Item(4)
+                    intGraphType = dataRow(0).Item(4)
                     ' Only columns whose name starts with VALUE are queried. The length test keeps
                     ' Substring from throwing on names shorter than five characters. FinalQuery
                     ' becomes a comma list such as VALUE1,VALUE2.
@@ -142,7 +142,7 @@ Partial Class Graph_MMNodalGraph
                     tpList = obj_Matrix.GetTimePeriod(tabNo)
                     tpList = TimePeriodList(tpList)
 
-                    If strDataRowCount = 2 Then  '''''Pie chart
+                    If intGraphType = 2 Then  '''''Pie chart
                         dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
 
                         strChartData = New StringBuilder
@@ -197,7 +197,7 @@ Partial Class Graph_MMNodalGraph
 
 
                         Next
-                    ElseIf strDataRowCount = 3 Or strDataRowCount = 1 Then  '''''Bar chart, or stack bar (1) of the same data
+                    ElseIf intGraphType = 3 Or intGraphType = 1 Then  '''''Bar chart, or stack bar (1) of the same data
                         dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
 
                         ' With no rows, no chart and no cell are written and intCellCount is
@@ -237,7 +237,7 @@ Partial Class Graph_MMNodalGraph
                             End If
 
                             sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & fileName & """ >" _
-                            & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(strDataRowCount = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
+                            & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                        & " quality=high bgcolor=#FFFFFF  menu=""false"" wmode=""transparent"" width=""450px"" height=""400px"" " _
                        & "NAME=""FusionCharts"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
 
@@ -251,7 +251,7 @@ Partial Class Graph_MMNodalGraph
                             End If
                         End If
 
-                    ElseIf strDataRowCount = 5 Then  '''''Grid
+                    ElseIf intGraphType = 5 Then  '''''Grid
                         ' The grid uses its own period window from TP_DataGrid, which also resets
                         ' CurTP. Each period is queried separately so that the periods sit side by
                         ' side.
@@ -325,7 +325,7 @@ Partial Class Graph_MMNodalGraph
                             sbHtml.Append("</td></tr>")
                             intCellCount = 0
                         End If
-                    ElseIf strDataRowCount = 4 Then  '''''Line chart
+                    ElseIf intGraphType = 4 Then  '''''Line chart
 
                         ' The line chart queries the whole period list, so each node gets a series
                         ' over time rather than a single value.
@@ -894,7 +894,7 @@ Partial Class Graph_MMNodalGraph
         Dim dataRow() As DataRow
         Dim METArrStr As String
         Dim tblMMCOlumnDefData As DataTable
-        Dim strDataRowCount As Integer
+        Dim intGraphType As Integer
         Dim strColumnName, strColumnType As String
         Dim strColumnValue As Integer
         Dim dataRowColumn() As DataRow
@@ -941,9 +941,9 @@ Partial Class Graph_MMNodalGraph
                     ' Fill_DDDisplayType: 1 stack bar, 2 pie, 3 bar, 4 line, 5 grid. With no
                     ' column definitions this stays 0 and nothing is drawn.
                     If ddDisplayType.SelectedValue <> "" Then
-                        strDataRowCount = CInt(ddDisplayType.SelectedValue)
+                        intGraphType = CInt(ddDisplayType.SelectedValue)
                     Else
-                        strDataRowCount = CInt(hdnOriginalGraph.Value)
+                        intGraphType = CInt(hdnOriginalGraph.Value)
                     End If
                     If dataRow(intColumnCount).Item(1).ToString().Length >= 5 Then
                         If dataRow(intColumnCount).Item(1).ToString().Substring(0, 5) = "VALUE" Then
@@ -985,7 +985,7 @@ Partial Class Graph_MMNodalGraph
                         tpList = TimePeriodList(tpList)
                     End If
 
-                    If strDataRowCount = 2 Then  '''''Pie chart
+                    If intGraphType = 2 Then  '''''Pie chart
                         ' If a period was chosen, or the graph was first shown as a line chart,
                         ' every period in tpList is queried and the totals below add them up.
                         ' Otherwise only the current period in CurTP is queried.
@@ -1069,7 +1069,7 @@ Partial Class Graph_MMNodalGraph
 
 
                         Next
-                    ElseIf strDataRowCount = 3 Or strDataRowCount = 1 Then  '''''Bar chart, or stack bar (1) of the same data
+                    ElseIf intGraphType = 3 Or intGraphType = 1 Then  '''''Bar chart, or stack bar (1) of the same data
                         ' Same period choice as in the pie branch.
                         If hdnTPChanged.Value = 1 Then
                             dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
@@ -1142,7 +1142,7 @@ Partial Class Graph_MMNodalGraph
                             End If
 
                             sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & fileName & """ >" _
-                            & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(strDataRowCount = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
+                            & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                        & " quality=high bgcolor=#FFFFFF menu=""false""  wmode=""transparent"" width=""450px"" height=""400px"" " _
                        & "NAME=""FusionCharts"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
 
@@ -1156,7 +1156,7 @@ Partial Class Graph_MMNodalGraph
                             End If
                         End If
 
-                    ElseIf strDataRowCount = 5 Then  '''''Grid
+                    ElseIf intGraphType = 5 Then  '''''Grid
                         ' Same period choice as in the pie branch.
                         If hdnTPChanged.Value = 1 Then
                             dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
@@ -1248,7 +1248,7 @@ Partial Class Graph_MMNodalGraph
                             End If
                         End If
 
-                    ElseIf strDataRowCount = 4 Then  '''''Line chart
+                    ElseIf intGraphType = 4 Then  '''''Line chart
 
                         ' The line chart always uses the full tpList, whether it came from
                         ' ChangeTPList or TimePeriodList.
@@ -1344,7 +1344,7 @@ Partial Class Graph_MMNodalGraph
         Dim dataRow() As DataRow
         Dim METArrStr As String
         Dim tblMMCOlumnDefData As DataTable
-        Dim strDataRowCount As Integer
+        Dim intGraphType As Integer
         Dim strColumnName, strColumnType As String
         Dim strColumnValue As Integer
         Dim dataRowColumn() As DataRow
@@ -1386,9 +1386,9 @@ Partial Class Graph_MMNodalGraph
                 dataRow = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
                 For intColumnCount As Integer = 0 To dataRow.Length - 1
                     If ddDisplayType.SelectedValue <> "" Then
-                        strDataRowCount = CInt(ddDisplayType.SelectedValue)
+                        intGraphType = CInt(ddDisplayType.SelectedValue)
                     Else
-                        strDataRowCount = CInt(hdnOriginalGraph.Value)
+                        intGraphType = CInt(hdnOriginalGraph.Value)
                     End If
 
                     If dataRow(intColumnCount).Item(1).ToString().Length >= 5 Then
@@ -1426,7 +1426,7 @@ Partial Class Graph_MMNodalGraph
                     ' picked.
                     tpList = ChangeTPList(tpList, ddTimePeriod.SelectedItem.Text)
 
-                    If strDataRowCount = 2 Then  '''''Pie chart
+                    If intGraphType = 2 Then  '''''Pie chart
                         ' The per-node totals here add up only the rows of the picked period.
                         dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
                         dt1 = dt.Clone
@@ -1492,7 +1492,7 @@ Partial Class Graph_MMNodalGraph
 
 
                         Next
-                    ElseIf strDataRowCount = 3 Or strDataRowCount = 1 Then  '''''Bar chart, or stack bar (1) of the same data
+                    ElseIf intGraphType = 3 Or intGraphType = 1 Then  '''''Bar chart, or stack bar (1) of the same data
                         dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
                         dt1 = dt.Clone
                         Dim NodeArrayList As New ArrayList
@@ -1553,7 +1553,7 @@ Partial Class Graph_MMNodalGraph
                             End If
 
                             sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & fileName & """ >" _
-                            & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(strDataRowCount = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
+                            & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                        & " quality=high bgcolor=#FFFFFF menu=""false""  wmode=""transparent"" width=""450px"" height=""400px"" " _
                        & "NAME=""FusionCharts"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
 
@@ -1567,7 +1567,7 @@ Partial Class Graph_MMNodalGraph
                             End If
                         End If
 
-                    ElseIf strDataRowCount = 5 Then  '''''Grid
+                    ElseIf intGraphType = 5 Then  '''''Grid
 
                         ' hdnTPChanged was set to 1 at the top of this handler, so the first
                         ' branch is the one taken.
@@ -1657,7 +1657,7 @@ Partial Class Graph_MMNodalGraph
                             End If
                         End If
 
-                    ElseIf strDataRowCount = 4 Then  '''''Line chart
+                    ElseIf intGraphType = 4 Then  '''''Line chart
 
                         dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
 
