@@ -335,13 +335,11 @@ Public Class Graph_MMGraph
                         ' TP_DataGrid resets CurTP and returns five quoted periods around the
                         ' current one. For Y they are currYear-2 to currYear+2.
                         TPList = TP_DataGrid(TPList)
-                        Dim arrTP2 As String
-                        arrTP2 = TPList
                         Dim timeperiod As Array
                         ' The split items keep their quotes, for example "'Q2-N'". They are passed
                         ' to FindMatricData as they stand and compared with CurTP in the same
                         ' quoted form.
-                        timeperiod = arrTP2.Split(",")
+                        timeperiod = TPList.Split(",")
 
                         gaugeNumber = "Grid_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo
 
@@ -712,7 +710,6 @@ Public Class Graph_MMGraph
     Private Function TP_DataGrid(ByVal TPList As String) As String
         Dim currentTimeperiod As Integer
         Dim arrMonthList As String = ""
-        Dim MonthList As String
         Dim currYear As Integer
         Dim Week As Integer
         Dim cal As Globalization.Calendar
@@ -814,8 +811,7 @@ Public Class Graph_MMGraph
             arrMonthList = "'I'"
             CurTP = "'I'"
         End If
-        MonthList = arrMonthList
-        Return MonthList
+        Return arrMonthList
     End Function
 #End Region
 #Region "Time Period List"
@@ -827,7 +823,6 @@ Public Class Graph_MMGraph
     Private Function TimePeriodList(ByVal TPList As String) As String
         Dim currentTimeperiod As Integer
         Dim arrMonthList As String = ""
-        Dim MonthList As String
         Dim currYear As Integer
         Dim Week As Integer
         Dim cal As Globalization.Calendar
@@ -901,8 +896,7 @@ Public Class Graph_MMGraph
             arrMonthList = "'I'"
             CurTP = "'I'"
         End If
-        MonthList = arrMonthList
-        Return MonthList
+        Return arrMonthList
     End Function
 #End Region
 
@@ -912,7 +906,6 @@ Public Class Graph_MMGraph
     ''' </summary>
     Private Function ChangeTPList(ByVal TPList As String, ByVal ChangeTP As String) As String
         Dim arrMonthList As String = ""
-        Dim MonthList As String
         Dim currYear As Integer
 
         currYear = DateTime.Now.Year()
@@ -959,8 +952,7 @@ Public Class Graph_MMGraph
             arrMonthList = "'I'"
             CurTP = "'I'"
         End If
-        MonthList = arrMonthList
-        Return MonthList
+        Return arrMonthList
     End Function
 
 #Region "Function Find Color"

@@ -575,7 +575,6 @@ Partial Class Graph_MMNodalGraph
         Dim intYear As Integer
         Dim intWeek As Integer
         Dim intWeekCounter As Integer
-        Dim strReturnTP As String
         Dim GridMonth As DateTime
         Dim GridWeek, GridYear As Integer
 
@@ -674,8 +673,7 @@ Partial Class Graph_MMNodalGraph
             strParentTP = "'I'"
             CurTP = "'I'"
         End If
-        strReturnTP = strParentTP
-        Return strReturnTP
+        Return strParentTP
     End Function
     ''' <summary>
     ''' Default period list for the charts, in the same quoted form, with CurTP set to the current
@@ -691,7 +689,6 @@ Partial Class Graph_MMNodalGraph
         Dim intYear As Integer
         Dim intWeek As Integer
         Dim intWeekCounter As Integer
-        Dim strReturnTP As String
 
         dtDate = DateTime.Now
         intYear = dtDate.Year
@@ -763,8 +760,7 @@ Partial Class Graph_MMNodalGraph
             strParentTP = "'I'"
             CurTP = "'I'"
         End If
-        strReturnTP = strParentTP
-        Return strReturnTP
+        Return strParentTP
     End Function
     ''' <summary>
     ''' Period list for a period picked in the dropdown, where ChangeTP is the item text. CurTP
@@ -774,7 +770,6 @@ Partial Class Graph_MMNodalGraph
         Dim strParentTP As String = ""
         Dim intCounter As Integer
         Dim intYear As Integer
-        Dim strReturnTP As String
 
         intYear = DateTime.Now.Year
         If TPList = "Y" Then
@@ -825,8 +820,7 @@ Partial Class Graph_MMNodalGraph
             strParentTP = "'I'"
             CurTP = "'I'"
         End If
-        strReturnTP = strParentTP
-        Return strReturnTP
+        Return strParentTP
     End Function
     ''' <summary>
     ''' Fixed colour per series index 1 to 20, so a column keeps its colour in every chart. Callers
