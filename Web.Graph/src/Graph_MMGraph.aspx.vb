@@ -496,10 +496,10 @@ Public Class Graph_MMGraph
 
                                 ' The group index is part of the name, so each node's line chart
                                 ' gets its own file.
-                                strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & tabNo & CInt(grouploop) & ".xml"
-                                filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & tabNo & CInt(grouploop) & ".xml"
+                                strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & tabNo & grouploop & ".xml"
+                                filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & tabNo & grouploop & ".xml"
 
-                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo & "_" & CInt(grouploop) & "_" & nodeNumbers.Count
+                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo & "_" & grouploop & "_" & nodeNumbers.Count
 
 
                                 If File.Exists(strPath) = True Then
@@ -780,7 +780,7 @@ Public Class Graph_MMGraph
             cal = usCulture.Calendar
             r0 = usCulture.DateTimeFormat.CalendarWeekRule
             fdow = usCulture.DateTimeFormat.FirstDayOfWeek
-            Week = cal.GetWeekOfYear(DateTime.Now, r0, fdow).ToString
+            Week = cal.GetWeekOfYear(DateTime.Now, r0, fdow)
             If Week < 10 Then
                 CurTP = "'0" & CStr(Week) & "-" & currYear & "'"
             Else
@@ -872,7 +872,7 @@ Public Class Graph_MMGraph
             cal = usCulture.Calendar
             r0 = usCulture.DateTimeFormat.CalendarWeekRule
             fdow = usCulture.DateTimeFormat.FirstDayOfWeek
-            Week = cal.GetWeekOfYear(DateTime.Now, r0, fdow).ToString
+            Week = cal.GetWeekOfYear(DateTime.Now, r0, fdow)
             If Week < 10 Then
                 CurTP = "'0" & CStr(Week) & "-" & currYear & "'"
             Else
@@ -1520,10 +1520,10 @@ Public Class Graph_MMGraph
                                 GraphReport.Append("</graph>")
 
 
-                                strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & TabNo & CInt(grouploop) & ".xml"
-                                filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & TabNo & CInt(grouploop) & ".xml"
+                                strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & TabNo & grouploop & ".xml"
+                                filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & TabNo & grouploop & ".xml"
 
-                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & CInt(grouploop) & "_" & nodeNumbers.Count
+                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & grouploop & "_" & nodeNumbers.Count
 
 
                                 If File.Exists(strPath) = True Then
@@ -2045,10 +2045,10 @@ Public Class Graph_MMGraph
                                 GraphReport.Append("</graph>")
 
 
-                                strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & TabNo & CInt(grouploop) & ".xml"
-                                filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & TabNo & CInt(grouploop) & ".xml"
+                                strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & TabNo & grouploop & ".xml"
+                                filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & TabNo & grouploop & ".xml"
 
-                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & CInt(grouploop) & "_" & nodeNumbers.Count
+                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & grouploop & "_" & nodeNumbers.Count
 
 
                                 If File.Exists(strPath) = True Then

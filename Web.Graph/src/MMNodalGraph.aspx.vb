@@ -470,7 +470,7 @@ Partial Class Graph_MMNodalGraph
         ddDisplayType.Items.Insert(0, New ListItem("--Select--", ""))
     End Sub
     Private Function GetTimePeriod(ByVal strTimePeriod As String) As String
-        Dim WeekOFYear As Integer = Math.Truncate(CInt(DateTime.Now.DayOfYear) / 7)
+        Dim WeekOFYear As Integer = Math.Truncate(DateTime.Now.DayOfYear / 7)
         If strTimePeriod = "I" Then
             Return strTimePeriod
         ElseIf strTimePeriod = "Y" Then
@@ -498,7 +498,7 @@ Partial Class Graph_MMNodalGraph
         ElseIf strTimePeriod = "W" Then
             ' The week number is DayOfYear / 7 rounded up. Day 15 gives 2.14, so week 3 and "03-"
             ' plus the year; day 14 gives exactly 2. Days 365 and 366 give 53.
-            Dim WeekYear As Integer = Math.Truncate(CInt(DateTime.Now.DayOfYear) / 7)
+            Dim WeekYear As Integer = Math.Truncate(DateTime.Now.DayOfYear / 7)
             WeekOFYear = IIf((DateTime.Now.DayOfYear / 7) > WeekYear, WeekYear + 1, WeekYear)
             If WeekOFYear < 10 Then
                 strTimePeriod = "0" & WeekOFYear & "-" & DateTime.Now.Year
@@ -641,7 +641,7 @@ Partial Class Graph_MMNodalGraph
             myCal = myCulture.Calendar
             myCalendarWeekRule = myCulture.DateTimeFormat.CalendarWeekRule
             myFirstDayOfWeek = myCulture.DateTimeFormat.FirstDayOfWeek
-            intWeek = myCal.GetWeekOfYear(DateTime.Now, myCalendarWeekRule, myFirstDayOfWeek).ToString()
+            intWeek = myCal.GetWeekOfYear(DateTime.Now, myCalendarWeekRule, myFirstDayOfWeek)
             If intWeek < 10 Then
                 CurTP = "'0" & intWeek & "-" & intYear & "'"
             Else
@@ -736,7 +736,7 @@ Partial Class Graph_MMNodalGraph
             myCal = myCulture.Calendar
             myCalendarWeekRule = myCulture.DateTimeFormat.CalendarWeekRule
             myFirstDayOfWeek = myCulture.DateTimeFormat.FirstDayOfWeek
-            intWeek = myCal.GetWeekOfYear(DateTime.Now, myCalendarWeekRule, myFirstDayOfWeek).ToString()
+            intWeek = myCal.GetWeekOfYear(DateTime.Now, myCalendarWeekRule, myFirstDayOfWeek)
 
             If intWeek < 10 Then
                 CurTP = "'0" & intWeek & "-" & intYear & "'"
