@@ -115,7 +115,7 @@ Public Class Graph_MMGraph
         Dim GraphReport As StringBuilder
         Dim strPath As String
 
-        Dim gaugeNumber As String
+        Dim containerId As String
 
         Dim CaptionDesc As String
 
@@ -130,7 +130,7 @@ Public Class Graph_MMGraph
         dtFilHead = SharedValues.ShIDList
         NodeList = ""
         TPList = ""
-        gaugeNumber = ""
+        containerId = ""
         CaptionDesc = ""
         dbstr = ""
         DbRow = 0
@@ -219,7 +219,7 @@ Public Class Graph_MMGraph
 
                             ' The container id records the meta group, table, pie row and pie
                             ' count for this chart.
-                            gaugeNumber = "Pie_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo & "_" & pieRow & "_" & dtFilterSTr.Rows.Count
+                            containerId = "Pie_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo & "_" & pieRow & "_" & dtFilterSTr.Rows.Count
 
                             ' The data file is replaced on every draw, so the chart always reads
                             ' the data built in this request.
@@ -232,7 +232,7 @@ Public Class Graph_MMGraph
                             File.WriteAllText(strPath, GraphReport.ToString)
 
 
-                            strHTML.Append("<div width=""400px"" height=""260px"" id=""" & gaugeNumber & """ >" & _
+                            strHTML.Append("<div width=""400px"" height=""260px"" id=""" & containerId & """ >" & _
                                             "<EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                             " quality=high bgcolor=#FFFFFF  width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" " & _
                                               "TYPE=""application/x-shockwave-flash""></EMBED></div>")
@@ -304,7 +304,7 @@ Public Class Graph_MMGraph
                             ' the file name.
                             strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\BarChart" & Counter.ToString() & UserID & tabNo & ".xml"
                             filetoCreate = "../Controls/XMLReport/BarChart" & Counter.ToString() & UserID & tabNo & ".xml"
-                            gaugeNumber = "Bar_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo
+                            containerId = "Bar_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo
 
 
                             If File.Exists(strPath) = True Then
@@ -313,7 +313,7 @@ Public Class Graph_MMGraph
                             '' Create the file  and save  it 
                             File.WriteAllText(strPath, GraphReport.ToString)
 
-                            strHTML.Append("<div width=""450px"" height=""400px"" id=""" & gaugeNumber & """ >" & _
+                            strHTML.Append("<div width=""450px"" height=""400px"" id=""" & containerId & """ >" & _
                                              "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                               " quality=high bgcolor=#FFFFFF  menu=""false"" wmode=""transparent"" width=""450px"" height=""400px"" " & _
                                               "NAME=""FusionCharts"" ALIGN="""" " & _
@@ -341,14 +341,14 @@ Public Class Graph_MMGraph
                         ' quoted form.
                         timeperiod = TPList.Split(",")
 
-                        gaugeNumber = "Grid_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo
+                        containerId = "Grid_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo
 
                         If rowcount = 1 Then
                             strHTML.Append("<td align=""left"">")
                         ElseIf rowcount = 0 Then
                             strHTML.Append("<tr><td align=""left"">")
                         End If
-                        strHTML.Append("<br><div width=""400px"" height=""260px"" id=""" & gaugeNumber & """  style=""position:relative;overflow:auto""><table ><tr><td>")
+                        strHTML.Append("<br><div width=""400px"" height=""260px"" id=""" & containerId & """  style=""position:relative;overflow:auto""><table ><tr><td>")
                         strHTML.Append("<table width='100%'><tr>")
                         For intloop As Integer = 0 To timeperiod.Length - 1
                             ' One query per period. Each period with data becomes its own inner
@@ -499,7 +499,7 @@ Public Class Graph_MMGraph
                                 strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & tabNo & grouploop & ".xml"
                                 filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & tabNo & grouploop & ".xml"
 
-                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo & "_" & grouploop & "_" & nodeNumbers.Count
+                                containerId = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo & "_" & grouploop & "_" & nodeNumbers.Count
 
 
                                 If File.Exists(strPath) = True Then
@@ -517,7 +517,7 @@ Public Class Graph_MMGraph
                                     strHTML.Append("<tr><td align=""left"">")
                                 End If
 
-                                strHTML.Append("<div width=""450px"" height=""450px"" id=""" & gaugeNumber & """ >" & _
+                                strHTML.Append("<div width=""450px"" height=""450px"" id=""" & containerId & """ >" & _
                                            "<EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                             " quality=""high"" wmode=""transparent"" bgcolor=""#FFFFFF""  width=""450px"" height=""450px"" menu=""false"" " & _
                                             "NAME=""line-chart"" ALIGN="""" " & _
@@ -1049,7 +1049,7 @@ Public Class Graph_MMGraph
         Dim GraphReport As StringBuilder
         Dim strPath As String
 
-        Dim gaugeNumber As String
+        Dim containerId As String
 
         Dim CaptionDesc As String
 
@@ -1063,7 +1063,7 @@ Public Class Graph_MMGraph
         dtFilHead = SharedValues.ShIDList
         NodeList = ""
         TPList = ""
-        gaugeNumber = ""
+        containerId = ""
         CaptionDesc = ""
         dbstr = ""
         DbRow = 0
@@ -1197,7 +1197,7 @@ Public Class Graph_MMGraph
                             strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\PieChart" & Counter.ToString() & pieRow.ToString() & UserID & TabNo & ".xml"
                             filetoCreate = "../Controls/XMLReport/PieChart" & Counter.ToString() & pieRow.ToString() & UserID & TabNo & ".xml"
 
-                            gaugeNumber = "Pie_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & pieRow & "_" & TableNew.Rows.Count
+                            containerId = "Pie_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & pieRow & "_" & TableNew.Rows.Count
 
                             If File.Exists(strPath) = True Then
                                 File.Delete(strPath)
@@ -1214,7 +1214,7 @@ Public Class Graph_MMGraph
                                 strHTML.Append("<tr><td align=""left"">")
                             End If
 
-                            strHTML.Append("<div width=""400px"" height=""260px"" id=""" & gaugeNumber & """ >" & _
+                            strHTML.Append("<div width=""400px"" height=""260px"" id=""" & containerId & """ >" & _
                                             "<EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                             " quality=high bgcolor=#FFFFFF  width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" " & _
                                               "TYPE=""application/x-shockwave-flash""></EMBED></div>")
@@ -1324,7 +1324,7 @@ Public Class Graph_MMGraph
                                 strHTML.Append("<tr><td align=""left"">")
                             End If
 
-                            gaugeNumber = "Bar_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo
+                            containerId = "Bar_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo
 
 
                             If File.Exists(strPath) = True Then
@@ -1333,7 +1333,7 @@ Public Class Graph_MMGraph
                             '' Create the file  and save  it 
                             File.WriteAllText(strPath, GraphReport.ToString)
 
-                            strHTML.Append("<div width=""450px"" height=""400px"" id=""" & gaugeNumber & """ >" & _
+                            strHTML.Append("<div width=""450px"" height=""400px"" id=""" & containerId & """ >" & _
                                              "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                               " quality=high bgcolor=#FFFFFF menu=""false""  wmode=""transparent"" width=""450px"" height=""400px"" " & _
                                               "NAME=""FusionCharts"" ALIGN="""" " & _
@@ -1396,7 +1396,7 @@ Public Class Graph_MMGraph
                         Next
                         'make data grid
 
-                        gaugeNumber = "Grid_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo
+                        containerId = "Grid_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo
                         ' No merged rows means no grid and no cell for it.
                         If TableNew.Rows.Count > 0 Then
                             If rowcount = 1 Then
@@ -1404,7 +1404,7 @@ Public Class Graph_MMGraph
                             ElseIf rowcount = 0 Then
                                 strHTML.Append("<tr><td align=""left"">")
                             End If
-                            strHTML.Append("<br><div width=""400px"" height=""260px"" id=""" & gaugeNumber & """  style=""position:relative;""><table >")
+                            strHTML.Append("<br><div width=""400px"" height=""260px"" id=""" & containerId & """  style=""position:relative;""><table >")
 
                             ' The heading shows CurTP without its quotes.
                             If CurTP <> "'I'" Then
@@ -1523,7 +1523,7 @@ Public Class Graph_MMGraph
                                 strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & TabNo & grouploop & ".xml"
                                 filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & TabNo & grouploop & ".xml"
 
-                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & grouploop & "_" & nodeNumbers.Count
+                                containerId = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & grouploop & "_" & nodeNumbers.Count
 
 
                                 If File.Exists(strPath) = True Then
@@ -1541,7 +1541,7 @@ Public Class Graph_MMGraph
                                     strHTML.Append("<tr><td align=""left"">")
                                 End If
 
-                                strHTML.Append("<div width=""450px"" height=""450px"" id=""" & gaugeNumber & """ >" & _
+                                strHTML.Append("<div width=""450px"" height=""450px"" id=""" & containerId & """ >" & _
                                            "<EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                             " quality=""high"" wmode=""transparent"" bgcolor=""#FFFFFF""  width=""450px"" height=""450px"" menu=""false"" " & _
                                             "NAME=""line-chart"" ALIGN="""" " & _
@@ -1605,7 +1605,7 @@ Public Class Graph_MMGraph
         Dim GraphReport As StringBuilder
         Dim strPath As String
 
-        Dim gaugeNumber As String
+        Dim containerId As String
 
         Dim CaptionDesc As String
 
@@ -1622,7 +1622,7 @@ Public Class Graph_MMGraph
         dtFilHead = SharedValues.ShIDList
         NodeList = ""
         TPList = ""
-        gaugeNumber = ""
+        containerId = ""
         CaptionDesc = ""
         dbstr = ""
         DbRow = 0
@@ -1731,7 +1731,7 @@ Public Class Graph_MMGraph
                             strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\PieChart" & Counter.ToString() & pieRow.ToString() & UserID & TabNo & ".xml"
                             filetoCreate = "../Controls/XMLReport/PieChart" & Counter.ToString() & pieRow.ToString() & UserID & TabNo & ".xml"
 
-                            gaugeNumber = "Pie_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & pieRow & "_" & TableNew.Rows.Count
+                            containerId = "Pie_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & pieRow & "_" & TableNew.Rows.Count
 
                             If File.Exists(strPath) = True Then
                                 File.Delete(strPath)
@@ -1748,7 +1748,7 @@ Public Class Graph_MMGraph
                                 strHTML.Append("<tr><td align=""left"">")
                             End If
 
-                            strHTML.Append("<div width=""400px"" height=""260px"" id=""" & gaugeNumber & """ >" & _
+                            strHTML.Append("<div width=""400px"" height=""260px"" id=""" & containerId & """ >" & _
                                             "<EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                             " quality=high bgcolor=#FFFFFF  width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" " & _
                                               "TYPE=""application/x-shockwave-flash""></EMBED></div>")
@@ -1841,7 +1841,7 @@ Public Class Graph_MMGraph
 
                             strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\BarChart" & Counter.ToString() & UserID & TabNo & ".xml"
                             filetoCreate = "../Controls/XMLReport/BarChart" & Counter.ToString() & UserID & TabNo & ".xml"
-                            gaugeNumber = "Bar_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo
+                            containerId = "Bar_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo
 
 
                             If File.Exists(strPath) = True Then
@@ -1858,7 +1858,7 @@ Public Class Graph_MMGraph
 
                             ' This bar chart is drawn at 700 by 490 pixels, larger than in the
                             ' other two drawing paths.
-                            strHTML.Append("<div id=""" & gaugeNumber & """ >" & _
+                            strHTML.Append("<div id=""" & containerId & """ >" & _
                                               "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                                " quality=high bgcolor=#FFFFFF menu=""false""  wmode=""transparent"" width=""700px"" height=""490px"" " & _
                                                "NAME=""FusionCharts"" ALIGN="""" " & _
@@ -1923,7 +1923,7 @@ Public Class Graph_MMGraph
                         Next
                         'make data grid
 
-                        gaugeNumber = "Grid_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo
+                        containerId = "Grid_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo
                         ' No merged rows means no grid and no cell for it.
                         If TableNew.Rows.Count > 0 Then
 
@@ -1933,7 +1933,7 @@ Public Class Graph_MMGraph
                             ElseIf rowcount = 0 Then
                                 strHTML.Append("<tr><td align=""left"">")
                             End If
-                            strHTML.Append("<br><div width=""400px"" height=""260px"" id=""" & gaugeNumber & """  style=""position:relative;""><table >")
+                            strHTML.Append("<br><div width=""400px"" height=""260px"" id=""" & containerId & """  style=""position:relative;""><table >")
 
                             If CurTP <> "'I'" Then
                                 strHTML.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & valueColumnDefs.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
@@ -2048,7 +2048,7 @@ Public Class Graph_MMGraph
                                 strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & TabNo & grouploop & ".xml"
                                 filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & TabNo & grouploop & ".xml"
 
-                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & grouploop & "_" & nodeNumbers.Count
+                                containerId = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & grouploop & "_" & nodeNumbers.Count
 
 
                                 If File.Exists(strPath) = True Then
@@ -2066,7 +2066,7 @@ Public Class Graph_MMGraph
                                     strHTML.Append("<tr><td align=""left"">")
                                 End If
 
-                                strHTML.Append("<div width=""450px"" height=""450px"" id=""" & gaugeNumber & """ >" & _
+                                strHTML.Append("<div width=""450px"" height=""450px"" id=""" & containerId & """ >" & _
                                            "<EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                             " quality=""high"" wmode=""transparent"" bgcolor=""#FFFFFF""  width=""450px"" height=""450px"" menu=""false"" " & _
                                             "NAME=""line-chart"" ALIGN="""" " & _

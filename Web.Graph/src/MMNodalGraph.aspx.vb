@@ -134,7 +134,7 @@ Partial Class Graph_MMNodalGraph
                     Dim numberSeries As String
                     Dim ds_XML As String
                     Dim filePath, filePath1 As String
-                    Dim fileName As String
+                    Dim containerId As String
                     Dim locationScript As String
                     Dim MinPrevTP, MaxNextTP As Integer
                     Dim Total_Columns As Double
@@ -168,7 +168,7 @@ Partial Class Graph_MMNodalGraph
                             ' 0, row 1, user 42 and table 7 give PieChart01427.xml.
                             ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\PieChart" & intChartCount.ToString() & i.ToString() & UserID & tabNo & ".xml"
                             filePath = "../Controls/XMLReport/PieChart" & intChartCount.ToString() & i.ToString() & UserID & tabNo & ".xml"
-                            fileName = "Pie_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & i & "_" & dt.Rows.Count
+                            containerId = "Pie_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & i & "_" & dt.Rows.Count
                             If (File.Exists(ds_XML)) Then
                                 File.Delete(ds_XML)
                             End If
@@ -184,7 +184,7 @@ Partial Class Graph_MMNodalGraph
 
                             ' FlashVars hands the XML URL to the chart movie through dataURL, so
                             ' filePath must be reachable relative to this page.
-                            sbHtml.Append("<div width=""400px"" height=""260px"" id=""" & fileName & """ ><EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filePath & """" & " quality=high bgcolor=#FFFFFF " & " width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" TYPE=""application/x-shockwave-flash""></EMBED></div>")
+                            sbHtml.Append("<div width=""400px"" height=""260px"" id=""" & containerId & """ ><EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filePath & """" & " quality=high bgcolor=#FFFFFF " & " width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" TYPE=""application/x-shockwave-flash""></EMBED></div>")
 
                             intCellCount += 1
 
@@ -225,7 +225,7 @@ Partial Class Graph_MMNodalGraph
                             ' There is one bar chart per group, so the file name has no row index.
                             ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\BarChart" & intChartCount.ToString() & UserID & tabNo & ".xml"
                             filePath = "../Controls/XMLReport/BarChart" & intChartCount.ToString() & UserID & tabNo & ".xml"
-                            fileName = "Bar_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
+                            containerId = "Bar_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
                             If (File.Exists(ds_XML)) Then
                                 File.Delete(ds_XML)
                             End If
@@ -236,7 +236,7 @@ Partial Class Graph_MMNodalGraph
                                 sbHtml.Append("<tr><td align=""left"">")
                             End If
 
-                            sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & fileName & """ >" _
+                            sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & containerId & """ >" _
                             & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                        & " quality=high bgcolor=#FFFFFF  menu=""false"" wmode=""transparent"" width=""450px"" height=""400px"" " _
                        & "NAME=""FusionCharts"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
@@ -263,14 +263,14 @@ Partial Class Graph_MMNodalGraph
                         tpListArr = tpList.Split(",")
 
 
-                        fileName = "Grid_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
+                        containerId = "Grid_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
 
                         If intCellCount = 1 Then
                             sbHtml.Append("<td align=""left"">")
                         ElseIf intCellCount = 0 Then
                             sbHtml.Append("<tr><td align=""left"">")
                         End If
-                        sbHtml.Append("<br><div width=""400px"" height=""260px"" id=""" & fileName & """  style=""position:relative;overflow:auto""><table ><tr><td>")
+                        sbHtml.Append("<br><div width=""400px"" height=""260px"" id=""" & containerId & """  style=""position:relative;overflow:auto""><table ><tr><td>")
                         sbHtml.Append("<table width='100%'><tr>")
                         For tpListCount As Integer = 0 To tpListArr.Length - 1
                             dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpListArr(tpListCount))
@@ -385,7 +385,7 @@ Partial Class Graph_MMNodalGraph
                                 ' file.
                                 ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\LineChart" & intChartCount.ToString() & UserID & tabNo & nodeArrayCount & ".xml"
                                 filePath = "../Controls/XMLReport/LineChart" & intChartCount.ToString() & UserID & tabNo & nodeArrayCount & ".xml"
-                                fileName = "Line_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & nodeArrayCount & "_" & NodeArrayList.Count
+                                containerId = "Line_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & nodeArrayCount & "_" & NodeArrayList.Count
                                 If (File.Exists(ds_XML)) Then
                                     File.Delete(ds_XML)
                                 End If
@@ -395,7 +395,7 @@ Partial Class Graph_MMNodalGraph
                                 ElseIf intCellCount = 0 Then
                                     sbHtml.Append("<tr><td align=""left"">")
                                 End If
-                                sbHtml.Append("<div width=""450px"" height=""450px"" id=""" & fileName & """ ><EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
+                                sbHtml.Append("<div width=""450px"" height=""450px"" id=""" & containerId & """ ><EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                                 & " quality=""high"" wmode=""transparent"" bgcolor=""#FFFFFF""  width=""450px"" height=""450px"" menu=""false"" " _
                                 & "NAME=""line-chart"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
 
@@ -962,7 +962,7 @@ Partial Class Graph_MMNodalGraph
                     Dim numberSeries As String
                     Dim ds_XML As String
                     Dim filePath, filePath1 As String
-                    Dim fileName As String
+                    Dim containerId As String
                     Dim locationScript As String
                     Dim MinPrevTP, MaxNextTP As Integer
                     Dim Total_Columns As Double
@@ -1039,7 +1039,7 @@ Partial Class Graph_MMNodalGraph
 
                             ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\PieChart" & intChartCount.ToString() & i.ToString() & UserID & tabNo & ".xml"
                             filePath = "../Controls/XMLReport/PieChart" & intChartCount.ToString() & i.ToString() & UserID & tabNo & ".xml"
-                            fileName = "Pie_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & i & "_" & dt1.Rows.Count
+                            containerId = "Pie_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & i & "_" & dt1.Rows.Count
                             If (File.Exists(ds_XML)) Then
                                 File.Delete(ds_XML)
                             End If
@@ -1050,7 +1050,7 @@ Partial Class Graph_MMNodalGraph
                                 sbHtml.Append("<tr><td align=""left"">")
                             End If
 
-                            sbHtml.Append("<div width=""400px"" height=""260px"" id=""" & fileName & """ ><EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filePath & """" & " quality=high bgcolor=#FFFFFF " & " width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" TYPE=""application/x-shockwave-flash""></EMBED></div>")
+                            sbHtml.Append("<div width=""400px"" height=""260px"" id=""" & containerId & """ ><EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filePath & """" & " quality=high bgcolor=#FFFFFF " & " width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" TYPE=""application/x-shockwave-flash""></EMBED></div>")
 
                             intCellCount += 1
 
@@ -1124,7 +1124,7 @@ Partial Class Graph_MMNodalGraph
 
                             ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\BarChart" & intChartCount.ToString() & UserID & tabNo & ".xml"
                             filePath = "../Controls/XMLReport/BarChart" & intChartCount.ToString() & UserID & tabNo & ".xml"
-                            fileName = "Bar_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
+                            containerId = "Bar_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
                             If (File.Exists(ds_XML)) Then
                                 File.Delete(ds_XML)
                             End If
@@ -1135,7 +1135,7 @@ Partial Class Graph_MMNodalGraph
                                 sbHtml.Append("<tr><td align=""left"">")
                             End If
 
-                            sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & fileName & """ >" _
+                            sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & containerId & """ >" _
                             & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                        & " quality=high bgcolor=#FFFFFF menu=""false""  wmode=""transparent"" width=""450px"" height=""400px"" " _
                        & "NAME=""FusionCharts"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
@@ -1185,7 +1185,7 @@ Partial Class Graph_MMNodalGraph
 
                         Dim tpListArr As Array
 
-                        fileName = "Grid_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
+                        containerId = "Grid_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
                         If dt1.Rows.Count > 0 Then
 
                             If intCellCount = 1 Then
@@ -1194,7 +1194,7 @@ Partial Class Graph_MMNodalGraph
                                 sbHtml.Append("<tr><td align=""left"">")
                             End If
 
-                            sbHtml.Append("<br><div width=""400px"" height=""260px"" id=""" & fileName & """  style=""position:relative;""><table >")
+                            sbHtml.Append("<br><div width=""400px"" height=""260px"" id=""" & containerId & """  style=""position:relative;""><table >")
                             ' No period heading for the 'I' period; quotes are removed for the
                             ' heading text.
                             If CurTP <> "'I'" Then
@@ -1290,7 +1290,7 @@ Partial Class Graph_MMNodalGraph
 
                                 ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\LineChart" & intChartCount.ToString() & UserID & tabNo & nodeArrayCount & ".xml"
                                 filePath = "../Controls/XMLReport/LineChart" & intChartCount.ToString() & UserID & tabNo & nodeArrayCount & ".xml"
-                                fileName = "Line_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & nodeArrayCount & "_" & NodeArrayList.Count
+                                containerId = "Line_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & nodeArrayCount & "_" & NodeArrayList.Count
                                 If (File.Exists(ds_XML)) Then
                                     File.Delete(ds_XML)
                                 End If
@@ -1300,7 +1300,7 @@ Partial Class Graph_MMNodalGraph
                                 ElseIf intCellCount = 0 Then
                                     sbHtml.Append("<tr><td align=""left"">")
                                 End If
-                                sbHtml.Append("<div width=""450px"" height=""450px"" id=""" & fileName & """ ><EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
+                                sbHtml.Append("<div width=""450px"" height=""450px"" id=""" & containerId & """ ><EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                                 & " quality=""high"" wmode=""transparent"" bgcolor=""#FFFFFF""  width=""450px"" height=""450px"" menu=""false"" " _
                                 & "NAME=""line-chart"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
 
@@ -1408,7 +1408,7 @@ Partial Class Graph_MMNodalGraph
                     Dim numberSeries As String
                     Dim ds_XML As String
                     Dim filePath, filePath1 As String
-                    Dim fileName As String
+                    Dim containerId As String
                     Dim locationScript As String
                     Dim MinPrevTP, MaxNextTP As Integer
                     Dim Total_Columns As Double
@@ -1462,7 +1462,7 @@ Partial Class Graph_MMNodalGraph
 
                             ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\PieChart" & intChartCount.ToString() & i.ToString() & UserID & tabNo & ".xml"
                             filePath = "../Controls/XMLReport/PieChart" & intChartCount.ToString() & i.ToString() & UserID & tabNo & ".xml"
-                            fileName = "Pie_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & i & "_" & dt1.Rows.Count
+                            containerId = "Pie_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & i & "_" & dt1.Rows.Count
                             If (File.Exists(ds_XML)) Then
                                 File.Delete(ds_XML)
                             End If
@@ -1473,7 +1473,7 @@ Partial Class Graph_MMNodalGraph
                                 sbHtml.Append("<tr><td align=""left"">")
                             End If
 
-                            sbHtml.Append("<div width=""400px"" height=""260px"" id=""" & fileName & """ ><EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filePath & """" & " quality=high bgcolor=#FFFFFF " & " width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" TYPE=""application/x-shockwave-flash""></EMBED></div>")
+                            sbHtml.Append("<div width=""400px"" height=""260px"" id=""" & containerId & """ ><EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filePath & """" & " quality=high bgcolor=#FFFFFF " & " width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" TYPE=""application/x-shockwave-flash""></EMBED></div>")
 
                             intCellCount += 1
 
@@ -1535,7 +1535,7 @@ Partial Class Graph_MMNodalGraph
 
                             ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\BarChart" & intChartCount.ToString() & UserID & tabNo & ".xml"
                             filePath = "../Controls/XMLReport/BarChart" & intChartCount.ToString() & UserID & tabNo & ".xml"
-                            fileName = "Bar_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
+                            containerId = "Bar_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
                             If (File.Exists(ds_XML)) Then
                                 File.Delete(ds_XML)
                             End If
@@ -1546,7 +1546,7 @@ Partial Class Graph_MMNodalGraph
                                 sbHtml.Append("<tr><td align=""left"">")
                             End If
 
-                            sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & fileName & """ >" _
+                            sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & containerId & """ >" _
                             & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                        & " quality=high bgcolor=#FFFFFF menu=""false""  wmode=""transparent"" width=""450px"" height=""400px"" " _
                        & "NAME=""FusionCharts"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
@@ -1596,7 +1596,7 @@ Partial Class Graph_MMNodalGraph
 
                         Dim tpListArr As Array
 
-                        fileName = "Grid_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
+                        containerId = "Grid_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
                         If dt1.Rows.Count > 0 Then
 
                             If intCellCount = 1 Then
@@ -1605,7 +1605,7 @@ Partial Class Graph_MMNodalGraph
                                 sbHtml.Append("<tr><td align=""left"">")
                             End If
 
-                            sbHtml.Append("<br><div width=""400px"" height=""260px"" id=""" & fileName & """  style=""position:relative;""><table >")
+                            sbHtml.Append("<br><div width=""400px"" height=""260px"" id=""" & containerId & """  style=""position:relative;""><table >")
                             If CurTP <> "'I'" Then
                                 sbHtml.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & dataRow.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
                             End If
@@ -1697,7 +1697,7 @@ Partial Class Graph_MMNodalGraph
 
                                 ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\LineChart" & intChartCount.ToString() & UserID & tabNo & nodeArrayCount & ".xml"
                                 filePath = "../Controls/XMLReport/LineChart" & intChartCount.ToString() & UserID & tabNo & nodeArrayCount & ".xml"
-                                fileName = "Line_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & nodeArrayCount & "_" & NodeArrayList.Count
+                                containerId = "Line_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & nodeArrayCount & "_" & NodeArrayList.Count
                                 If (File.Exists(ds_XML)) Then
                                     File.Delete(ds_XML)
                                 End If
@@ -1707,7 +1707,7 @@ Partial Class Graph_MMNodalGraph
                                 ElseIf intCellCount = 0 Then
                                     sbHtml.Append("<tr><td align=""left"">")
                                 End If
-                                sbHtml.Append("<div width=""450px"" height=""450px"" id=""" & fileName & """ ><EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
+                                sbHtml.Append("<div width=""450px"" height=""450px"" id=""" & containerId & """ ><EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                                 & " quality=""high"" wmode=""transparent"" bgcolor=""#FFFFFF""  width=""450px"" height=""450px"" menu=""false"" " _
                                 & "NAME=""line-chart"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
 
