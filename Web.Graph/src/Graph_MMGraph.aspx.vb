@@ -715,7 +715,7 @@ Public Class Graph_MMGraph
         Dim cal As Globalization.Calendar
         Dim usCulture As Globalization.CultureInfo
 
-        Dim r0 As Globalization.CalendarWeekRule
+        Dim weekRule As Globalization.CalendarWeekRule
         Dim fdow As DayOfWeek
         Dim GridMonth As DateTime
         Dim GridWeek, GridYear As Integer
@@ -778,9 +778,9 @@ Public Class Graph_MMGraph
             ' Weeks use the en-US calendar with its own week rule and first day of the week.
             usCulture = New Globalization.CultureInfo("en-US")
             cal = usCulture.Calendar
-            r0 = usCulture.DateTimeFormat.CalendarWeekRule
+            weekRule = usCulture.DateTimeFormat.CalendarWeekRule
             fdow = usCulture.DateTimeFormat.FirstDayOfWeek
-            Week = cal.GetWeekOfYear(DateTime.Now, r0, fdow)
+            Week = cal.GetWeekOfYear(DateTime.Now, weekRule, fdow)
             If Week < 10 Then
                 CurTP = "'0" & CStr(Week) & "-" & currYear & "'"
             Else
@@ -828,7 +828,7 @@ Public Class Graph_MMGraph
         Dim cal As Globalization.Calendar
         Dim usCulture As Globalization.CultureInfo
 
-        Dim r0 As Globalization.CalendarWeekRule
+        Dim weekRule As Globalization.CalendarWeekRule
         Dim fdow As DayOfWeek
 
         currYear = DateTime.Now.Year()
@@ -870,9 +870,9 @@ Public Class Graph_MMGraph
             ' Weeks use the en-US calendar, as in TP_DataGrid.
             usCulture = New Globalization.CultureInfo("en-US")
             cal = usCulture.Calendar
-            r0 = usCulture.DateTimeFormat.CalendarWeekRule
+            weekRule = usCulture.DateTimeFormat.CalendarWeekRule
             fdow = usCulture.DateTimeFormat.FirstDayOfWeek
-            Week = cal.GetWeekOfYear(DateTime.Now, r0, fdow)
+            Week = cal.GetWeekOfYear(DateTime.Now, weekRule, fdow)
             If Week < 10 Then
                 CurTP = "'0" & CStr(Week) & "-" & currYear & "'"
             Else
