@@ -69,9 +69,7 @@ Public Class Graph_MMGraph
         ' Only the first request draws from the query string. Postbacks reach the dropdown
         ' handlers, which read the ID again and redraw everything into MainDiv.
         If Not IsPostBack Then
-            Dim strGraphId As String
-            strGraphId = Request.QueryString("ID")
-            arrGraphId = strGraphId.Split("_")
+            arrGraphId = Request.QueryString("ID").Split("_")
             ' The table's period code is I, Y, Q, M or W. It picks the period list, fills
             ' ddTimePeriod and decides whether ddTimePeriod is shown at all.
             TPMMTableDef = obj_Matrix.GetTimePeriod(arrGraphId(2))
@@ -1068,9 +1066,7 @@ Public Class Graph_MMGraph
         dbstr = ""
         DbRow = 0
         GraphReport = New StringBuilder
-        Dim strGraphId As String
-        strGraphId = Request.QueryString("ID")
-        arrGraphId = strGraphId.Split("_")
+        arrGraphId = Request.QueryString("ID").Split("_")
         Dim TabNo As Integer = arrGraphId(2)
         Dim MetaGroup As Integer = arrGraphId(1)
         'Image Container Div start
@@ -1627,9 +1623,7 @@ Public Class Graph_MMGraph
         dbstr = ""
         DbRow = 0
         GraphReport = New StringBuilder
-        Dim strGraphId As String
-        strGraphId = Request.QueryString("ID")
-        arrGraphId = strGraphId.Split("_")
+        arrGraphId = Request.QueryString("ID").Split("_")
         Dim TabNo As Integer = arrGraphId(2)
         Dim MetaGroup As Integer = arrGraphId(1)
         'Image Container Div start
