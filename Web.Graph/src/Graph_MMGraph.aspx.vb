@@ -69,9 +69,7 @@ Public Class Graph_MMGraph
         ' Only the first request draws from the query string. Postbacks reach the dropdown
         ' handlers, which read the ID again and redraw everything into MainDiv.
         If Not IsPostBack Then
-            Dim strGraphId As String
-            strGraphId = Request.QueryString("ID")
-            arrGraphId = strGraphId.Split("_")
+            arrGraphId = Request.QueryString("ID").Split("_")
             ' The table's period code is I, Y, Q, M or W. It picks the period list, fills
             ' ddTimePeriod and decides whether ddTimePeriod is shown at all.
             TPMMTableDef = obj_Matrix.GetTimePeriod(arrGraphId(2))
@@ -92,10 +90,10 @@ Public Class Graph_MMGraph
 
         Dim dbstr As String
         Dim DbRow As Integer
-        Dim DbCredStr As System.Data.DataRow()
+        Dim valueColumnDefs As System.Data.DataRow()
         Dim DbDescStr As System.Data.DataRow()
         Dim cntRowIdx As Integer
-        Dim DbRowList As Integer
+        Dim intGraphType As Integer
 
         Dim TPList As String
 
@@ -115,7 +113,7 @@ Public Class Graph_MMGraph
         Dim GraphReport As StringBuilder
         Dim strPath As String
 
-        Dim gaugeNumber As String
+        Dim containerId As String
 
         Dim CaptionDesc As String
 
@@ -130,7 +128,7 @@ Public Class Graph_MMGraph
         dtFilHead = SharedValues.ShIDList
         NodeList = ""
         TPList = ""
-        gaugeNumber = ""
+        containerId = ""
         CaptionDesc = ""
         dbstr = ""
         DbRow = 0
@@ -145,22 +143,22 @@ Public Class Graph_MMGraph
                 ' The group's VALUE column definitions, the only ones queried, are returned here. In
                 ' these rows Item(1) is the column name, Item(2) its description and Item(4) the
                 ' display code.
-                DbCredStr = dtMMColDef.Select("tableno='" & tabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
-                For cntRowIdx = 0 To DbCredStr.Length - 1
+                valueColumnDefs = dtMMColDef.Select("tableno='" & tabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
+                For cntRowIdx = 0 To valueColumnDefs.Length - 1
                     ' The display code always comes from the group's first VALUE definition row,
                     ' whichever row the loop is on.
-                    DbRowList = CInt(DbCredStr(0).Item(4))
+                    intGraphType = CInt(valueColumnDefs(0).Item(4))
 
                     ' Only columns whose names start with "VALUE" are queried, joined with commas
                     ' in definition order, for example "VALUE1,VALUE2". Names shorter than five
                     ' characters are skipped before Substring can throw.
-                    If DbCredStr(cntRowIdx).Item(1).ToString().Length >= 5 Then
-                        If DbCredStr(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
+                    If valueColumnDefs(cntRowIdx).Item(1).ToString().Length >= 5 Then
+                        If valueColumnDefs(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
                             If dbstr = "" Then
-                                dbstr = DbCredStr(cntRowIdx).Item(1).ToString()
+                                dbstr = valueColumnDefs(cntRowIdx).Item(1).ToString()
                             Else
 
-                                dbstr = dbstr & "," & DbCredStr(cntRowIdx).Item(1).ToString()
+                                dbstr = dbstr & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
 
 
                             End If
@@ -179,7 +177,7 @@ Public Class Graph_MMGraph
                     ' below then query only the current period through CurTP.
                     TPList = TimePeriodList(TPList)
 
-                    If DbRowList = 2 Then
+                    If intGraphType = 2 Then
                         ' Column 0 of the result is NODE_NO and columns 1 onward follow the dbstr
                         ' order. Below, definition row colloop is paired with result column
                         ' colloop + 1, so both orders must agree.
@@ -201,9 +199,9 @@ Public Class Graph_MMGraph
                             ' and the current period. CurTP still carries its quotes here.
                             GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(dtFilterSTr.Rows(pieRow)(0))) & "-" & IIf(CurTP = "'I'", "", CurTP) & """ showNames=""1"">")
 
-                            For colloop As Integer = 0 To DbCredStr.Length - 1
+                            For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 ' One slice per value column. The color depends only on the column
                                 ' position, so a series keeps the same color in every chart type.
                                 GraphReport.Append("<set name=""" & DbDescStr(0).Item(2) & """ value=""" & dtFilterSTr.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
@@ -219,7 +217,7 @@ Public Class Graph_MMGraph
 
                             ' The container id records the meta group, table, pie row and pie
                             ' count for this chart.
-                            gaugeNumber = "Pie_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo & "_" & pieRow & "_" & dtFilterSTr.Rows.Count
+                            containerId = "Pie_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo & "_" & pieRow & "_" & dtFilterSTr.Rows.Count
 
                             ' The data file is replaced on every draw, so the chart always reads
                             ' the data built in this request.
@@ -232,7 +230,7 @@ Public Class Graph_MMGraph
                             File.WriteAllText(strPath, GraphReport.ToString)
 
 
-                            strHTML.Append("<div width=""400px"" height=""260px"" id=""" & gaugeNumber & """ >" & _
+                            strHTML.Append("<div width=""400px"" height=""260px"" id=""" & containerId & """ >" & _
                                             "<EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                             " quality=high bgcolor=#FFFFFF  width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" " & _
                                               "TYPE=""application/x-shockwave-flash""></EMBED></div>")
@@ -249,7 +247,7 @@ Public Class Graph_MMGraph
                             End If
                         Next pieRow
 
-                    ElseIf DbRowList = 3 Or DbRowList = 1 Then
+                    ElseIf intGraphType = 3 Or intGraphType = 1 Then
                         ' barchart; code 1, the stack bar, draws the same data with the columns stacked
 
                         dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, tabNo, CurTP)
@@ -280,9 +278,9 @@ Public Class Graph_MMGraph
 
                             ' Each value column is one dataset. Its points follow the category
                             ' order because both loops walk the same rows.
-                            For colloop As Integer = 0 To DbCredStr.Length - 1
+                            For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
 
 
@@ -304,7 +302,7 @@ Public Class Graph_MMGraph
                             ' the file name.
                             strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\BarChart" & Counter.ToString() & UserID & tabNo & ".xml"
                             filetoCreate = "../Controls/XMLReport/BarChart" & Counter.ToString() & UserID & tabNo & ".xml"
-                            gaugeNumber = "Bar_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo
+                            containerId = "Bar_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo
 
 
                             If File.Exists(strPath) = True Then
@@ -313,8 +311,8 @@ Public Class Graph_MMGraph
                             '' Create the file  and save  it 
                             File.WriteAllText(strPath, GraphReport.ToString)
 
-                            strHTML.Append("<div width=""450px"" height=""400px"" id=""" & gaugeNumber & """ >" & _
-                                             "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(DbRowList = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
+                            strHTML.Append("<div width=""450px"" height=""400px"" id=""" & containerId & """ >" & _
+                                             "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                               " quality=high bgcolor=#FFFFFF  menu=""false"" wmode=""transparent"" width=""450px"" height=""400px"" " & _
                                               "NAME=""FusionCharts"" ALIGN="""" " & _
                                               "TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
@@ -330,27 +328,25 @@ Public Class Graph_MMGraph
 
                         End If
 
-                    ElseIf DbRowList = 5 Then
+                    ElseIf intGraphType = 5 Then
                         TPList = obj_Matrix.GetTimePeriod(tabNo)
                         ' TP_DataGrid resets CurTP and returns five quoted periods around the
                         ' current one. For Y they are currYear-2 to currYear+2.
                         TPList = TP_DataGrid(TPList)
-                        Dim arrTP2 As String
-                        arrTP2 = TPList
                         Dim timeperiod As Array
                         ' The split items keep their quotes, for example "'Q2-N'". They are passed
                         ' to FindMatricData as they stand and compared with CurTP in the same
                         ' quoted form.
-                        timeperiod = arrTP2.Split(",")
+                        timeperiod = TPList.Split(",")
 
-                        gaugeNumber = "Grid_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo
+                        containerId = "Grid_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo
 
                         If rowcount = 1 Then
                             strHTML.Append("<td align=""left"">")
                         ElseIf rowcount = 0 Then
                             strHTML.Append("<tr><td align=""left"">")
                         End If
-                        strHTML.Append("<br><div width=""400px"" height=""260px"" id=""" & gaugeNumber & """  style=""position:relative;overflow:auto""><table ><tr><td>")
+                        strHTML.Append("<br><div width=""400px"" height=""260px"" id=""" & containerId & """  style=""position:relative;overflow:auto""><table ><tr><td>")
                         strHTML.Append("<table width='100%'><tr>")
                         For intloop As Integer = 0 To timeperiod.Length - 1
                             ' One query per period. Each period with data becomes its own inner
@@ -360,16 +356,16 @@ Public Class Graph_MMGraph
                                 strHTML.Append("<td><table width='100%'>")
                                 ' The 'I' code has no period heading.
                                 If CurTP <> "'I'" Then
-                                    strHTML.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & DbCredStr.Length & "'>" & timeperiod(intloop).Replace("'", "") & "</td></tr>")
+                                    strHTML.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & valueColumnDefs.Length & "'>" & timeperiod(intloop).Replace("'", "") & "</td></tr>")
                                 End If
 
                                 strHTML.Append("<tr>")
 
                                 strHTML.Append("<td class='TDBorder'>&nbsp;</td>")
 
-                                For colloop As Integer = 0 To DbCredStr.Length - 1
+                                For colloop As Integer = 0 To valueColumnDefs.Length - 1
 
-                                    DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                    DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                     strHTML.Append("<td class='TDColorBorder'>" & DbDescStr(0).Item(2) & "</td>")
                                 Next colloop
                                 strHTML.Append("</tr>")
@@ -378,7 +374,7 @@ Public Class Graph_MMGraph
                                     strHTML.Append("<tr>")
                                     ' Every row carries its node description.
                                     strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(dtFilterSTr.Rows(MainTable)(0))) & "</td>")
-                                    For colloop As Integer = 0 To DbCredStr.Length - 1
+                                    For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                         ' The column for the current period is shaded
                                         ' TDYelloShadow. The other periods use TDBorder.
                                         If CurTP = timeperiod(intloop) And CurTP <> "'I'" Then
@@ -402,7 +398,7 @@ Public Class Graph_MMGraph
                                 ' The footer holds one total per value column over all node rows
                                 ' of this period. DBNull cells are skipped, and totsub is a Double
                                 ' so fractional values are kept.
-                                For TotalLoop As Integer = 0 To DbCredStr.Length - 1
+                                For TotalLoop As Integer = 0 To valueColumnDefs.Length - 1
                                     For InternalLoop As Integer = 0 To dtFilterSTr.Rows.Count - 1
                                         If (Not IsDBNull(dtFilterSTr.Rows(InternalLoop)(TotalLoop + 1))) Then
                                             totsub = totsub + dtFilterSTr.Rows(InternalLoop)(TotalLoop + 1)
@@ -428,31 +424,31 @@ Public Class Graph_MMGraph
                             rowcount = 0
                         End If
 
-                    ElseIf DbRowList = 4 Then
+                    ElseIf intGraphType = 4 Then
 
                         ' Line charts query every period in TPList rather than only CurTP, so each
                         ' node gets one point per period returned.
                         dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, tabNo, TPList)
 
                         If dtFilterSTr.Rows.Count > 0 Then
-                            Dim arrotgrp As ArrayList = New ArrayList
+                            Dim nodeNumbers As ArrayList = New ArrayList
                             For grprow As Integer = 0 To dtFilterSTr.Rows.Count - 1
                                 ' Collects the distinct NODE_NO values in first-seen order. There
                                 ' is one line chart per node.
-                                If Not arrotgrp.Contains(dtFilterSTr.Rows(grprow)(0)) Then
-                                    arrotgrp.Add(dtFilterSTr.Rows(grprow)(0))
+                                If Not nodeNumbers.Contains(dtFilterSTr.Rows(grprow)(0)) Then
+                                    nodeNumbers.Add(dtFilterSTr.Rows(grprow)(0))
 
                                 End If
 
                             Next grprow
-                            For grouploop As Integer = 0 To arrotgrp.Count - 1
-                                Dim dimbcr As DataRow()
+                            For grouploop As Integer = 0 To nodeNumbers.Count - 1
+                                Dim nodeRows As DataRow()
                                 ' The filter assumes NODE_NO is numeric, since the value is
                                 ' inserted without quotes.
-                                dimbcr = dtFilterSTr.Select("NODE_NO=" & arrotgrp(grouploop))
+                                nodeRows = dtFilterSTr.Select("NODE_NO=" & nodeNumbers(grouploop))
 
                                 GraphReport = New StringBuilder
-                                GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(dimbcr(0)(0))) & """>")
+                                GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(nodeRows(0)(0))) & """>")
                                 GraphReport.Append("<categories>")
                                 ' Quotes are removed only for the category labels. Calling Replace
                                 ' again on later passes changes nothing.
@@ -476,16 +472,16 @@ Public Class Graph_MMGraph
                                 End If
 
 
-                                For colloop As Integer = 0 To DbCredStr.Length - 1
+                                For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                     'get description value according to tabno and meta group.
-                                    DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                    DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                     GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
 
 
                                     'Chart Value
-                                    For MainTable As Integer = 0 To dimbcr.Length - 1
+                                    For MainTable As Integer = 0 To nodeRows.Length - 1
                                         ' One point per returned row of this node, in row order.
-                                        GraphReport.Append("<set value=""" & dimbcr(MainTable)(colloop + 1) & """/>")
+                                        GraphReport.Append("<set value=""" & nodeRows(MainTable)(colloop + 1) & """/>")
 
 
                                     Next
@@ -498,10 +494,10 @@ Public Class Graph_MMGraph
 
                                 ' The group index is part of the name, so each node's line chart
                                 ' gets its own file.
-                                strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & tabNo & CInt(grouploop) & ".xml"
-                                filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & tabNo & CInt(grouploop) & ".xml"
+                                strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & tabNo & grouploop & ".xml"
+                                filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & tabNo & grouploop & ".xml"
 
-                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo & "_" & CInt(grouploop) & "_" & arrotgrp.Count
+                                containerId = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo & "_" & grouploop & "_" & nodeNumbers.Count
 
 
                                 If File.Exists(strPath) = True Then
@@ -519,7 +515,7 @@ Public Class Graph_MMGraph
                                     strHTML.Append("<tr><td align=""left"">")
                                 End If
 
-                                strHTML.Append("<div width=""450px"" height=""450px"" id=""" & gaugeNumber & """ >" & _
+                                strHTML.Append("<div width=""450px"" height=""450px"" id=""" & containerId & """ >" & _
                                            "<EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                             " quality=""high"" wmode=""transparent"" bgcolor=""#FFFFFF""  width=""450px"" height=""450px"" menu=""false"" " & _
                                             "NAME=""line-chart"" ALIGN="""" " & _
@@ -712,13 +708,12 @@ Public Class Graph_MMGraph
     Private Function TP_DataGrid(ByVal TPList As String) As String
         Dim currentTimeperiod As Integer
         Dim arrMonthList As String = ""
-        Dim MonthList As String
         Dim currYear As Integer
         Dim Week As Integer
         Dim cal As Globalization.Calendar
         Dim usCulture As Globalization.CultureInfo
 
-        Dim r0 As Globalization.CalendarWeekRule
+        Dim weekRule As Globalization.CalendarWeekRule
         Dim fdow As DayOfWeek
         Dim GridMonth As DateTime
         Dim GridWeek, GridYear As Integer
@@ -781,9 +776,9 @@ Public Class Graph_MMGraph
             ' Weeks use the en-US calendar with its own week rule and first day of the week.
             usCulture = New Globalization.CultureInfo("en-US")
             cal = usCulture.Calendar
-            r0 = usCulture.DateTimeFormat.CalendarWeekRule
+            weekRule = usCulture.DateTimeFormat.CalendarWeekRule
             fdow = usCulture.DateTimeFormat.FirstDayOfWeek
-            Week = cal.GetWeekOfYear(DateTime.Now, r0, fdow).ToString
+            Week = cal.GetWeekOfYear(DateTime.Now, weekRule, fdow)
             If Week < 10 Then
                 CurTP = "'0" & CStr(Week) & "-" & currYear & "'"
             Else
@@ -814,8 +809,7 @@ Public Class Graph_MMGraph
             arrMonthList = "'I'"
             CurTP = "'I'"
         End If
-        MonthList = arrMonthList
-        Return MonthList
+        Return arrMonthList
     End Function
 #End Region
 #Region "Time Period List"
@@ -827,13 +821,12 @@ Public Class Graph_MMGraph
     Private Function TimePeriodList(ByVal TPList As String) As String
         Dim currentTimeperiod As Integer
         Dim arrMonthList As String = ""
-        Dim MonthList As String
         Dim currYear As Integer
         Dim Week As Integer
         Dim cal As Globalization.Calendar
         Dim usCulture As Globalization.CultureInfo
 
-        Dim r0 As Globalization.CalendarWeekRule
+        Dim weekRule As Globalization.CalendarWeekRule
         Dim fdow As DayOfWeek
 
         currYear = DateTime.Now.Year()
@@ -875,9 +868,9 @@ Public Class Graph_MMGraph
             ' Weeks use the en-US calendar, as in TP_DataGrid.
             usCulture = New Globalization.CultureInfo("en-US")
             cal = usCulture.Calendar
-            r0 = usCulture.DateTimeFormat.CalendarWeekRule
+            weekRule = usCulture.DateTimeFormat.CalendarWeekRule
             fdow = usCulture.DateTimeFormat.FirstDayOfWeek
-            Week = cal.GetWeekOfYear(DateTime.Now, r0, fdow).ToString
+            Week = cal.GetWeekOfYear(DateTime.Now, weekRule, fdow)
             If Week < 10 Then
                 CurTP = "'0" & CStr(Week) & "-" & currYear & "'"
             Else
@@ -901,8 +894,7 @@ Public Class Graph_MMGraph
             arrMonthList = "'I'"
             CurTP = "'I'"
         End If
-        MonthList = arrMonthList
-        Return MonthList
+        Return arrMonthList
     End Function
 #End Region
 
@@ -912,7 +904,6 @@ Public Class Graph_MMGraph
     ''' </summary>
     Private Function ChangeTPList(ByVal TPList As String, ByVal ChangeTP As String) As String
         Dim arrMonthList As String = ""
-        Dim MonthList As String
         Dim currYear As Integer
 
         currYear = DateTime.Now.Year()
@@ -959,8 +950,7 @@ Public Class Graph_MMGraph
             arrMonthList = "'I'"
             CurTP = "'I'"
         End If
-        MonthList = arrMonthList
-        Return MonthList
+        Return arrMonthList
     End Function
 
 #Region "Function Find Color"
@@ -1035,7 +1025,7 @@ Public Class Graph_MMGraph
 
         Dim dbstr As String
         Dim DbRow As Integer
-        Dim DbCredStr As System.Data.DataRow()
+        Dim valueColumnDefs As System.Data.DataRow()
         Dim DbDescStr As System.Data.DataRow()
         Dim cntRowIdx As Integer
 
@@ -1057,7 +1047,7 @@ Public Class Graph_MMGraph
         Dim GraphReport As StringBuilder
         Dim strPath As String
 
-        Dim gaugeNumber As String
+        Dim containerId As String
 
         Dim CaptionDesc As String
 
@@ -1071,14 +1061,12 @@ Public Class Graph_MMGraph
         dtFilHead = SharedValues.ShIDList
         NodeList = ""
         TPList = ""
-        gaugeNumber = ""
+        containerId = ""
         CaptionDesc = ""
         dbstr = ""
         DbRow = 0
         GraphReport = New StringBuilder
-        Dim strGraphId As String
-        strGraphId = Request.QueryString("ID")
-        arrGraphId = strGraphId.Split("_")
+        arrGraphId = Request.QueryString("ID").Split("_")
         Dim TabNo As Integer = arrGraphId(2)
         Dim MetaGroup As Integer = arrGraphId(1)
         'Image Container Div start
@@ -1088,8 +1076,8 @@ Public Class Graph_MMGraph
 
         For rowloop = 0 To dtTblListMetaGroup.Rows.Count - 1
             If TabNo = dtTblListMetaGroup.Rows(rowloop).Item(0) And MetaGroup = dtTblListMetaGroup.Rows(rowloop).Item(1) Then
-                DbCredStr = dtMMColDef.Select("tableno='" & TabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
-                For cntRowIdx = 0 To DbCredStr.Length - 1
+                valueColumnDefs = dtMMColDef.Select("tableno='" & TabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
+                For cntRowIdx = 0 To valueColumnDefs.Length - 1
                     ' An empty value means the placeholder is selected, so the type stored in
                     ' hdnOriginalGraph is used. The result is the same on every pass of the loop.
                     If ddDisplayType.SelectedValue <> "" Then
@@ -1098,13 +1086,13 @@ Public Class Graph_MMGraph
                         intGraphType = hdnOriginalGraph.Value
                     End If
 
-                    If DbCredStr(cntRowIdx).Item(1).ToString().Length >= 5 Then
-                        If DbCredStr(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
+                    If valueColumnDefs(cntRowIdx).Item(1).ToString().Length >= 5 Then
+                        If valueColumnDefs(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
                             If dbstr = "" Then
-                                dbstr = DbCredStr(cntRowIdx).Item(1).ToString()
+                                dbstr = valueColumnDefs(cntRowIdx).Item(1).ToString()
                             Else
 
-                                dbstr = dbstr & "," & DbCredStr(cntRowIdx).Item(1).ToString()
+                                dbstr = dbstr & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
 
 
                             End If
@@ -1192,10 +1180,10 @@ Public Class Graph_MMGraph
                             ' If operator skips reading SelectedItem for the 'I' code.
                             GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(TableNew.Rows(pieRow)(0))) & If(CurTP = "'I'", "", "-" & ddTimePeriod.SelectedItem.Text) & """ showNames=""1"">")
 
-                            For colloop As Integer = 0 To DbCredStr.Length - 1
+                            For colloop As Integer = 0 To valueColumnDefs.Length - 1
 
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 GraphReport.Append("<set name=""" & DbDescStr(0).Item(2) & """ value=""" & TableNew.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
                             Next colloop
 
@@ -1205,7 +1193,7 @@ Public Class Graph_MMGraph
                             strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\PieChart" & Counter.ToString() & pieRow.ToString() & UserID & TabNo & ".xml"
                             filetoCreate = "../Controls/XMLReport/PieChart" & Counter.ToString() & pieRow.ToString() & UserID & TabNo & ".xml"
 
-                            gaugeNumber = "Pie_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & pieRow & "_" & TableNew.Rows.Count
+                            containerId = "Pie_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & pieRow & "_" & TableNew.Rows.Count
 
                             If File.Exists(strPath) = True Then
                                 File.Delete(strPath)
@@ -1222,7 +1210,7 @@ Public Class Graph_MMGraph
                                 strHTML.Append("<tr><td align=""left"">")
                             End If
 
-                            strHTML.Append("<div width=""400px"" height=""260px"" id=""" & gaugeNumber & """ >" & _
+                            strHTML.Append("<div width=""400px"" height=""260px"" id=""" & containerId & """ >" & _
                                             "<EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                             " quality=high bgcolor=#FFFFFF  width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" " & _
                                               "TYPE=""application/x-shockwave-flash""></EMBED></div>")
@@ -1303,9 +1291,9 @@ Public Class Graph_MMGraph
                             Next catloop
                             GraphReport.Append("</categories>")
 
-                            For colloop As Integer = 0 To DbCredStr.Length - 1
+                            For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
 
 
@@ -1332,7 +1320,7 @@ Public Class Graph_MMGraph
                                 strHTML.Append("<tr><td align=""left"">")
                             End If
 
-                            gaugeNumber = "Bar_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo
+                            containerId = "Bar_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo
 
 
                             If File.Exists(strPath) = True Then
@@ -1341,7 +1329,7 @@ Public Class Graph_MMGraph
                             '' Create the file  and save  it 
                             File.WriteAllText(strPath, GraphReport.ToString)
 
-                            strHTML.Append("<div width=""450px"" height=""400px"" id=""" & gaugeNumber & """ >" & _
+                            strHTML.Append("<div width=""450px"" height=""400px"" id=""" & containerId & """ >" & _
                                              "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                               " quality=high bgcolor=#FFFFFF menu=""false""  wmode=""transparent"" width=""450px"" height=""400px"" " & _
                                               "NAME=""FusionCharts"" ALIGN="""" " & _
@@ -1404,7 +1392,7 @@ Public Class Graph_MMGraph
                         Next
                         'make data grid
 
-                        gaugeNumber = "Grid_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo
+                        containerId = "Grid_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo
                         ' No merged rows means no grid and no cell for it.
                         If TableNew.Rows.Count > 0 Then
                             If rowcount = 1 Then
@@ -1412,20 +1400,20 @@ Public Class Graph_MMGraph
                             ElseIf rowcount = 0 Then
                                 strHTML.Append("<tr><td align=""left"">")
                             End If
-                            strHTML.Append("<br><div width=""400px"" height=""260px"" id=""" & gaugeNumber & """  style=""position:relative;""><table >")
+                            strHTML.Append("<br><div width=""400px"" height=""260px"" id=""" & containerId & """  style=""position:relative;""><table >")
 
                             ' The heading shows CurTP without its quotes.
                             If CurTP <> "'I'" Then
-                                strHTML.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & DbCredStr.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
+                                strHTML.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & valueColumnDefs.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
                             End If
 
                             strHTML.Append("<tr>")
 
                             strHTML.Append("<td class='TDBorder'>&nbsp;</td>")
 
-                            For colloop As Integer = 0 To DbCredStr.Length - 1
+                            For colloop As Integer = 0 To valueColumnDefs.Length - 1
 
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 strHTML.Append("<td class='TDColorBorder'>" & DbDescStr(0).Item(2) & "</td>")
                             Next colloop
                             strHTML.Append("</tr>")
@@ -1436,7 +1424,7 @@ Public Class Graph_MMGraph
                                 strHTML.Append("<tr>")
                                 strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(TableNew.Rows(MainTable)(0))) & "</td>")
 
-                                For colloop As Integer = 0 To DbCredStr.Length - 1
+                                For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                     strHTML.Append("<td class='TDBorder'>" & TableNew.Rows(MainTable)(colloop + 1) & "</td>")
                                 Next colloop
                                 strHTML.Append("</tr>")
@@ -1448,7 +1436,7 @@ Public Class Graph_MMGraph
 
                             totsub = 0
 
-                            For TotalLoop As Integer = 0 To DbCredStr.Length - 1
+                            For TotalLoop As Integer = 0 To valueColumnDefs.Length - 1
                                 For InternalLoop As Integer = 0 To TableNew.Rows.Count - 1
                                     If (Not IsDBNull(TableNew.Rows(InternalLoop)(TotalLoop + 1))) Then
                                         totsub = totsub + TableNew.Rows(InternalLoop)(TotalLoop + 1)
@@ -1478,20 +1466,20 @@ Public Class Graph_MMGraph
                         dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
 
                         If dtFilterSTr.Rows.Count > 0 Then
-                            Dim arrotgrp As ArrayList = New ArrayList
+                            Dim nodeNumbers As ArrayList = New ArrayList
                             For grprow As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                                If Not arrotgrp.Contains(dtFilterSTr.Rows(grprow)(0)) Then
-                                    arrotgrp.Add(dtFilterSTr.Rows(grprow)(0))
+                                If Not nodeNumbers.Contains(dtFilterSTr.Rows(grprow)(0)) Then
+                                    nodeNumbers.Add(dtFilterSTr.Rows(grprow)(0))
 
                                 End If
 
                             Next grprow
-                            For grouploop As Integer = 0 To arrotgrp.Count - 1
-                                Dim dimbcr As DataRow()
-                                dimbcr = dtFilterSTr.Select("NODE_NO=" & arrotgrp(grouploop))
+                            For grouploop As Integer = 0 To nodeNumbers.Count - 1
+                                Dim nodeRows As DataRow()
+                                nodeRows = dtFilterSTr.Select("NODE_NO=" & nodeNumbers(grouploop))
 
                                 GraphReport = New StringBuilder
-                                GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(dimbcr(0)(0))) & """>")
+                                GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(nodeRows(0)(0))) & """>")
                                 GraphReport.Append("<categories>")
                                 TPList = TPList.Replace("'", "")
                                 arrTP = TPList.Split(",")
@@ -1509,15 +1497,15 @@ Public Class Graph_MMGraph
                                 End If
 
 
-                                For colloop As Integer = 0 To DbCredStr.Length - 1
+                                For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                     'get description value according to tabno and meta group.
-                                    DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                    DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                     GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
 
 
                                     'Chart Value
-                                    For MainTable As Integer = 0 To dimbcr.Length - 1
-                                        GraphReport.Append("<set value=""" & dimbcr(MainTable)(colloop + 1) & """/>")
+                                    For MainTable As Integer = 0 To nodeRows.Length - 1
+                                        GraphReport.Append("<set value=""" & nodeRows(MainTable)(colloop + 1) & """/>")
 
 
                                     Next
@@ -1528,10 +1516,10 @@ Public Class Graph_MMGraph
                                 GraphReport.Append("</graph>")
 
 
-                                strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & TabNo & CInt(grouploop) & ".xml"
-                                filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & TabNo & CInt(grouploop) & ".xml"
+                                strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & TabNo & grouploop & ".xml"
+                                filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & TabNo & grouploop & ".xml"
 
-                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & CInt(grouploop) & "_" & arrotgrp.Count
+                                containerId = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & grouploop & "_" & nodeNumbers.Count
 
 
                                 If File.Exists(strPath) = True Then
@@ -1549,7 +1537,7 @@ Public Class Graph_MMGraph
                                     strHTML.Append("<tr><td align=""left"">")
                                 End If
 
-                                strHTML.Append("<div width=""450px"" height=""450px"" id=""" & gaugeNumber & """ >" & _
+                                strHTML.Append("<div width=""450px"" height=""450px"" id=""" & containerId & """ >" & _
                                            "<EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                             " quality=""high"" wmode=""transparent"" bgcolor=""#FFFFFF""  width=""450px"" height=""450px"" menu=""false"" " & _
                                             "NAME=""line-chart"" ALIGN="""" " & _
@@ -1591,7 +1579,7 @@ Public Class Graph_MMGraph
 
         Dim dbstr As String
         Dim DbRow As Integer
-        Dim DbCredStr As System.Data.DataRow()
+        Dim valueColumnDefs As System.Data.DataRow()
         Dim DbDescStr As System.Data.DataRow()
         Dim cntRowIdx As Integer
 
@@ -1613,7 +1601,7 @@ Public Class Graph_MMGraph
         Dim GraphReport As StringBuilder
         Dim strPath As String
 
-        Dim gaugeNumber As String
+        Dim containerId As String
 
         Dim CaptionDesc As String
 
@@ -1630,14 +1618,12 @@ Public Class Graph_MMGraph
         dtFilHead = SharedValues.ShIDList
         NodeList = ""
         TPList = ""
-        gaugeNumber = ""
+        containerId = ""
         CaptionDesc = ""
         dbstr = ""
         DbRow = 0
         GraphReport = New StringBuilder
-        Dim strGraphId As String
-        strGraphId = Request.QueryString("ID")
-        arrGraphId = strGraphId.Split("_")
+        arrGraphId = Request.QueryString("ID").Split("_")
         Dim TabNo As Integer = arrGraphId(2)
         Dim MetaGroup As Integer = arrGraphId(1)
         'Image Container Div start
@@ -1647,21 +1633,21 @@ Public Class Graph_MMGraph
 
         For rowloop = 0 To dtTblListMetaGroup.Rows.Count - 1
             If TabNo = dtTblListMetaGroup.Rows(rowloop).Item(0) And MetaGroup = dtTblListMetaGroup.Rows(rowloop).Item(1) Then
-                DbCredStr = dtMMColDef.Select("tableno='" & TabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
-                For cntRowIdx = 0 To DbCredStr.Length - 1
+                valueColumnDefs = dtMMColDef.Select("tableno='" & TabNo & "' and meta_group='" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
+                For cntRowIdx = 0 To valueColumnDefs.Length - 1
                     If ddDisplayType.SelectedValue <> "" Then
                         intGraphType = ddDisplayType.SelectedValue
                     Else
                         intGraphType = hdnOriginalGraph.Value
                     End If
 
-                    If DbCredStr(cntRowIdx).Item(1).ToString().Length >= 5 Then
-                        If DbCredStr(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
+                    If valueColumnDefs(cntRowIdx).Item(1).ToString().Length >= 5 Then
+                        If valueColumnDefs(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
                             If dbstr = "" Then
-                                dbstr = DbCredStr(cntRowIdx).Item(1).ToString()
+                                dbstr = valueColumnDefs(cntRowIdx).Item(1).ToString()
                             Else
 
-                                dbstr = dbstr & "," & DbCredStr(cntRowIdx).Item(1).ToString()
+                                dbstr = dbstr & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
 
 
                             End If
@@ -1727,9 +1713,9 @@ Public Class Graph_MMGraph
 
                             GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(TableNew.Rows(pieRow)(0))) & CurTP & """ showNames=""1"">")
 
-                            For colloop As Integer = 0 To DbCredStr.Length - 1
+                            For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 GraphReport.Append("<set name=""" & DbDescStr(0).Item(2) & """ value=""" & TableNew.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
                             Next colloop
 
@@ -1739,7 +1725,7 @@ Public Class Graph_MMGraph
                             strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\PieChart" & Counter.ToString() & pieRow.ToString() & UserID & TabNo & ".xml"
                             filetoCreate = "../Controls/XMLReport/PieChart" & Counter.ToString() & pieRow.ToString() & UserID & TabNo & ".xml"
 
-                            gaugeNumber = "Pie_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & pieRow & "_" & TableNew.Rows.Count
+                            containerId = "Pie_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & pieRow & "_" & TableNew.Rows.Count
 
                             If File.Exists(strPath) = True Then
                                 File.Delete(strPath)
@@ -1756,7 +1742,7 @@ Public Class Graph_MMGraph
                                 strHTML.Append("<tr><td align=""left"">")
                             End If
 
-                            strHTML.Append("<div width=""400px"" height=""260px"" id=""" & gaugeNumber & """ >" & _
+                            strHTML.Append("<div width=""400px"" height=""260px"" id=""" & containerId & """ >" & _
                                             "<EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                             " quality=high bgcolor=#FFFFFF  width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" " & _
                                               "TYPE=""application/x-shockwave-flash""></EMBED></div>")
@@ -1827,9 +1813,9 @@ Public Class Graph_MMGraph
                             Next catloop
                             GraphReport.Append("</categories>")
 
-                            For colloop As Integer = 0 To DbCredStr.Length - 1
+                            For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
 
 
@@ -1849,7 +1835,7 @@ Public Class Graph_MMGraph
 
                             strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\BarChart" & Counter.ToString() & UserID & TabNo & ".xml"
                             filetoCreate = "../Controls/XMLReport/BarChart" & Counter.ToString() & UserID & TabNo & ".xml"
-                            gaugeNumber = "Bar_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo
+                            containerId = "Bar_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo
 
 
                             If File.Exists(strPath) = True Then
@@ -1866,7 +1852,7 @@ Public Class Graph_MMGraph
 
                             ' This bar chart is drawn at 700 by 490 pixels, larger than in the
                             ' other two drawing paths.
-                            strHTML.Append("<div id=""" & gaugeNumber & """ >" & _
+                            strHTML.Append("<div id=""" & containerId & """ >" & _
                                               "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                                " quality=high bgcolor=#FFFFFF menu=""false""  wmode=""transparent"" width=""700px"" height=""490px"" " & _
                                                "NAME=""FusionCharts"" ALIGN="""" " & _
@@ -1931,7 +1917,7 @@ Public Class Graph_MMGraph
                         Next
                         'make data grid
 
-                        gaugeNumber = "Grid_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo
+                        containerId = "Grid_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo
                         ' No merged rows means no grid and no cell for it.
                         If TableNew.Rows.Count > 0 Then
 
@@ -1941,19 +1927,19 @@ Public Class Graph_MMGraph
                             ElseIf rowcount = 0 Then
                                 strHTML.Append("<tr><td align=""left"">")
                             End If
-                            strHTML.Append("<br><div width=""400px"" height=""260px"" id=""" & gaugeNumber & """  style=""position:relative;""><table >")
+                            strHTML.Append("<br><div width=""400px"" height=""260px"" id=""" & containerId & """  style=""position:relative;""><table >")
 
                             If CurTP <> "'I'" Then
-                                strHTML.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & DbCredStr.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
+                                strHTML.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & valueColumnDefs.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
                             End If
 
                             strHTML.Append("<tr>")
 
                             strHTML.Append("<td class='TDBorder'>&nbsp;</td>")
 
-                            For colloop As Integer = 0 To DbCredStr.Length - 1
+                            For colloop As Integer = 0 To valueColumnDefs.Length - 1
 
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 strHTML.Append("<td class='TDColorBorder'>" & DbDescStr(0).Item(2) & "</td>")
                             Next colloop
                             strHTML.Append("</tr>")
@@ -1962,7 +1948,7 @@ Public Class Graph_MMGraph
                                 strHTML.Append("<tr>")
                                 strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(TableNew.Rows(MainTable)(0))) & "</td>")
 
-                                For colloop As Integer = 0 To DbCredStr.Length - 1
+                                For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                     strHTML.Append("<td class='TDBorder'>" & TableNew.Rows(MainTable)(colloop + 1) & "</td>")
                                 Next colloop
                                 strHTML.Append("</tr>")
@@ -1974,7 +1960,7 @@ Public Class Graph_MMGraph
 
                             totsub = 0
 
-                            For TotalLoop As Integer = 0 To DbCredStr.Length - 1
+                            For TotalLoop As Integer = 0 To valueColumnDefs.Length - 1
                                 For InternalLoop As Integer = 0 To TableNew.Rows.Count - 1
                                     If (Not IsDBNull(TableNew.Rows(InternalLoop)(TotalLoop + 1))) Then
                                         totsub = totsub + TableNew.Rows(InternalLoop)(TotalLoop + 1)
@@ -2003,20 +1989,20 @@ Public Class Graph_MMGraph
                         dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
 
                         If dtFilterSTr.Rows.Count > 0 Then
-                            Dim arrotgrp As ArrayList = New ArrayList
+                            Dim nodeNumbers As ArrayList = New ArrayList
                             For grprow As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                                If Not arrotgrp.Contains(dtFilterSTr.Rows(grprow)(0)) Then
-                                    arrotgrp.Add(dtFilterSTr.Rows(grprow)(0))
+                                If Not nodeNumbers.Contains(dtFilterSTr.Rows(grprow)(0)) Then
+                                    nodeNumbers.Add(dtFilterSTr.Rows(grprow)(0))
 
                                 End If
 
                             Next grprow
-                            For grouploop As Integer = 0 To arrotgrp.Count - 1
-                                Dim dimbcr As DataRow()
-                                dimbcr = dtFilterSTr.Select("NODE_NO=" & arrotgrp(grouploop))
+                            For grouploop As Integer = 0 To nodeNumbers.Count - 1
+                                Dim nodeRows As DataRow()
+                                nodeRows = dtFilterSTr.Select("NODE_NO=" & nodeNumbers(grouploop))
 
                                 GraphReport = New StringBuilder
-                                GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(dimbcr(0)(0))) & """>")
+                                GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(nodeRows(0)(0))) & """>")
                                 GraphReport.Append("<categories>")
                                 TPList = TPList.Replace("'", "")
                                 arrTP = TPList.Split(",")
@@ -2034,15 +2020,15 @@ Public Class Graph_MMGraph
                                 End If
 
 
-                                For colloop As Integer = 0 To DbCredStr.Length - 1
+                                For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                     'get description value according to tabno and meta group.
-                                    DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & DbCredStr(colloop).Item(1) & "'")
+                                    DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                     GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
 
 
                                     'Chart Value
-                                    For MainTable As Integer = 0 To dimbcr.Length - 1
-                                        GraphReport.Append("<set value=""" & dimbcr(MainTable)(colloop + 1) & """/>")
+                                    For MainTable As Integer = 0 To nodeRows.Length - 1
+                                        GraphReport.Append("<set value=""" & nodeRows(MainTable)(colloop + 1) & """/>")
 
 
                                     Next
@@ -2053,10 +2039,10 @@ Public Class Graph_MMGraph
                                 GraphReport.Append("</graph>")
 
 
-                                strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & TabNo & CInt(grouploop) & ".xml"
-                                filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & TabNo & CInt(grouploop) & ".xml"
+                                strPath = AppDomain.CurrentDomain.BaseDirectory & "Controls" & "\" & "XMLReport" & "\LineChart" & Counter.ToString() & UserID & TabNo & grouploop & ".xml"
+                                filetoCreate = "../Controls/XMLReport/LineChart" & Counter.ToString() & UserID & TabNo & grouploop & ".xml"
 
-                                gaugeNumber = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & CInt(grouploop) & "_" & arrotgrp.Count
+                                containerId = "Line_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & TabNo & "_" & grouploop & "_" & nodeNumbers.Count
 
 
                                 If File.Exists(strPath) = True Then
@@ -2074,7 +2060,7 @@ Public Class Graph_MMGraph
                                     strHTML.Append("<tr><td align=""left"">")
                                 End If
 
-                                strHTML.Append("<div width=""450px"" height=""450px"" id=""" & gaugeNumber & """ >" & _
+                                strHTML.Append("<div width=""450px"" height=""450px"" id=""" & containerId & """ >" & _
                                            "<EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filetoCreate & """" & _
                                             " quality=""high"" wmode=""transparent"" bgcolor=""#FFFFFF""  width=""450px"" height=""450px"" menu=""false"" " & _
                                             "NAME=""line-chart"" ALIGN="""" " & _

@@ -74,7 +74,7 @@ Partial Class Graph_MMNodalGraph
         Dim dataRow() As DataRow
         Dim METArrStr As String
         Dim tblMMCOlumnDefData As DataTable
-        Dim strDataRowCount As Integer
+        Dim intGraphType As Integer
         Dim strColumnName, strColumnType As String
         Dim strColumnValue As Integer
         Dim dataRowColumn() As DataRow
@@ -108,7 +108,7 @@ Partial Class Graph_MMNodalGraph
                     ' The display type comes from column 4 of the group's first VALUE column
                     ' definition, not from the query string. It uses the same codes as
                     ' Fill_DDDisplayType: 1 stack bar, 2 pie, 3 bar, 4 line, 5 grid.
-                    strDataRowCount = dataRow(0).Item(4)
+                    intGraphType = dataRow(0).Item(4)
                     ' Only columns whose name starts with VALUE are queried. The length test keeps
                     ' Substring from throwing on names shorter than five characters. FinalQuery
                     ' becomes a comma list such as VALUE1,VALUE2.
@@ -134,7 +134,7 @@ Partial Class Graph_MMNodalGraph
                     Dim numberSeries As String
                     Dim ds_XML As String
                     Dim filePath, filePath1 As String
-                    Dim fileName As String
+                    Dim containerId As String
                     Dim locationScript As String
                     Dim MinPrevTP, MaxNextTP As Integer
                     Dim Total_Columns As Double
@@ -142,7 +142,7 @@ Partial Class Graph_MMNodalGraph
                     tpList = obj_Matrix.GetTimePeriod(tabNo)
                     tpList = TimePeriodList(tpList)
 
-                    If strDataRowCount = 2 Then  '''''Pie chart
+                    If intGraphType = 2 Then  '''''Pie chart
                         dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
 
                         strChartData = New StringBuilder
@@ -168,7 +168,7 @@ Partial Class Graph_MMNodalGraph
                             ' 0, row 1, user 42 and table 7 give PieChart01427.xml.
                             ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\PieChart" & intChartCount.ToString() & i.ToString() & UserID & tabNo & ".xml"
                             filePath = "../Controls/XMLReport/PieChart" & intChartCount.ToString() & i.ToString() & UserID & tabNo & ".xml"
-                            fileName = "Pie_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & i & "_" & dt.Rows.Count
+                            containerId = "Pie_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & i & "_" & dt.Rows.Count
                             If (File.Exists(ds_XML)) Then
                                 File.Delete(ds_XML)
                             End If
@@ -184,7 +184,7 @@ Partial Class Graph_MMNodalGraph
 
                             ' FlashVars hands the XML URL to the chart movie through dataURL, so
                             ' filePath must be reachable relative to this page.
-                            sbHtml.Append("<div width=""400px"" height=""260px"" id=""" & fileName & """ ><EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filePath & """" & " quality=high bgcolor=#FFFFFF " & " width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" TYPE=""application/x-shockwave-flash""></EMBED></div>")
+                            sbHtml.Append("<div width=""400px"" height=""260px"" id=""" & containerId & """ ><EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filePath & """" & " quality=high bgcolor=#FFFFFF " & " width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" TYPE=""application/x-shockwave-flash""></EMBED></div>")
 
                             intCellCount += 1
 
@@ -197,7 +197,7 @@ Partial Class Graph_MMNodalGraph
 
 
                         Next
-                    ElseIf strDataRowCount = 3 Or strDataRowCount = 1 Then  '''''Bar chart, or stack bar (1) of the same data
+                    ElseIf intGraphType = 3 Or intGraphType = 1 Then  '''''Bar chart, or stack bar (1) of the same data
                         dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
 
                         ' With no rows, no chart and no cell are written and intCellCount is
@@ -225,7 +225,7 @@ Partial Class Graph_MMNodalGraph
                             ' There is one bar chart per group, so the file name has no row index.
                             ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\BarChart" & intChartCount.ToString() & UserID & tabNo & ".xml"
                             filePath = "../Controls/XMLReport/BarChart" & intChartCount.ToString() & UserID & tabNo & ".xml"
-                            fileName = "Bar_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
+                            containerId = "Bar_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
                             If (File.Exists(ds_XML)) Then
                                 File.Delete(ds_XML)
                             End If
@@ -236,8 +236,8 @@ Partial Class Graph_MMNodalGraph
                                 sbHtml.Append("<tr><td align=""left"">")
                             End If
 
-                            sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & fileName & """ >" _
-                            & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(strDataRowCount = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
+                            sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & containerId & """ >" _
+                            & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                        & " quality=high bgcolor=#FFFFFF  menu=""false"" wmode=""transparent"" width=""450px"" height=""400px"" " _
                        & "NAME=""FusionCharts"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
 
@@ -251,7 +251,7 @@ Partial Class Graph_MMNodalGraph
                             End If
                         End If
 
-                    ElseIf strDataRowCount = 5 Then  '''''Grid
+                    ElseIf intGraphType = 5 Then  '''''Grid
                         ' The grid uses its own period window from TP_DataGrid, which also resets
                         ' CurTP. Each period is queried separately so that the periods sit side by
                         ' side.
@@ -263,14 +263,14 @@ Partial Class Graph_MMNodalGraph
                         tpListArr = tpList.Split(",")
 
 
-                        fileName = "Grid_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
+                        containerId = "Grid_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
 
                         If intCellCount = 1 Then
                             sbHtml.Append("<td align=""left"">")
                         ElseIf intCellCount = 0 Then
                             sbHtml.Append("<tr><td align=""left"">")
                         End If
-                        sbHtml.Append("<br><div width=""400px"" height=""260px"" id=""" & fileName & """  style=""position:relative;overflow:auto""><table ><tr><td>")
+                        sbHtml.Append("<br><div width=""400px"" height=""260px"" id=""" & containerId & """  style=""position:relative;overflow:auto""><table ><tr><td>")
                         sbHtml.Append("<table width='100%'><tr>")
                         For tpListCount As Integer = 0 To tpListArr.Length - 1
                             dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpListArr(tpListCount))
@@ -325,7 +325,7 @@ Partial Class Graph_MMNodalGraph
                             sbHtml.Append("</td></tr>")
                             intCellCount = 0
                         End If
-                    ElseIf strDataRowCount = 4 Then  '''''Line chart
+                    ElseIf intGraphType = 4 Then  '''''Line chart
 
                         ' The line chart queries the whole period list, so each node gets a series
                         ' over time rather than a single value.
@@ -385,7 +385,7 @@ Partial Class Graph_MMNodalGraph
                                 ' file.
                                 ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\LineChart" & intChartCount.ToString() & UserID & tabNo & nodeArrayCount & ".xml"
                                 filePath = "../Controls/XMLReport/LineChart" & intChartCount.ToString() & UserID & tabNo & nodeArrayCount & ".xml"
-                                fileName = "Line_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & nodeArrayCount & "_" & NodeArrayList.Count
+                                containerId = "Line_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & nodeArrayCount & "_" & NodeArrayList.Count
                                 If (File.Exists(ds_XML)) Then
                                     File.Delete(ds_XML)
                                 End If
@@ -395,7 +395,7 @@ Partial Class Graph_MMNodalGraph
                                 ElseIf intCellCount = 0 Then
                                     sbHtml.Append("<tr><td align=""left"">")
                                 End If
-                                sbHtml.Append("<div width=""450px"" height=""450px"" id=""" & fileName & """ ><EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
+                                sbHtml.Append("<div width=""450px"" height=""450px"" id=""" & containerId & """ ><EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                                 & " quality=""high"" wmode=""transparent"" bgcolor=""#FFFFFF""  width=""450px"" height=""450px"" menu=""false"" " _
                                 & "NAME=""line-chart"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
 
@@ -470,7 +470,7 @@ Partial Class Graph_MMNodalGraph
         ddDisplayType.Items.Insert(0, New ListItem("--Select--", ""))
     End Sub
     Private Function GetTimePeriod(ByVal strTimePeriod As String) As String
-        Dim WeekOFYear As Integer = Math.Truncate(CInt(DateTime.Now.DayOfYear) / 7)
+        Dim WeekOFYear As Integer = Math.Truncate(DateTime.Now.DayOfYear / 7)
         If strTimePeriod = "I" Then
             Return strTimePeriod
         ElseIf strTimePeriod = "Y" Then
@@ -498,7 +498,7 @@ Partial Class Graph_MMNodalGraph
         ElseIf strTimePeriod = "W" Then
             ' The week number is DayOfYear / 7 rounded up. Day 15 gives 2.14, so week 3 and "03-"
             ' plus the year; day 14 gives exactly 2. Days 365 and 366 give 53.
-            Dim WeekYear As Integer = Math.Truncate(CInt(DateTime.Now.DayOfYear) / 7)
+            Dim WeekYear As Integer = Math.Truncate(DateTime.Now.DayOfYear / 7)
             WeekOFYear = IIf((DateTime.Now.DayOfYear / 7) > WeekYear, WeekYear + 1, WeekYear)
             If WeekOFYear < 10 Then
                 strTimePeriod = "0" & WeekOFYear & "-" & DateTime.Now.Year
@@ -575,7 +575,6 @@ Partial Class Graph_MMNodalGraph
         Dim intYear As Integer
         Dim intWeek As Integer
         Dim intWeekCounter As Integer
-        Dim strReturnTP As String
         Dim GridMonth As DateTime
         Dim GridWeek, GridYear As Integer
 
@@ -642,7 +641,7 @@ Partial Class Graph_MMNodalGraph
             myCal = myCulture.Calendar
             myCalendarWeekRule = myCulture.DateTimeFormat.CalendarWeekRule
             myFirstDayOfWeek = myCulture.DateTimeFormat.FirstDayOfWeek
-            intWeek = myCal.GetWeekOfYear(DateTime.Now, myCalendarWeekRule, myFirstDayOfWeek).ToString()
+            intWeek = myCal.GetWeekOfYear(DateTime.Now, myCalendarWeekRule, myFirstDayOfWeek)
             If intWeek < 10 Then
                 CurTP = "'0" & intWeek & "-" & intYear & "'"
             Else
@@ -674,8 +673,7 @@ Partial Class Graph_MMNodalGraph
             strParentTP = "'I'"
             CurTP = "'I'"
         End If
-        strReturnTP = strParentTP
-        Return strReturnTP
+        Return strParentTP
     End Function
     ''' <summary>
     ''' Default period list for the charts, in the same quoted form, with CurTP set to the current
@@ -691,7 +689,6 @@ Partial Class Graph_MMNodalGraph
         Dim intYear As Integer
         Dim intWeek As Integer
         Dim intWeekCounter As Integer
-        Dim strReturnTP As String
 
         dtDate = DateTime.Now
         intYear = dtDate.Year
@@ -739,7 +736,7 @@ Partial Class Graph_MMNodalGraph
             myCal = myCulture.Calendar
             myCalendarWeekRule = myCulture.DateTimeFormat.CalendarWeekRule
             myFirstDayOfWeek = myCulture.DateTimeFormat.FirstDayOfWeek
-            intWeek = myCal.GetWeekOfYear(DateTime.Now, myCalendarWeekRule, myFirstDayOfWeek).ToString()
+            intWeek = myCal.GetWeekOfYear(DateTime.Now, myCalendarWeekRule, myFirstDayOfWeek)
 
             If intWeek < 10 Then
                 CurTP = "'0" & intWeek & "-" & intYear & "'"
@@ -763,8 +760,7 @@ Partial Class Graph_MMNodalGraph
             strParentTP = "'I'"
             CurTP = "'I'"
         End If
-        strReturnTP = strParentTP
-        Return strReturnTP
+        Return strParentTP
     End Function
     ''' <summary>
     ''' Period list for a period picked in the dropdown, where ChangeTP is the item text. CurTP
@@ -774,7 +770,6 @@ Partial Class Graph_MMNodalGraph
         Dim strParentTP As String = ""
         Dim intCounter As Integer
         Dim intYear As Integer
-        Dim strReturnTP As String
 
         intYear = DateTime.Now.Year
         If TPList = "Y" Then
@@ -825,8 +820,7 @@ Partial Class Graph_MMNodalGraph
             strParentTP = "'I'"
             CurTP = "'I'"
         End If
-        strReturnTP = strParentTP
-        Return strReturnTP
+        Return strParentTP
     End Function
     ''' <summary>
     ''' Fixed colour per series index 1 to 20, so a column keeps its colour in every chart. Callers
@@ -894,7 +888,7 @@ Partial Class Graph_MMNodalGraph
         Dim dataRow() As DataRow
         Dim METArrStr As String
         Dim tblMMCOlumnDefData As DataTable
-        Dim strDataRowCount As Integer
+        Dim intGraphType As Integer
         Dim strColumnName, strColumnType As String
         Dim strColumnValue As Integer
         Dim dataRowColumn() As DataRow
@@ -941,9 +935,9 @@ Partial Class Graph_MMNodalGraph
                     ' Fill_DDDisplayType: 1 stack bar, 2 pie, 3 bar, 4 line, 5 grid. With no
                     ' column definitions this stays 0 and nothing is drawn.
                     If ddDisplayType.SelectedValue <> "" Then
-                        strDataRowCount = CInt(ddDisplayType.SelectedValue)
+                        intGraphType = CInt(ddDisplayType.SelectedValue)
                     Else
-                        strDataRowCount = CInt(hdnOriginalGraph.Value)
+                        intGraphType = CInt(hdnOriginalGraph.Value)
                     End If
                     If dataRow(intColumnCount).Item(1).ToString().Length >= 5 Then
                         If dataRow(intColumnCount).Item(1).ToString().Substring(0, 5) = "VALUE" Then
@@ -968,7 +962,7 @@ Partial Class Graph_MMNodalGraph
                     Dim numberSeries As String
                     Dim ds_XML As String
                     Dim filePath, filePath1 As String
-                    Dim fileName As String
+                    Dim containerId As String
                     Dim locationScript As String
                     Dim MinPrevTP, MaxNextTP As Integer
                     Dim Total_Columns As Double
@@ -985,7 +979,7 @@ Partial Class Graph_MMNodalGraph
                         tpList = TimePeriodList(tpList)
                     End If
 
-                    If strDataRowCount = 2 Then  '''''Pie chart
+                    If intGraphType = 2 Then  '''''Pie chart
                         ' If a period was chosen, or the graph was first shown as a line chart,
                         ' every period in tpList is queried and the totals below add them up.
                         ' Otherwise only the current period in CurTP is queried.
@@ -1045,7 +1039,7 @@ Partial Class Graph_MMNodalGraph
 
                             ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\PieChart" & intChartCount.ToString() & i.ToString() & UserID & tabNo & ".xml"
                             filePath = "../Controls/XMLReport/PieChart" & intChartCount.ToString() & i.ToString() & UserID & tabNo & ".xml"
-                            fileName = "Pie_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & i & "_" & dt1.Rows.Count
+                            containerId = "Pie_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & i & "_" & dt1.Rows.Count
                             If (File.Exists(ds_XML)) Then
                                 File.Delete(ds_XML)
                             End If
@@ -1056,7 +1050,7 @@ Partial Class Graph_MMNodalGraph
                                 sbHtml.Append("<tr><td align=""left"">")
                             End If
 
-                            sbHtml.Append("<div width=""400px"" height=""260px"" id=""" & fileName & """ ><EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filePath & """" & " quality=high bgcolor=#FFFFFF " & " width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" TYPE=""application/x-shockwave-flash""></EMBED></div>")
+                            sbHtml.Append("<div width=""400px"" height=""260px"" id=""" & containerId & """ ><EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filePath & """" & " quality=high bgcolor=#FFFFFF " & " width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" TYPE=""application/x-shockwave-flash""></EMBED></div>")
 
                             intCellCount += 1
 
@@ -1069,7 +1063,7 @@ Partial Class Graph_MMNodalGraph
 
 
                         Next
-                    ElseIf strDataRowCount = 3 Or strDataRowCount = 1 Then  '''''Bar chart, or stack bar (1) of the same data
+                    ElseIf intGraphType = 3 Or intGraphType = 1 Then  '''''Bar chart, or stack bar (1) of the same data
                         ' Same period choice as in the pie branch.
                         If hdnTPChanged.Value = 1 Then
                             dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
@@ -1130,7 +1124,7 @@ Partial Class Graph_MMNodalGraph
 
                             ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\BarChart" & intChartCount.ToString() & UserID & tabNo & ".xml"
                             filePath = "../Controls/XMLReport/BarChart" & intChartCount.ToString() & UserID & tabNo & ".xml"
-                            fileName = "Bar_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
+                            containerId = "Bar_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
                             If (File.Exists(ds_XML)) Then
                                 File.Delete(ds_XML)
                             End If
@@ -1141,8 +1135,8 @@ Partial Class Graph_MMNodalGraph
                                 sbHtml.Append("<tr><td align=""left"">")
                             End If
 
-                            sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & fileName & """ >" _
-                            & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(strDataRowCount = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
+                            sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & containerId & """ >" _
+                            & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                        & " quality=high bgcolor=#FFFFFF menu=""false""  wmode=""transparent"" width=""450px"" height=""400px"" " _
                        & "NAME=""FusionCharts"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
 
@@ -1156,7 +1150,7 @@ Partial Class Graph_MMNodalGraph
                             End If
                         End If
 
-                    ElseIf strDataRowCount = 5 Then  '''''Grid
+                    ElseIf intGraphType = 5 Then  '''''Grid
                         ' Same period choice as in the pie branch.
                         If hdnTPChanged.Value = 1 Then
                             dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
@@ -1191,7 +1185,7 @@ Partial Class Graph_MMNodalGraph
 
                         Dim tpListArr As Array
 
-                        fileName = "Grid_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
+                        containerId = "Grid_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
                         If dt1.Rows.Count > 0 Then
 
                             If intCellCount = 1 Then
@@ -1200,7 +1194,7 @@ Partial Class Graph_MMNodalGraph
                                 sbHtml.Append("<tr><td align=""left"">")
                             End If
 
-                            sbHtml.Append("<br><div width=""400px"" height=""260px"" id=""" & fileName & """  style=""position:relative;""><table >")
+                            sbHtml.Append("<br><div width=""400px"" height=""260px"" id=""" & containerId & """  style=""position:relative;""><table >")
                             ' No period heading for the 'I' period; quotes are removed for the
                             ' heading text.
                             If CurTP <> "'I'" Then
@@ -1248,7 +1242,7 @@ Partial Class Graph_MMNodalGraph
                             End If
                         End If
 
-                    ElseIf strDataRowCount = 4 Then  '''''Line chart
+                    ElseIf intGraphType = 4 Then  '''''Line chart
 
                         ' The line chart always uses the full tpList, whether it came from
                         ' ChangeTPList or TimePeriodList.
@@ -1296,7 +1290,7 @@ Partial Class Graph_MMNodalGraph
 
                                 ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\LineChart" & intChartCount.ToString() & UserID & tabNo & nodeArrayCount & ".xml"
                                 filePath = "../Controls/XMLReport/LineChart" & intChartCount.ToString() & UserID & tabNo & nodeArrayCount & ".xml"
-                                fileName = "Line_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & nodeArrayCount & "_" & NodeArrayList.Count
+                                containerId = "Line_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & nodeArrayCount & "_" & NodeArrayList.Count
                                 If (File.Exists(ds_XML)) Then
                                     File.Delete(ds_XML)
                                 End If
@@ -1306,7 +1300,7 @@ Partial Class Graph_MMNodalGraph
                                 ElseIf intCellCount = 0 Then
                                     sbHtml.Append("<tr><td align=""left"">")
                                 End If
-                                sbHtml.Append("<div width=""450px"" height=""450px"" id=""" & fileName & """ ><EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
+                                sbHtml.Append("<div width=""450px"" height=""450px"" id=""" & containerId & """ ><EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                                 & " quality=""high"" wmode=""transparent"" bgcolor=""#FFFFFF""  width=""450px"" height=""450px"" menu=""false"" " _
                                 & "NAME=""line-chart"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
 
@@ -1344,7 +1338,7 @@ Partial Class Graph_MMNodalGraph
         Dim dataRow() As DataRow
         Dim METArrStr As String
         Dim tblMMCOlumnDefData As DataTable
-        Dim strDataRowCount As Integer
+        Dim intGraphType As Integer
         Dim strColumnName, strColumnType As String
         Dim strColumnValue As Integer
         Dim dataRowColumn() As DataRow
@@ -1386,9 +1380,9 @@ Partial Class Graph_MMNodalGraph
                 dataRow = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
                 For intColumnCount As Integer = 0 To dataRow.Length - 1
                     If ddDisplayType.SelectedValue <> "" Then
-                        strDataRowCount = CInt(ddDisplayType.SelectedValue)
+                        intGraphType = CInt(ddDisplayType.SelectedValue)
                     Else
-                        strDataRowCount = CInt(hdnOriginalGraph.Value)
+                        intGraphType = CInt(hdnOriginalGraph.Value)
                     End If
 
                     If dataRow(intColumnCount).Item(1).ToString().Length >= 5 Then
@@ -1414,7 +1408,7 @@ Partial Class Graph_MMNodalGraph
                     Dim numberSeries As String
                     Dim ds_XML As String
                     Dim filePath, filePath1 As String
-                    Dim fileName As String
+                    Dim containerId As String
                     Dim locationScript As String
                     Dim MinPrevTP, MaxNextTP As Integer
                     Dim Total_Columns As Double
@@ -1426,7 +1420,7 @@ Partial Class Graph_MMNodalGraph
                     ' picked.
                     tpList = ChangeTPList(tpList, ddTimePeriod.SelectedItem.Text)
 
-                    If strDataRowCount = 2 Then  '''''Pie chart
+                    If intGraphType = 2 Then  '''''Pie chart
                         ' The per-node totals here add up only the rows of the picked period.
                         dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
                         dt1 = dt.Clone
@@ -1468,7 +1462,7 @@ Partial Class Graph_MMNodalGraph
 
                             ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\PieChart" & intChartCount.ToString() & i.ToString() & UserID & tabNo & ".xml"
                             filePath = "../Controls/XMLReport/PieChart" & intChartCount.ToString() & i.ToString() & UserID & tabNo & ".xml"
-                            fileName = "Pie_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & i & "_" & dt1.Rows.Count
+                            containerId = "Pie_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & i & "_" & dt1.Rows.Count
                             If (File.Exists(ds_XML)) Then
                                 File.Delete(ds_XML)
                             End If
@@ -1479,7 +1473,7 @@ Partial Class Graph_MMNodalGraph
                                 sbHtml.Append("<tr><td align=""left"">")
                             End If
 
-                            sbHtml.Append("<div width=""400px"" height=""260px"" id=""" & fileName & """ ><EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filePath & """" & " quality=high bgcolor=#FFFFFF " & " width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" TYPE=""application/x-shockwave-flash""></EMBED></div>")
+                            sbHtml.Append("<div width=""400px"" height=""260px"" id=""" & containerId & """ ><EMBED src=""../Controls/XMLReport/Max_charts/pie-chart.swf"" wmode=""transparent"" menu=""false"" FlashVars=""&dataURL=" & filePath & """" & " quality=high bgcolor=#FFFFFF " & " width=""400px"" height=""260px"" NAME=""FC_2_3_Pie3D"" ALIGN="""" TYPE=""application/x-shockwave-flash""></EMBED></div>")
 
                             intCellCount += 1
 
@@ -1492,7 +1486,7 @@ Partial Class Graph_MMNodalGraph
 
 
                         Next
-                    ElseIf strDataRowCount = 3 Or strDataRowCount = 1 Then  '''''Bar chart, or stack bar (1) of the same data
+                    ElseIf intGraphType = 3 Or intGraphType = 1 Then  '''''Bar chart, or stack bar (1) of the same data
                         dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
                         dt1 = dt.Clone
                         Dim NodeArrayList As New ArrayList
@@ -1541,7 +1535,7 @@ Partial Class Graph_MMNodalGraph
 
                             ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\BarChart" & intChartCount.ToString() & UserID & tabNo & ".xml"
                             filePath = "../Controls/XMLReport/BarChart" & intChartCount.ToString() & UserID & tabNo & ".xml"
-                            fileName = "Bar_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
+                            containerId = "Bar_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
                             If (File.Exists(ds_XML)) Then
                                 File.Delete(ds_XML)
                             End If
@@ -1552,8 +1546,8 @@ Partial Class Graph_MMNodalGraph
                                 sbHtml.Append("<tr><td align=""left"">")
                             End If
 
-                            sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & fileName & """ >" _
-                            & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(strDataRowCount = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
+                            sbHtml.Append("<div width=""450px"" height=""400px"" id=""" & containerId & """ >" _
+                            & "<EMBED src=""../Controls/XMLReport/Max_charts/" & IIf(intGraphType = 1, "stackbar", "bar") & "-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                        & " quality=high bgcolor=#FFFFFF menu=""false""  wmode=""transparent"" width=""450px"" height=""400px"" " _
                        & "NAME=""FusionCharts"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
 
@@ -1567,7 +1561,7 @@ Partial Class Graph_MMNodalGraph
                             End If
                         End If
 
-                    ElseIf strDataRowCount = 5 Then  '''''Grid
+                    ElseIf intGraphType = 5 Then  '''''Grid
 
                         ' hdnTPChanged was set to 1 at the top of this handler, so the first
                         ' branch is the one taken.
@@ -1602,7 +1596,7 @@ Partial Class Graph_MMNodalGraph
 
                         Dim tpListArr As Array
 
-                        fileName = "Grid_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
+                        containerId = "Grid_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo
                         If dt1.Rows.Count > 0 Then
 
                             If intCellCount = 1 Then
@@ -1611,7 +1605,7 @@ Partial Class Graph_MMNodalGraph
                                 sbHtml.Append("<tr><td align=""left"">")
                             End If
 
-                            sbHtml.Append("<br><div width=""400px"" height=""260px"" id=""" & fileName & """  style=""position:relative;""><table >")
+                            sbHtml.Append("<br><div width=""400px"" height=""260px"" id=""" & containerId & """  style=""position:relative;""><table >")
                             If CurTP <> "'I'" Then
                                 sbHtml.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & dataRow.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
                             End If
@@ -1657,7 +1651,7 @@ Partial Class Graph_MMNodalGraph
                             End If
                         End If
 
-                    ElseIf strDataRowCount = 4 Then  '''''Line chart
+                    ElseIf intGraphType = 4 Then  '''''Line chart
 
                         dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
 
@@ -1703,7 +1697,7 @@ Partial Class Graph_MMNodalGraph
 
                                 ds_XML = System.AppDomain.CurrentDomain.BaseDirectory() & "Controls\XMLReport\LineChart" & intChartCount.ToString() & UserID & tabNo & nodeArrayCount & ".xml"
                                 filePath = "../Controls/XMLReport/LineChart" & intChartCount.ToString() & UserID & tabNo & nodeArrayCount & ".xml"
-                                fileName = "Line_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & nodeArrayCount & "_" & NodeArrayList.Count
+                                containerId = "Line_" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "_" & tabNo & "_" & nodeArrayCount & "_" & NodeArrayList.Count
                                 If (File.Exists(ds_XML)) Then
                                     File.Delete(ds_XML)
                                 End If
@@ -1713,7 +1707,7 @@ Partial Class Graph_MMNodalGraph
                                 ElseIf intCellCount = 0 Then
                                     sbHtml.Append("<tr><td align=""left"">")
                                 End If
-                                sbHtml.Append("<div width=""450px"" height=""450px"" id=""" & fileName & """ ><EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
+                                sbHtml.Append("<div width=""450px"" height=""450px"" id=""" & containerId & """ ><EMBED src=""../Controls/XMLReport/Max_charts/line-chart.swf"" FlashVars=""&dataURL=" & filePath & """" _
                                 & " quality=""high"" wmode=""transparent"" bgcolor=""#FFFFFF""  width=""450px"" height=""450px"" menu=""false"" " _
                                 & "NAME=""line-chart"" ALIGN="""" TYPE=""application/x-shockwave-flash"" ></EMBED></div>")
 
