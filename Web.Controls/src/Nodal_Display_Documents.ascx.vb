@@ -702,10 +702,10 @@ Partial Class Nodal_Display_Documents
     Private Sub PopulateGrantedDocument()
         Dim DocList As New ArrayList
         Dim tb As DataTable
-        Dim tb2 As DataTable = XMLDoc.XMLGridDataString(CStr(UserID), Nothing)
-        Dim tb3 As DataTable = oCommonFunction.SEL_GRANTED_RESOURCE_FOR_USER(CStr(UserID), "D")
+        Dim UserNodes As DataTable = XMLDoc.XMLGridDataString(CStr(UserID), Nothing)
+        Dim DocGrants As DataTable = oCommonFunction.SEL_GRANTED_RESOURCE_FOR_USER(CStr(UserID), "D")
 
-        For Each dr As DataRow In tb2.Rows
+        For Each dr As DataRow In UserNodes.Rows
             tb = oDocument.Select_Document_On_Nodes(dr("Node_Num"), Nothing)
             If Not tb Is Nothing Then
                 For i As Integer = 0 To tb.Rows.Count - 1
@@ -717,11 +717,11 @@ Partial Class Nodal_Display_Documents
         Next
 
         GrantedDocListQue = New Queue
-        If Not tb3 Is Nothing Then
-            For j As Integer = 0 To tb3.Rows.Count - 1
+        If Not DocGrants Is Nothing Then
+            For j As Integer = 0 To DocGrants.Rows.Count - 1
                 'Check whether the document no from the grant table exists in DOCList Items
-                If DocList.IndexOf(CType(tb3.Rows(j)("GRANT_REF"), Integer)) = -1 Then
-                    GrantedDocListQue.Enqueue(tb3.Rows(j)("GRANT_REF"))
+                If DocList.IndexOf(CType(DocGrants.Rows(j)("GRANT_REF"), Integer)) = -1 Then
+                    GrantedDocListQue.Enqueue(DocGrants.Rows(j)("GRANT_REF"))
                 End If
             Next
         End If
