@@ -552,7 +552,7 @@ Partial Class Nodal_Display_Documents
     Private Sub SetActionImage(ByRef dg As DocGrid, ByRef dt As DataTable)
         Dim ActionImg As New System.Web.UI.Control, hasLastAction As Boolean = False, dcol As DataColumnCollection = dt.Columns
         Dim mycolumn As DataColumn
-        Dim DocGreenEyeImg, DocReadInImg, DocPropImg, DocCheckInImg, DocCheckOutImg, GreenGrantImg As ImageButton
+        Dim DocBlueEyeImg, DocReadInImg, DocPropImg, DocCheckInImg, DocCheckOutImg, GreenGrantImg As ImageButton
         ' Adding different Image Button in the Action image Column
 
         For Each mycolumn In dcol
@@ -562,12 +562,12 @@ Partial Class Nodal_Display_Documents
             End If
         Next
 
-        DocGreenEyeImg = New ImageButton
+        DocBlueEyeImg = New ImageButton
         ' MMDocGrd_ImageClick dispatches on these IDs, so renaming one breaks its redirect.
-        DocGreenEyeImg.ID = "MMBlueEyeImg"
-        DocGreenEyeImg.ImageUrl = "~/images/eye_Icon.gif"
-        DocGreenEyeImg.ToolTip = "Click to watch document "
-        ActionImg.Controls.Add(DocGreenEyeImg)
+        DocBlueEyeImg.ID = "MMBlueEyeImg"
+        DocBlueEyeImg.ImageUrl = "~/images/eye_Icon.gif"
+        DocBlueEyeImg.ToolTip = "Click to watch document "
+        ActionImg.Controls.Add(DocBlueEyeImg)
         DocReadInImg = New ImageButton
         DocReadInImg.ID = "MMReadInImg"
         DocReadInImg.ImageUrl = "~/images/book_Icon.gif"
