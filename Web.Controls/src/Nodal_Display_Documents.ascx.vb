@@ -299,9 +299,9 @@ Partial Class Nodal_Display_Documents
     ''' descendant from NodeArrQue. It expects TraverseNodeTreeForNode to have filled the queue.
     ''' </summary>
     Private Sub CreateDataItemForDocGid()
-        Dim CurrPath As String, mySearch As CommonFunctions, DocNum As Integer, tb As DataTable, _
+        Dim CurrPath As String, myCommonFunctions As CommonFunctions, DocNum As Integer, tb As DataTable, _
         ParentDs As DataRow, HeaderDG As DocGrid, SearchAL As ArrayList
-        mySearch = New CommonFunctions(Provider, Connection)
+        myCommonFunctions = New CommonFunctions(Provider, Connection)
         CurrPath = " "
 
         'Add columns into SharedChildDoc
@@ -327,7 +327,7 @@ Partial Class Nodal_Display_Documents
         Next
 
         ' The node must have an info row. Rows(0) on an empty result throws.
-        ParentDs = mySearch.SELECT_MMNODES_INFO_FOR_NODE(drpDocumentAccess.SelectedValue).Rows(0)
+        ParentDs = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(drpDocumentAccess.SelectedValue).Rows(0)
         CurrPath = ParentDs("Node_Desc")
         ' The selected node's own grid is added only when it has documents. Child nodes with no
         ' documents still get a header grid.
@@ -338,7 +338,7 @@ Partial Class Nodal_Display_Documents
 
             AddHandler HeaderDG.ImageClick, AddressOf Me.MMDocGrd_ImageClick
             AddHandler HeaderDG.ICommand, AddressOf Me.MMDocGrd_ICommand
-            ParentDs = mySearch.SELECT_MMNODES_INFO_FOR_NODE(drpDocumentAccess.SelectedValue).Rows(0)
+            ParentDs = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(drpDocumentAccess.SelectedValue).Rows(0)
 
 
             DocNum = tb.Rows.Count
@@ -369,7 +369,7 @@ Partial Class Nodal_Display_Documents
                 NodeNumArr = NodeNumStr.Split(",")
                 CurrPath = ""
                 For l = 0 To NodeNumArr.Length - 1
-                    ParentDs = mySearch.SELECT_MMNODES_INFO_FOR_NODE(CType(NodeNumArr(l), Integer)).Rows(0)
+                    ParentDs = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(CType(NodeNumArr(l), Integer)).Rows(0)
                     ' Joins node descriptions root first. Example: "5,7,8" gives
                     ' "Root->Sub->Leaf". The first segment gets no arrow.
                     If Trim(CurrPath).Length > 0 Then
@@ -421,9 +421,9 @@ Partial Class Nodal_Display_Documents
     ''' of the dropdown.
     ''' </summary>
     Private Sub CreateDataItemForDocGid_Nodal()
-        Dim CurrPath As String, mySearch As CommonFunctions, DocNum As Integer, tb As DataTable, _
+        Dim CurrPath As String, myCommonFunctions As CommonFunctions, DocNum As Integer, tb As DataTable, _
         ParentDs As DataRow, HeaderDG As DocGrid, SearchAL As ArrayList
-        mySearch = New CommonFunctions(Provider, Connection)
+        myCommonFunctions = New CommonFunctions(Provider, Connection)
         CurrPath = " "
 
         Dim arr As Array, i, j, k As Integer, NodeNumStr As String, NodeNumArr() As String, l As Integer, m As Integer
@@ -443,7 +443,7 @@ Partial Class Nodal_Display_Documents
         Next
 
         ' A node with no info row (an unknown id, or 0) keeps the blank path.
-        ParentDs = mySearch.SELECT_MMNODES_INFO_FOR_NODE(Nodal_Id).Select().FirstOrDefault()
+        ParentDs = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(Nodal_Id).Select().FirstOrDefault()
         If ParentDs IsNot Nothing Then CurrPath = ParentDs("Node_Desc")
         If tb.Rows.Count > 0 Then
 
@@ -452,7 +452,7 @@ Partial Class Nodal_Display_Documents
 
             AddHandler HeaderDG.ImageClick, AddressOf Me.MMDocGrd_ImageClick
             AddHandler HeaderDG.ICommand, AddressOf Me.MMDocGrd_ICommand
-            ParentDs = mySearch.SELECT_MMNODES_INFO_FOR_NODE(Nodal_Id).Select().FirstOrDefault()
+            ParentDs = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(Nodal_Id).Select().FirstOrDefault()
 
 
             DocNum = tb.Rows.Count
@@ -479,7 +479,7 @@ Partial Class Nodal_Display_Documents
                 NodeNumArr = NodeNumStr.Split(",")
                 CurrPath = ""
                 For l = 0 To NodeNumArr.Length - 1
-                    ParentDs = mySearch.SELECT_MMNODES_INFO_FOR_NODE(CType(NodeNumArr(l), Integer)).Rows(0)
+                    ParentDs = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(CType(NodeNumArr(l), Integer)).Rows(0)
                     If Trim(CurrPath).Length > 0 Then
 
                         CurrPath = CurrPath & "->" & ParentDs("Node_Desc")
