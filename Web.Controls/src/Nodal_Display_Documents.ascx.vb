@@ -78,19 +78,19 @@ Partial Class Nodal_Display_Documents
             ' is unchanged they are rebuilt here; their button events can only be raised on
             ' recreated controls. When the selection has changed,
             ' drpDocumentAccess_SelectedIndexChanged builds the new view after Load instead.
-            If drpDocumentAccess.SelectedValue.ToString = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-1" Then
+            If drpDocumentAccess.SelectedValue = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-1" Then
                 ShowDocCheckedOutToMe()
-            ElseIf drpDocumentAccess.SelectedValue.ToString = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-2" Then
+            ElseIf drpDocumentAccess.SelectedValue = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-2" Then
                 ShowDocCreatedByMe()
-            ElseIf drpDocumentAccess.SelectedValue.ToString = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-3" Then
+            ElseIf drpDocumentAccess.SelectedValue = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-3" Then
                 ShowDocLastSubmittedByMe()
-            ElseIf drpDocumentAccess.SelectedValue.ToString = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-4" Then
+            ElseIf drpDocumentAccess.SelectedValue = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-4" Then
                 ShowDocNeedToReviewApprove()
-            ElseIf drpDocumentAccess.SelectedValue.ToString = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-5" Then
+            ElseIf drpDocumentAccess.SelectedValue = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-5" Then
                 ShowDocForTheNode()
-            ElseIf drpDocumentAccess.SelectedValue.ToString = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-6" Then
+            ElseIf drpDocumentAccess.SelectedValue = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-6" Then
                 ShowGrantedDocument()
-            ElseIf drpDocumentAccess.SelectedValue.ToString = CStr(ViewState("DocumentNode")) Then
+            ElseIf drpDocumentAccess.SelectedValue = CStr(ViewState("DocumentNode")) Then
                 TraverseNodeTreeForNode()
             End If
 
@@ -873,7 +873,7 @@ Partial Class Nodal_Display_Documents
 
                 strTemplate = "No Synopsis"
 
-                strTemplate = oCommonFunction.GetDocumentSynopsis(CInt(CInt(e.Item.DataItem(0)).ToString))
+                strTemplate = oCommonFunction.GetDocumentSynopsis(CInt(e.Item.DataItem(0)))
                 If Not strTemplate Is Nothing Then
                     ' An empty or missing synopsis falls back to "No Synopsis" as the row tooltip.
                     e.Item.ToolTip = IIf(strTemplate.Length > 0, strTemplate, "No Synopsis")
