@@ -733,11 +733,7 @@ Partial Class Nodal_Display_Documents
     ''' 'X.aspx?Type=D&amp;RefNo=12','','width=400,height=300,status=no,...'.
     ''' </summary>
     Private Function CreateScript(ByVal URL As String, ByVal Height As Integer, ByVal Width As Integer, ByVal Type As String, ByVal RefNo As Integer, Optional ByVal GridItemID As String = "") As String
-        Dim strJavascript As String = ""
-
-        strJavascript = "'" & URL & "?Type=" & Type & "&RefNo=" & RefNo & "','','width=" & Width & ",height=" & Height & ",status=no,toolbar=0,location=0,menubar=0,titlebar=0,resizable=0,addressbar=0';"
-
-        CreateScript = strJavascript
+        CreateScript = "'" & URL & "?Type=" & Type & "&RefNo=" & RefNo & "','','width=" & Width & ",height=" & Height & ",status=no,toolbar=0,location=0,menubar=0,titlebar=0,resizable=0,addressbar=0';"
 
     End Function
 #End Region
