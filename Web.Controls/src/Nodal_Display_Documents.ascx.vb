@@ -300,7 +300,7 @@ Partial Class Nodal_Display_Documents
     ''' </summary>
     Private Sub CreateDataItemForDocGid()
         Dim CurrPath As String, myCommonFunctions As CommonFunctions, DocNum As Integer, tb As DataTable, _
-        ParentDs As DataRow, HeaderDG As DocGrid, SearchAL As ArrayList
+        NodeInfoRow As DataRow, HeaderDG As DocGrid, SearchAL As ArrayList
         myCommonFunctions = New CommonFunctions(Provider, Connection)
         CurrPath = " "
 
@@ -327,8 +327,8 @@ Partial Class Nodal_Display_Documents
         Next
 
         ' The node must have an info row. Rows(0) on an empty result throws.
-        ParentDs = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(drpDocumentAccess.SelectedValue).Rows(0)
-        CurrPath = ParentDs("Node_Desc")
+        NodeInfoRow = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(drpDocumentAccess.SelectedValue).Rows(0)
+        CurrPath = NodeInfoRow("Node_Desc")
         ' The selected node's own grid is added only when it has documents. Child nodes with no
         ' documents still get a header grid.
         If tb.Rows.Count > 0 Then
@@ -338,7 +338,7 @@ Partial Class Nodal_Display_Documents
 
             AddHandler HeaderDG.ImageClick, AddressOf Me.MMDocGrd_ImageClick
             AddHandler HeaderDG.ICommand, AddressOf Me.MMDocGrd_ICommand
-            ParentDs = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(drpDocumentAccess.SelectedValue).Rows(0)
+            NodeInfoRow = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(drpDocumentAccess.SelectedValue).Rows(0)
 
 
             DocNum = tb.Rows.Count
@@ -369,15 +369,15 @@ Partial Class Nodal_Display_Documents
                 NodeNumArr = NodeNumStr.Split(",")
                 CurrPath = ""
                 For l = 0 To NodeNumArr.Length - 1
-                    ParentDs = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(CType(NodeNumArr(l), Integer)).Rows(0)
+                    NodeInfoRow = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(CType(NodeNumArr(l), Integer)).Rows(0)
                     ' Joins node descriptions root first. Example: "5,7,8" gives
                     ' "Root->Sub->Leaf". The first segment gets no arrow.
                     If Trim(CurrPath).Length > 0 Then
 
-                        CurrPath = CurrPath & "->" & ParentDs("Node_Desc")
+                        CurrPath = CurrPath & "->" & NodeInfoRow("Node_Desc")
 
                     Else
-                        CurrPath = ParentDs("Node_Desc")
+                        CurrPath = NodeInfoRow("Node_Desc")
                     End If
                 Next
 
@@ -422,7 +422,7 @@ Partial Class Nodal_Display_Documents
     ''' </summary>
     Private Sub CreateDataItemForDocGid_Nodal()
         Dim CurrPath As String, myCommonFunctions As CommonFunctions, DocNum As Integer, tb As DataTable, _
-        ParentDs As DataRow, HeaderDG As DocGrid, SearchAL As ArrayList
+        NodeInfoRow As DataRow, HeaderDG As DocGrid, SearchAL As ArrayList
         myCommonFunctions = New CommonFunctions(Provider, Connection)
         CurrPath = " "
 
@@ -443,8 +443,8 @@ Partial Class Nodal_Display_Documents
         Next
 
         ' A node with no info row (an unknown id, or 0) keeps the blank path.
-        ParentDs = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(Nodal_Id).Select().FirstOrDefault()
-        If ParentDs IsNot Nothing Then CurrPath = ParentDs("Node_Desc")
+        NodeInfoRow = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(Nodal_Id).Select().FirstOrDefault()
+        If NodeInfoRow IsNot Nothing Then CurrPath = NodeInfoRow("Node_Desc")
         If tb.Rows.Count > 0 Then
 
 
@@ -452,7 +452,7 @@ Partial Class Nodal_Display_Documents
 
             AddHandler HeaderDG.ImageClick, AddressOf Me.MMDocGrd_ImageClick
             AddHandler HeaderDG.ICommand, AddressOf Me.MMDocGrd_ICommand
-            ParentDs = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(Nodal_Id).Select().FirstOrDefault()
+            NodeInfoRow = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(Nodal_Id).Select().FirstOrDefault()
 
 
             DocNum = tb.Rows.Count
@@ -479,13 +479,13 @@ Partial Class Nodal_Display_Documents
                 NodeNumArr = NodeNumStr.Split(",")
                 CurrPath = ""
                 For l = 0 To NodeNumArr.Length - 1
-                    ParentDs = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(CType(NodeNumArr(l), Integer)).Rows(0)
+                    NodeInfoRow = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(CType(NodeNumArr(l), Integer)).Rows(0)
                     If Trim(CurrPath).Length > 0 Then
 
-                        CurrPath = CurrPath & "->" & ParentDs("Node_Desc")
+                        CurrPath = CurrPath & "->" & NodeInfoRow("Node_Desc")
 
                     Else
-                        CurrPath = ParentDs("Node_Desc")
+                        CurrPath = NodeInfoRow("Node_Desc")
                     End If
                 Next
                 If drpDocumentType.SelectedValue = "-1" Then
