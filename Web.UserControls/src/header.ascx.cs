@@ -13,7 +13,7 @@ public partial class includes_header : System.Web.UI.UserControl {
     private MM_CommonFunctions.CommonFunctions ObjCommon;
     protected string sHTMLFile;
     
-    private MM_User.Authentication oFunction;
+    private MM_User.Authentication oAuthentication;
     private MM_User.User oUser;
     private string UserID;
     
@@ -35,7 +35,7 @@ public partial class includes_header : System.Web.UI.UserControl {
     protected void Logout_Click(object sender, ImageClickEventArgs e)
     {
         // UserID is the forms identity name from Page_Load and must convert to an int here.
-        oFunction.Update_MMUser_LoginTime(Convert.ToInt32(UserID), DateAndTime.Now);
+        oAuthentication.Update_MMUser_LoginTime(Convert.ToInt32(UserID), DateAndTime.Now);
         Session.Abandon();
         FormsAuthentication.SignOut();
         Response.Redirect(  "login.aspx");
@@ -47,7 +47,7 @@ public partial class includes_header : System.Web.UI.UserControl {
         string szProvider, szConnection;
         szProvider = ConfigurationManager.AppSettings["Provider"];
         szConnection = ConfigurationManager.AppSettings["ConnectionString"];
-        oFunction = new MM_User.Authentication(szProvider, szConnection);
+        oAuthentication = new MM_User.Authentication(szProvider, szConnection);
         UserID = this.Page.User.Identity.Name;
         // The control registers with AjaxPro so its type is exposed to client script.
         Utility.RegisterTypeForAjax(typeof(includes_header));

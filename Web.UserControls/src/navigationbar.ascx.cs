@@ -10,7 +10,7 @@ using Microsoft.VisualBasic;
 public partial class navigationbar : System.Web.UI.UserControl {
     protected string UserType;
     private int UserID;
-    private MM_User.Authentication oFunction;
+    private MM_User.Authentication oAuthentication;
     private MM_User.User oUser;
 
     protected void Page_Load(object sender, System.EventArgs e) {
@@ -18,7 +18,7 @@ public partial class navigationbar : System.Web.UI.UserControl {
         string szProvider, szConnection;
         szProvider = ConfigurationManager.AppSettings["Provider"];
         szConnection = ConfigurationManager.AppSettings["ConnectionString"];
-        oFunction = new MM_User.Authentication(szProvider, szConnection);
+        oAuthentication = new MM_User.Authentication(szProvider, szConnection);
 
         // A missing UserType means the session has expired or was never set, so the forms ticket
         // is cleared too and the user is sent back to sign in.
@@ -52,7 +52,7 @@ public partial class navigationbar : System.Web.UI.UserControl {
     {
         // The login time is recorded before the session is abandoned, while UserID from Page_Load
         // is still set.
-        oFunction.Update_MMUser_LoginTime(UserID, DateAndTime.Now);
+        oAuthentication.Update_MMUser_LoginTime(UserID, DateAndTime.Now);
         Session.Abandon();
         FormsAuthentication.SignOut();
         Response.Redirect("login.aspx");
