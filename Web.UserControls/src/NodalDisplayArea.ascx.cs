@@ -75,7 +75,7 @@ public partial class NodalDisplayArea : System.Web.UI.UserControl
                 imgNode.ImageUrl = "~/showimage.aspx";
                 // "1" marks that an icon exists and an empty value marks none, for use on the
                 // client.
-                ImgExist.Value = Convert.ToString(1);
+                ImgExist.Value = "1";
 
 
                 DataIconSyn.Close();
