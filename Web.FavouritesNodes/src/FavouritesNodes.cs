@@ -103,7 +103,7 @@ namespace My {
 }
 
 /// <summary>
-/// FavouritesNodes_MyDocuments 的摘要说明。
+/// The FavouritesNodes/MyDocuments.aspx page: the documents the signed-in user created.
 /// </summary>
 public class FavouritesNodes_MyDocuments : System.Web.UI.Page, System.Web.SessionState.IRequiresSessionState {
     [System.Runtime.CompilerServices.AccessedThroughPropertyAttribute("NodalDisplayArea")]
@@ -152,7 +152,7 @@ public class FavouritesNodes_MyDocuments : System.Web.UI.Page, System.Web.Sessio
 }
 
 /// <summary>
-/// FavouritesNodes_MyAlerts 的摘要说明。
+/// The FavouritesNodes/MyAlerts.aspx page: the signed-in user's alerts.
 /// </summary>
 public class FavouritesNodes_MyAlerts : System.Web.UI.Page, System.Web.SessionState.IRequiresSessionState {
     [System.Runtime.CompilerServices.AccessedThroughPropertyAttribute("NodalDisplayArea")]
@@ -189,7 +189,7 @@ public class FavouritesNodes_MyAlerts : System.Web.UI.Page, System.Web.SessionSt
 }
 
 /// <summary>
-/// FavouritesNodes_MyAction 的摘要说明。
+/// The FavouritesNodes/MyAction.aspx page: the node's name and the nodes the signed-in user controls.
 /// </summary>
 public class FavouritesNodes_MyAction : System.Web.UI.Page, System.Web.SessionState.IRequiresSessionState {
     [System.Runtime.CompilerServices.AccessedThroughPropertyAttribute("sNodeName")]
@@ -312,7 +312,7 @@ public class FavouritesNodes_MyAction : System.Web.UI.Page, System.Web.SessionSt
 }
 
 /// <summary>
-/// FavouritesNodes_MyInformation 的摘要说明。
+/// The FavouritesNodes/MyInformation.aspx page: the signed-in user's data tables.
 /// </summary>
 public class FavouritesNodes_MyInformation : System.Web.UI.Page, System.Web.SessionState.IRequiresSessionState {
     [System.Runtime.CompilerServices.AccessedThroughPropertyAttribute("NodalDisplayArea")]
