@@ -53,7 +53,7 @@ Public Class home
         ' Clears any node chosen on NodalDisplay, so the home page starts with no node selected.
         Session("NodalID") = Nothing
 
-        Dim stringval As String
+        Dim StoredUserName As String
         Dim LastLogintime As String
 
         Dim PopDialog As Integer
@@ -61,7 +61,7 @@ Public Class home
         ' below still runs.
         Try
 
-            stringval = oUser.GetUserNameForUserID(Session("UserID"))
+            StoredUserName = oUser.GetUserNameForUserID(Session("UserID"))
 
             LastLogintime = oUser.GetLastLoginTimeOfUser(Session("UserID"))
             ' An empty last-login value leaves createdetail unset, so the label ends right after
@@ -70,8 +70,8 @@ Public Class home
                 createdetail = Format(CDate(LastLogintime), "dd/MM/yyyy") + " at " + Format(CDate(LastLogintime), "HH:mm tt")
             End If
 
-            If Not stringval Is Nothing Then
-                username = stringval
+            If Not StoredUserName Is Nothing Then
+                username = StoredUserName
             End If
             lblUserdetail.Text = "Welcome to: " + username
 
