@@ -20,8 +20,7 @@ Partial Class MasterPage
     End Sub
     <AjaxPro.AjaxMethod()> _
     Public Function SessisonAbandoned() As String
-        Dim strCheck As String = ""
-        Return strCheck
+        Return ""
     End Function
 
 End Class
