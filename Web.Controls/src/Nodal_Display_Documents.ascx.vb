@@ -10,7 +10,6 @@ Imports MM_CustomControls
 Imports MM_Searches
 Imports MM_Matrix
 Imports MM_Document
-Imports MM_Alert
 Imports MM_CommonFunctions
 
 Partial Class Nodal_Display_Documents
@@ -79,19 +78,19 @@ Partial Class Nodal_Display_Documents
             ' is unchanged they are rebuilt here; their button events can only be raised on
             ' recreated controls. When the selection has changed,
             ' drpDocumentAccess_SelectedIndexChanged builds the new view after Load instead.
-            If drpDocumentAccess.SelectedValue.ToString = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-1" Then
+            If drpDocumentAccess.SelectedValue = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-1" Then
                 ShowDocCheckedOutToMe()
-            ElseIf drpDocumentAccess.SelectedValue.ToString = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-2" Then
+            ElseIf drpDocumentAccess.SelectedValue = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-2" Then
                 ShowDocCreatedByMe()
-            ElseIf drpDocumentAccess.SelectedValue.ToString = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-3" Then
+            ElseIf drpDocumentAccess.SelectedValue = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-3" Then
                 ShowDocLastSubmittedByMe()
-            ElseIf drpDocumentAccess.SelectedValue.ToString = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-4" Then
+            ElseIf drpDocumentAccess.SelectedValue = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-4" Then
                 ShowDocNeedToReviewApprove()
-            ElseIf drpDocumentAccess.SelectedValue.ToString = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-5" Then
+            ElseIf drpDocumentAccess.SelectedValue = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-5" Then
                 ShowDocForTheNode()
-            ElseIf drpDocumentAccess.SelectedValue.ToString = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-6" Then
+            ElseIf drpDocumentAccess.SelectedValue = CStr(ViewState("DocumentNode")) And ViewState("DocumentNode").ToString = "-6" Then
                 ShowGrantedDocument()
-            ElseIf drpDocumentAccess.SelectedValue.ToString = CStr(ViewState("DocumentNode")) Then
+            ElseIf drpDocumentAccess.SelectedValue = CStr(ViewState("DocumentNode")) Then
                 TraverseNodeTreeForNode()
             End If
 
@@ -300,9 +299,9 @@ Partial Class Nodal_Display_Documents
     ''' descendant from NodeArrQue. It expects TraverseNodeTreeForNode to have filled the queue.
     ''' </summary>
     Private Sub CreateDataItemForDocGid()
-        Dim CurrPath As String, mySearch As CommonFunctions, DocNum As Integer, tb As DataTable, _
-        ParentDs As DataRow, HeaderDG As DocGrid, SearchAL As ArrayList
-        mySearch = New CommonFunctions(Provider, Connection)
+        Dim CurrPath As String, myCommonFunctions As CommonFunctions, DocNum As Integer, tb As DataTable, _
+        NodeInfoRow As DataRow, HeaderDG As DocGrid, SearchAL As ArrayList
+        myCommonFunctions = New CommonFunctions(Provider, Connection)
         CurrPath = " "
 
         'Add columns into SharedChildDoc
@@ -328,8 +327,8 @@ Partial Class Nodal_Display_Documents
         Next
 
         ' The node must have an info row. Rows(0) on an empty result throws.
-        ParentDs = mySearch.SELECT_MMNODES_INFO_FOR_NODE(drpDocumentAccess.SelectedValue).Rows(0)
-        CurrPath = ParentDs("Node_Desc")
+        NodeInfoRow = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(drpDocumentAccess.SelectedValue).Rows(0)
+        CurrPath = NodeInfoRow("Node_Desc")
         ' The selected node's own grid is added only when it has documents. Child nodes with no
         ' documents still get a header grid.
         If tb.Rows.Count > 0 Then
@@ -339,7 +338,7 @@ Partial Class Nodal_Display_Documents
 
             AddHandler HeaderDG.ImageClick, AddressOf Me.MMDocGrd_ImageClick
             AddHandler HeaderDG.ICommand, AddressOf Me.MMDocGrd_ICommand
-            ParentDs = mySearch.SELECT_MMNODES_INFO_FOR_NODE(drpDocumentAccess.SelectedValue).Rows(0)
+            NodeInfoRow = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(drpDocumentAccess.SelectedValue).Rows(0)
 
 
             DocNum = tb.Rows.Count
@@ -370,15 +369,15 @@ Partial Class Nodal_Display_Documents
                 NodeNumArr = NodeNumStr.Split(",")
                 CurrPath = ""
                 For l = 0 To NodeNumArr.Length - 1
-                    ParentDs = mySearch.SELECT_MMNODES_INFO_FOR_NODE(CType(NodeNumArr(l), Integer)).Rows(0)
+                    NodeInfoRow = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(CType(NodeNumArr(l), Integer)).Rows(0)
                     ' Joins node descriptions root first. Example: "5,7,8" gives
                     ' "Root->Sub->Leaf". The first segment gets no arrow.
                     If Trim(CurrPath).Length > 0 Then
 
-                        CurrPath = CurrPath & "->" & ParentDs("Node_Desc")
+                        CurrPath = CurrPath & "->" & NodeInfoRow("Node_Desc")
 
                     Else
-                        CurrPath = ParentDs("Node_Desc")
+                        CurrPath = NodeInfoRow("Node_Desc")
                     End If
                 Next
 
@@ -422,9 +421,9 @@ Partial Class Nodal_Display_Documents
     ''' of the dropdown.
     ''' </summary>
     Private Sub CreateDataItemForDocGid_Nodal()
-        Dim CurrPath As String, mySearch As CommonFunctions, DocNum As Integer, tb As DataTable, _
-        ParentDs As DataRow, HeaderDG As DocGrid, SearchAL As ArrayList
-        mySearch = New CommonFunctions(Provider, Connection)
+        Dim CurrPath As String, myCommonFunctions As CommonFunctions, DocNum As Integer, tb As DataTable, _
+        NodeInfoRow As DataRow, HeaderDG As DocGrid, SearchAL As ArrayList
+        myCommonFunctions = New CommonFunctions(Provider, Connection)
         CurrPath = " "
 
         Dim arr As Array, i, j, k As Integer, NodeNumStr As String, NodeNumArr() As String, l As Integer, m As Integer
@@ -444,8 +443,8 @@ Partial Class Nodal_Display_Documents
         Next
 
         ' A node with no info row (an unknown id, or 0) keeps the blank path.
-        ParentDs = mySearch.SELECT_MMNODES_INFO_FOR_NODE(Nodal_Id).Select().FirstOrDefault()
-        If ParentDs IsNot Nothing Then CurrPath = ParentDs("Node_Desc")
+        NodeInfoRow = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(Nodal_Id).Select().FirstOrDefault()
+        If NodeInfoRow IsNot Nothing Then CurrPath = NodeInfoRow("Node_Desc")
         If tb.Rows.Count > 0 Then
 
 
@@ -453,7 +452,7 @@ Partial Class Nodal_Display_Documents
 
             AddHandler HeaderDG.ImageClick, AddressOf Me.MMDocGrd_ImageClick
             AddHandler HeaderDG.ICommand, AddressOf Me.MMDocGrd_ICommand
-            ParentDs = mySearch.SELECT_MMNODES_INFO_FOR_NODE(Nodal_Id).Select().FirstOrDefault()
+            NodeInfoRow = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(Nodal_Id).Select().FirstOrDefault()
 
 
             DocNum = tb.Rows.Count
@@ -480,13 +479,13 @@ Partial Class Nodal_Display_Documents
                 NodeNumArr = NodeNumStr.Split(",")
                 CurrPath = ""
                 For l = 0 To NodeNumArr.Length - 1
-                    ParentDs = mySearch.SELECT_MMNODES_INFO_FOR_NODE(CType(NodeNumArr(l), Integer)).Rows(0)
+                    NodeInfoRow = myCommonFunctions.SELECT_MMNODES_INFO_FOR_NODE(CType(NodeNumArr(l), Integer)).Rows(0)
                     If Trim(CurrPath).Length > 0 Then
 
-                        CurrPath = CurrPath & "->" & ParentDs("Node_Desc")
+                        CurrPath = CurrPath & "->" & NodeInfoRow("Node_Desc")
 
                     Else
-                        CurrPath = ParentDs("Node_Desc")
+                        CurrPath = NodeInfoRow("Node_Desc")
                     End If
                 Next
                 If drpDocumentType.SelectedValue = "-1" Then
@@ -553,7 +552,7 @@ Partial Class Nodal_Display_Documents
     Private Sub SetActionImage(ByRef dg As DocGrid, ByRef dt As DataTable)
         Dim ActionImg As New System.Web.UI.Control, hasLastAction As Boolean = False, dcol As DataColumnCollection = dt.Columns
         Dim mycolumn As DataColumn
-        Dim DocGreenEyeImg, DocReadInImg, DocPropImg, DocCheckInImg, DocCheckOutImg, GreenGrantImg As ImageButton
+        Dim DocBlueEyeImg, DocReadInImg, DocPropImg, DocCheckInImg, DocCheckOutImg, GreenGrantImg As ImageButton
         ' Adding different Image Button in the Action image Column
 
         For Each mycolumn In dcol
@@ -563,12 +562,12 @@ Partial Class Nodal_Display_Documents
             End If
         Next
 
-        DocGreenEyeImg = New ImageButton
+        DocBlueEyeImg = New ImageButton
         ' MMDocGrd_ImageClick dispatches on these IDs, so renaming one breaks its redirect.
-        DocGreenEyeImg.ID = "MMBlueEyeImg"
-        DocGreenEyeImg.ImageUrl = "~/images/eye_Icon.gif"
-        DocGreenEyeImg.ToolTip = "Click to watch document "
-        ActionImg.Controls.Add(DocGreenEyeImg)
+        DocBlueEyeImg.ID = "MMBlueEyeImg"
+        DocBlueEyeImg.ImageUrl = "~/images/eye_Icon.gif"
+        DocBlueEyeImg.ToolTip = "Click to watch document "
+        ActionImg.Controls.Add(DocBlueEyeImg)
         DocReadInImg = New ImageButton
         DocReadInImg.ID = "MMReadInImg"
         DocReadInImg.ImageUrl = "~/images/book_Icon.gif"
@@ -703,10 +702,10 @@ Partial Class Nodal_Display_Documents
     Private Sub PopulateGrantedDocument()
         Dim DocList As New ArrayList
         Dim tb As DataTable
-        Dim tb2 As DataTable = XMLDoc.XMLGridDataString(CStr(UserID), Nothing)
-        Dim tb3 As DataTable = oCommonFunction.SEL_GRANTED_RESOURCE_FOR_USER(CStr(UserID), "D")
+        Dim UserNodes As DataTable = XMLDoc.XMLGridDataString(CStr(UserID), Nothing)
+        Dim DocGrants As DataTable = oCommonFunction.SEL_GRANTED_RESOURCE_FOR_USER(CStr(UserID), "D")
 
-        For Each dr As DataRow In tb2.Rows
+        For Each dr As DataRow In UserNodes.Rows
             tb = oDocument.Select_Document_On_Nodes(dr("Node_Num"), Nothing)
             If Not tb Is Nothing Then
                 For i As Integer = 0 To tb.Rows.Count - 1
@@ -718,11 +717,11 @@ Partial Class Nodal_Display_Documents
         Next
 
         GrantedDocListQue = New Queue
-        If Not tb3 Is Nothing Then
-            For j As Integer = 0 To tb3.Rows.Count - 1
+        If Not DocGrants Is Nothing Then
+            For j As Integer = 0 To DocGrants.Rows.Count - 1
                 'Check whether the document no from the grant table exists in DOCList Items
-                If DocList.IndexOf(CType(tb3.Rows(j)("GRANT_REF"), Integer)) = -1 Then
-                    GrantedDocListQue.Enqueue(tb3.Rows(j)("GRANT_REF"))
+                If DocList.IndexOf(CType(DocGrants.Rows(j)("GRANT_REF"), Integer)) = -1 Then
+                    GrantedDocListQue.Enqueue(DocGrants.Rows(j)("GRANT_REF"))
                 End If
             Next
         End If
@@ -734,11 +733,7 @@ Partial Class Nodal_Display_Documents
     ''' 'X.aspx?Type=D&amp;RefNo=12','','width=400,height=300,status=no,...'.
     ''' </summary>
     Private Function CreateScript(ByVal URL As String, ByVal Height As Integer, ByVal Width As Integer, ByVal Type As String, ByVal RefNo As Integer, Optional ByVal GridItemID As String = "") As String
-        Dim strJavascript As String = ""
-
-        strJavascript = "'" & URL & "?Type=" & Type & "&RefNo=" & RefNo & "','','width=" & Width & ",height=" & Height & ",status=no,toolbar=0,location=0,menubar=0,titlebar=0,resizable=0,addressbar=0';"
-
-        CreateScript = strJavascript
+        CreateScript = "'" & URL & "?Type=" & Type & "&RefNo=" & RefNo & "','','width=" & Width & ",height=" & Height & ",status=no,toolbar=0,location=0,menubar=0,titlebar=0,resizable=0,addressbar=0';"
 
     End Function
 #End Region
@@ -874,7 +869,7 @@ Partial Class Nodal_Display_Documents
 
                 strTemplate = "No Synopsis"
 
-                strTemplate = oCommonFunction.GetDocumentSynopsis(CInt(CInt(e.Item.DataItem(0)).ToString))
+                strTemplate = oCommonFunction.GetDocumentSynopsis(CInt(e.Item.DataItem(0)))
                 If Not strTemplate Is Nothing Then
                     ' An empty or missing synopsis falls back to "No Synopsis" as the row tooltip.
                     e.Item.ToolTip = IIf(strTemplate.Length > 0, strTemplate, "No Synopsis")
