@@ -8,7 +8,7 @@ Imports System.Security.Permissions
 
 Partial Class login
     Inherits System.Web.UI.Page
-    Private oAuthentication As Authentication
+    Private oFunction As Authentication
     Private UserID As Integer
     Dim objCheckSecurity As CheckSecurity
 
@@ -23,7 +23,7 @@ Partial Class login
         Dim strUserPassword As String
         strUserLoginName = txtUserName.Text.Trim.ToUpper()
         strUserPassword = txtUserPassword.Text.Trim.ToUpper()
-        UserID = oAuthentication.AuthenticateUser(strUserLoginName, strUserPassword)
+        UserID = oFunction.AuthenticateUser(strUserLoginName, strUserPassword)
         objCheckSecurity = New CheckSecurity(System.Configuration.ConfigurationSettings.AppSettings("Provider"), System.Configuration.ConfigurationSettings.AppSettings("ConnectionString"))
         If objCheckSecurity.Check_Serial_Key_Info Then
             MaxNoOfUsers = objCheckSecurity.MM_MAX_USER_ALLOWED
@@ -34,7 +34,7 @@ Partial Class login
             If UserID > 0 Then
                 FormsAuthentication.RedirectFromLoginPage(UserID.ToString, False)
                 Dim UserRole As String
-                UserRole = oAuthentication.GetUserRole(UserID)
+                UserRole = oFunction.GetUserRole(UserID)
                 Session("UserType") = UserRole
                 Session("UserID") = UserID
                 If Not Request.RawUrl = Nothing Then
@@ -95,7 +95,7 @@ Partial Class login
             Dim sConnectionString As String
             sProvider = ConfigurationManager.AppSettings("Provider")
             sConnectionString = ConfigurationManager.AppSettings("ConnectionString")
-            oAuthentication = New Authentication(sProvider, sConnectionString)
+            oFunction = New Authentication(sProvider, sConnectionString)
             txtUserName.Focus()
             If Not Request.QueryString("Msg") Is Nothing Then
                 lblMsg.Text = Server.HtmlEncode(Request.QueryString("Msg"))
