@@ -10,6 +10,7 @@ Imports MM_CustomControls
 Imports MM_Searches
 Imports MM_Matrix
 Imports MM_Document
+Imports MM_Alert
 Imports MM_CommonFunctions
 
 Partial Class Nodal_Display_Documents
