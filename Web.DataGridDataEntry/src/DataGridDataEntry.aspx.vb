@@ -936,7 +936,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         Dim error_Val As String = ""
         Dim error_Msg As String = ""
         Dim error_List As String = ""
-        Dim valefalse As Boolean = True
+        Dim rowIsEmpty As Boolean = True
         Dim valueNo As Integer = 0
         Dim oRowEmptyArray As New ArrayList
         Dim rowNo As Integer
@@ -984,7 +984,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                     End If
                 End If
             Else
-                valefalse = False
+                rowIsEmpty = False
                 ' Finding for the valid record in the rows
                 If type(valueNo) <> "coro" Then
                     If format(valueNo) <> "" Then
@@ -1003,7 +1003,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             End If
 
             ' finding the empty rows
-            If valefalse = False And (rowNo + 1) Mod type.Length = 0 And Not error_Msg = "" Then
+            If rowIsEmpty = False And (rowNo + 1) Mod type.Length = 0 And Not error_Msg = "" Then
 
                 If error_List = "" Then
                     error_List = error_Msg
@@ -1013,14 +1013,14 @@ Partial Class DataGridDataEntry_DataGridDataEntry
 
                 End If
 
-                valefalse = True
+                rowIsEmpty = True
                 error_Msg = ""
-            ElseIf valefalse = True And (rowNo + 1) Mod type.Length = 0 Then
+            ElseIf rowIsEmpty = True And (rowNo + 1) Mod type.Length = 0 Then
                 oRowEmptyArray.Add(rowCal)
-                valefalse = True
+                rowIsEmpty = True
                 error_Msg = ""
-            ElseIf valefalse = False And (rowNo + 1) Mod type.Length = 0 Then
-                valefalse = True
+            ElseIf rowIsEmpty = False And (rowNo + 1) Mod type.Length = 0 Then
+                rowIsEmpty = True
                 error_Msg = ""
             End If
             If valueNo = type.Length - 1 Then
