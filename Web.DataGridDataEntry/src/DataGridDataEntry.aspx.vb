@@ -444,14 +444,14 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         Dim Tperiod As String
         Dim strSelect As String = ""
         Dim ResultDt As DataTable
-        Dim oselect As String
+        Dim strLookupCols As String
 
         'To make options for combo boxes.
         For i = 0 To Type_List.Length - 1
             If Type_List(i) = "coro" Then
                 If FieldType_List(i) = "lookup" Then
-                    oselect = ValidColumn_List(i) & "," & ValidDisplay_List(i)
-                    Dim strColDetails() As String = oselect.Split(",")
+                    strLookupCols = ValidColumn_List(i) & "," & ValidDisplay_List(i)
+                    Dim strColDetails() As String = strLookupCols.Split(",")
                     Tperiod = oDgDe.TP_MMTABLEDEF(VaildTable_List(i))
                     For colct = 0 To strColDetails.Length - 1
                         If IND = "" Then
@@ -670,17 +670,17 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                     sbXml.Append("<cell></cell>")
                 End If
 
-                Dim intEdit As String
-                intEdit = CheckEditable(TableNo, UserID, rowIndex, i, intEditType, intOwnedBY, Nodeno)
+                Dim strEdit As String
+                strEdit = CheckEditable(TableNo, UserID, rowIndex, i, intEditType, intOwnedBY, Nodeno)
 
                 If strEditing = "" Then
-                    If intEdit = "" Then
+                    If strEdit = "" Then
                         strEditing = "#"
                     Else
-                        strEditing = intEdit & "#"
+                        strEditing = strEdit & "#"
                     End If
                 Else
-                    strEditing = strEditing & intEdit & "#"
+                    strEditing = strEditing & strEdit & "#"
                 End If
 
             Next
@@ -816,7 +816,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
 
     <AjaxMethod()> _
     Public Function dataLookup(ByVal strValidColumn As String, ByVal strVDisplay As String, ByVal strVTableNo As Integer, ByVal RowId As Integer) As String
-        Dim oselect As String
+        Dim strRowTimePeriod As String
         Dim strNewColName As String
         Dim ResultDt As DataTable
         Dim Tperiod As String
@@ -840,8 +840,8 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             End If
         Next
 
-        oselect = SharedValues.SharedDgDe.Rows(RowId).Item("TAB_TIMEPERIOD")
-        ResultDt = oDgDe.LOOKUP_LIST(oselect, strTimePeriod, Tperiod, strVTableNo, IND)
+        strRowTimePeriod = SharedValues.SharedDgDe.Rows(RowId).Item("TAB_TIMEPERIOD")
+        ResultDt = oDgDe.LOOKUP_LIST(strRowTimePeriod, strTimePeriod, Tperiod, strVTableNo, IND)
 
         For rct = 0 To ResultDt.Rows.Count - 1
             If rct = 0 Then
