@@ -1277,16 +1277,16 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         Return MonthSt
     End Function
 
-    Public Function CalRowNo(ByVal cCount As Integer, ByVal colCount As Integer) As Integer
-        Dim strRowNo As Integer
+    Public Function CalRowNo(ByVal cellNo As Integer, ByVal colCount As Integer) As Integer
+        Dim RowNo As Integer
         Dim currentVal As Integer
-        currentVal = cCount Mod colCount
+        currentVal = cellNo Mod colCount
         If currentVal > 0 Then
-            strRowNo = CInt((cCount - currentVal) / colCount + 1)
+            RowNo = CInt((cellNo - currentVal) / colCount + 1)
         Else
-            strRowNo = CInt(cCount / colCount)
+            RowNo = CInt(cellNo / colCount)
         End If
-        Return strRowNo
+        Return RowNo
     End Function
 
     <AjaxMethod()> _
