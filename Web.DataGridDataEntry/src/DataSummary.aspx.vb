@@ -528,24 +528,24 @@ Public Class DataGridDataEntry_DataSummary
     <AjaxPro.AjaxMethod()> _
     Public Function Ajax_PageChange(ByVal Cur_page As String, ByVal Tot_page As String, ByVal strFieldTypeList As String, ByVal Pagesize As Integer) As String
         Dim intDefaultView As Boolean = False
-        Dim str As String
-        Dim str1 As String
+        Dim strPageList As String
+        Dim strTableXml As String
 
         If SharedValues.SharedDataSummary.Rows.Count > 0 Then
-            str1 = getTableXml(SharedValues.SharedDataSummary, Cur_page, Pagesize, strFieldTypeList)
+            strTableXml = getTableXml(SharedValues.SharedDataSummary, Cur_page, Pagesize, strFieldTypeList)
         Else
-            str1 = 0
+            strTableXml = 0
         End If
 
-        str = MakePageList(Cur_page, Tot_page)
-        Return str & "[##]" & str1
+        strPageList = MakePageList(Cur_page, Tot_page)
+        Return strPageList & "[##]" & strTableXml
     End Function
 
     <AjaxPro.AjaxMethod()> _
     Public Function Ajax_OnDelete(ByVal strDeleteRow As String, ByVal Cur_page As Integer, ByVal pageSize As Integer, ByVal intTabNo As Integer) As String
         Dim NewStrArray As Array = strDeleteRow.Split(",")
-        Dim nodeNumber As Integer
-        Dim intTabID As String
+        Dim tableNumber As Integer
+        Dim TabID As String
         Dim strTimePeriod As String
         Dim i As Integer
         Dim rowIndex As Integer
@@ -558,15 +558,15 @@ Public Class DataGridDataEntry_DataSummary
         End If
         For i = 0 To NewStrArray.Length - 1
             rowIndex = ((Cur_page - 1) * pageSize) + NewStrArray(i) - 1
-            nodeNumber = intTabNo
-            intTabID = SharedValues.SharedDataSummary.Rows(rowIndex)("TAB_ID")
+            tableNumber = intTabNo
+            TabID = SharedValues.SharedDataSummary.Rows(rowIndex)("TAB_ID")
             strTimePeriod = SharedValues.SharedDataSummary.Rows(rowIndex)("TAB_TIMEPERIOD")
-            oDgDe.DeleteMMData(nodeNumber, intTabID, strTimePeriod)
+            oDgDe.DeleteMMData(tableNumber, TabID, strTimePeriod)
         Next
         Dim RecalcpResult As Integer
-        RecalcpResult = oDgDe.META_INTABLE(nodeNumber)
+        RecalcpResult = oDgDe.META_INTABLE(tableNumber)
         If RecalcpResult > 0 Then
-            oDgDe.SET_RECALC_MMTABLEDEF(nodeNumber)
+            oDgDe.SET_RECALC_MMTABLEDEF(tableNumber)
         End If
         Return 0
     End Function
