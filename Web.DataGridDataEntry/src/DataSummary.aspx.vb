@@ -445,10 +445,9 @@ Public Class DataGridDataEntry_DataSummary
 
     Public Sub GetTimePeriod(ByVal Table_No As Integer)
         'declaring variables
-        Dim YrNo As Integer
+        Dim fullWeeks As Integer
         Dim month As Integer
         Dim week As Integer
-        Dim yearQua As Integer
         'Calling the function GetTimePeriod of class PseudoTables
         strTimePeriod = oPseduoTable.GetTimePeriod(Table_No)
         'storing time peiod to a hiddenfield
@@ -473,22 +472,22 @@ Public Class DataGridDataEntry_DataSummary
             End If
 
         ElseIf strTimePeriod = "Q" Then
-            yearQua = System.DateTime.Now.Month
-            If yearQua > 0 And yearQua <= 3 Then
+            month = System.DateTime.Now.Month
+            If month > 0 And month <= 3 Then
                 txtTimePeriod.Text = "Q1" & "-" & System.DateTime.Now.Year
 
-            ElseIf yearQua > 3 And yearQua <= 6 Then
+            ElseIf month > 3 And month <= 6 Then
                 txtTimePeriod.Text = "Q2" & "-" & System.DateTime.Now.Year
 
-            ElseIf yearQua > 6 And yearQua <= 9 Then
+            ElseIf month > 6 And month <= 9 Then
                 txtTimePeriod.Text = "Q3" & "-" & System.DateTime.Now.Year
-            ElseIf yearQua > 9 And yearQua <= 12 Then
+            ElseIf month > 9 And month <= 12 Then
                 txtTimePeriod.Text = "Q4" & "-" & System.DateTime.Now.Year
 
             End If
         ElseIf strTimePeriod = "W" Then
-            YrNo = CInt(Math.Truncate((System.DateTime.Now.DayOfYear / 7)))
-            week = IIf((System.DateTime.Now.DayOfYear / 7) > YrNo, YrNo + 1, YrNo)
+            fullWeeks = CInt(Math.Truncate((System.DateTime.Now.DayOfYear / 7)))
+            week = IIf((System.DateTime.Now.DayOfYear / 7) > fullWeeks, fullWeeks + 1, fullWeeks)
             If week < 10 Then
                 txtTimePeriod.Text = "0" & week & "-" & System.DateTime.Now.Year
             Else
