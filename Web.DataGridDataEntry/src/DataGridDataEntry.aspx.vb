@@ -94,9 +94,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
 
 
     Public Sub TableActiveType(ByVal Table_No As Integer)
-        Dim EditType As Integer
-        EditType = CheckTableActive(Table_No)
-        If EditType = 0 Then
+        If CheckTableActive(Table_No) = 0 Then
             btnNewRow.Visible = False
             hdnTableActive.Value = "N"
         Else
@@ -105,10 +103,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
     End Sub
 
     Public Function CheckTableActive(ByVal Table_No As Integer) As Integer
-        Dim intActive As Integer
-        intActive = oDgDe.ACTIVE_MMTABLEDEF(Table_No)
-
-        Return intActive
+        Return oDgDe.ACTIVE_MMTABLEDEF(Table_No)
     End Function
 
     Public Function GetColumnList(ByVal Table_No As Integer) As String
@@ -358,16 +353,11 @@ Partial Class DataGridDataEntry_DataGridDataEntry
     End Function
 
     Private Function FormatList(ByVal TableNo As Integer, ByVal ColumnName As String) As String
-        Dim ColFormat As String = ""
-        ColFormat = oDgDe.FORMAT_MMCOLUMNDEF(TableNo, ColumnName)
-        Return ColFormat
+        Return oDgDe.FORMAT_MMCOLUMNDEF(TableNo, ColumnName)
     End Function
 
     Private Function MandatoryList(ByVal TableNo As Integer, ByVal ColumnName As String) As String
-        Dim Mandatory As String = ""
-        Mandatory = oDgDe.MANDATORY_MMCOLUMNDEF(TableNo, ColumnName)
-
-        Return Mandatory
+        Return oDgDe.MANDATORY_MMCOLUMNDEF(TableNo, ColumnName)
     End Function
 
     Private Sub LoadGrid(ByVal Table_No As Integer)
@@ -825,7 +815,6 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         Dim IND As String = ""
         Dim strColval As String = ""
         Dim strColText As String = ""
-        Dim ReplytoCombo As String
 
         strNewColName = strValidColumn & "," & strVDisplay
         strColDetails = strNewColName.Split(",")
@@ -866,9 +855,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             End If
         Next
 
-        ReplytoCombo = strColText & "[##]" & strColval
-
-        Return ReplytoCombo
+        Return strColText & "[##]" & strColval
     End Function
 
     <AjaxMethod()> _
@@ -1317,9 +1304,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
 
     <AjaxMethod()> _
     Public Function ajax_ValidEntry(ByVal txt As String, ByVal format As String, ByVal type As String) As String
-        Dim value As String = ""
-        value = ValidEntry(txt, format, type)
-        Return value
+        Return ValidEntry(txt, format, type)
     End Function
 
     Public Function NewColValue(ByVal Colvalue As String, ByVal ColFormat As String) As String
