@@ -131,9 +131,7 @@ Public Class DataGridDataEntry_DataSummary
     End Sub
     Public Function CheckTableActive(ByVal Table_No As Integer) As Integer
         'Function to get the Table active status
-        Dim Active As Integer
-        Active = oDgDe.ACTIVE_MMTABLEDEF(Table_No)
-        Return Active
+        Return oDgDe.ACTIVE_MMTABLEDEF(Table_No)
     End Function
     Private Sub LoadGrid(ByVal Table_No As Integer)
         'Declaring variables
@@ -205,7 +203,6 @@ Public Class DataGridDataEntry_DataSummary
         'Declaring variables
         Dim GridXml As StringBuilder = New StringBuilder
         Dim colValue As String
-        Dim Table_xml As String
         Dim totRow As Integer
         Dim startRow As Integer
         Dim endRow As Integer
@@ -266,8 +263,7 @@ Public Class DataGridDataEntry_DataSummary
         Next
 
         GridXml.Append("</rows>")
-        Table_xml = GridXml.ToString
-        Return Table_xml
+        Return GridXml.ToString
     End Function
     Public Function GetColumnList(ByVal Table_No As Integer) As String
         'Function to get the column list
@@ -311,9 +307,7 @@ Public Class DataGridDataEntry_DataSummary
                 ColumnList = ColumnList & "," & dtColumns.Rows(i)("COLUMN_NAME")
             End If
             hdnColumnList.Value = ColumnList
-            Dim strFrmtList As String
-            strFrmtList = FormatList(Table_No, dtColumns.Rows(i)("COLUMN_NAME"))
-            strFormatList = strFormatList & "," & strFrmtList
+            strFormatList = strFormatList & "," & FormatList(Table_No, dtColumns.Rows(i)("COLUMN_NAME"))
             ColAlignList = ColAlignList & "," & ColAllign(dtColumns.Rows(i)("COLUMN_NAME"))
             Dim strcol As String = dtColumns.Rows(i)("COLUMN_NAME").ToString
             If strcol = "NAME" Or strcol = "ID" Then
@@ -341,9 +335,7 @@ Public Class DataGridDataEntry_DataSummary
     End Function
     Private Function FormatList(ByVal TableNo As Integer, ByVal ColumnName As String) As String
         'function to get format list
-        Dim strFormatList As String = ""
-        strFormatList = oDgDe.FORMAT_MMCOLUMNDEF(TableNo, ColumnName)
-        Return strFormatList
+        Return oDgDe.FORMAT_MMCOLUMNDEF(TableNo, ColumnName)
     End Function
     Public Function ColAllign(ByVal ColName As String) As String
         'Function ti get the text allignment 
@@ -527,7 +519,6 @@ Public Class DataGridDataEntry_DataSummary
     <AjaxPro.AjaxMethod()> _
     Public Function Ajax_PageChange(ByVal Cur_page As String, ByVal Tot_page As String, ByVal strFieldTypeList As String, ByVal Pagesize As Integer) As String
         Dim intDefaultView As Boolean = False
-        Dim strPageList As String
         Dim strTableXml As String
 
         If SharedValues.SharedDataSummary.Rows.Count > 0 Then
@@ -536,8 +527,7 @@ Public Class DataGridDataEntry_DataSummary
             strTableXml = 0
         End If
 
-        strPageList = MakePageList(Cur_page, Tot_page)
-        Return strPageList & "[##]" & strTableXml
+        Return MakePageList(Cur_page, Tot_page) & "[##]" & strTableXml
     End Function
 
     <AjaxPro.AjaxMethod()> _
@@ -562,9 +552,7 @@ Public Class DataGridDataEntry_DataSummary
             strTimePeriod = SharedValues.SharedDataSummary.Rows(rowIndex)("TAB_TIMEPERIOD")
             oDgDe.DeleteMMData(tableNumber, TabID, strTimePeriod)
         Next
-        Dim RecalcpResult As Integer
-        RecalcpResult = oDgDe.META_INTABLE(tableNumber)
-        If RecalcpResult > 0 Then
+        If oDgDe.META_INTABLE(tableNumber) > 0 Then
             oDgDe.SET_RECALC_MMTABLEDEF(tableNumber)
         End If
         Return 0
@@ -572,7 +560,6 @@ Public Class DataGridDataEntry_DataSummary
 
     <AjaxPro.AjaxMethod()> _
     Public Function Ajax_OnFilter(ByVal Table_No As Integer, ByVal ColumnList As String, ByVal TimePeriod As String, ByVal NodeNo As Integer, ByVal IncludeComplete As String, ByVal FilterFieldList As String, ByVal FilterValueList As String, ByVal pageSize As Integer, ByVal FieldTypeList As String) As String
-        Dim xmlReturnString As String
         Dim totRow As Integer
         Dim lastPageSize As Integer
         Dim totPage As Integer
@@ -625,23 +612,19 @@ Public Class DataGridDataEntry_DataSummary
             xmlString = getTableXml(SharedValues.SharedDataSummary, 1, pageSize, FieldTypeList)
             pagelist = MakePageList(1, totPage)
         End If
-        xmlReturnString = xmlString & "[##]" & totPage & "[##]" & lastPageSize & "[##]" & pagelist & "[##]" & RowCount
-
-        Return xmlReturnString
+        Return xmlString & "[##]" & totPage & "[##]" & lastPageSize & "[##]" & pagelist & "[##]" & RowCount
     End Function
     <AjaxPro.AjaxMethod()> _
     Public Function Ajax_OpenDataSheetPanel(ByVal Table_No As Integer, ByVal RowNo As Integer) As String
         Dim NodeNo As Integer
         Dim TimePeriod As String
         Dim TabID As String
-        Dim returnstring As String
         oDgDe = New Data_Grid_Data_Entry(System.Configuration.ConfigurationManager.AppSettings("Provider"), System.Configuration.ConfigurationManager.AppSettings("ConnectionString"))
         NodeNo = SharedValues.SharedDataSummary.Rows(RowNo)("NODE_NO")
         TimePeriod = SharedValues.SharedDataSummary.Rows(RowNo)("TAB_TIMEPERIOD")
         TabID = SharedValues.SharedDataSummary.Rows(RowNo)("TAB_ID")
 
-        returnstring = Table_No & "[#]" & TimePeriod & "[#]" & TabID & "[#]" & NodeNo
-        Return returnstring
+        Return Table_No & "[#]" & TimePeriod & "[#]" & TabID & "[#]" & NodeNo
     End Function
     ' <summary>
     ' function to validate the column
