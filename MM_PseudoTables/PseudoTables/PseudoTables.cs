@@ -26,11 +26,9 @@ namespace MM_PseudoTables
 
             // Late-bound call: _Helper must expose ExecuteNonQuery taking the request, and a
             // missing member fails only at run time.
-            object returnValue = Microsoft.VisualBasic.CompilerServices.NewLateBinding.LateGet(
-                _Helper, null, "ExecuteNonQuery", new object[] { dr }, null, null, null);
-
             // Conversions.ToInteger throws if the result cannot be converted to an integer.
-            return Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(returnValue);
+            return Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(Microsoft.VisualBasic.CompilerServices.NewLateBinding.LateGet(
+                _Helper, null, "ExecuteNonQuery", new object[] { dr }, null, null, null));
         }
 
         public void Dispose()
