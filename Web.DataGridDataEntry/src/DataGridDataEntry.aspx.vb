@@ -108,9 +108,9 @@ Partial Class DataGridDataEntry_DataGridDataEntry
 
     Public Function GetColumnList(ByVal Table_No As Integer) As String
         Dim dtColumns As DataTable
-        Dim MandList As String
+        Dim Mandatory As String
         Dim ColFormat As String
-        Dim TypeList As String
+        Dim FieldType As String
         Dim strLabelList As String = ""
         Dim VType As String
         Dim strColName As String
@@ -161,11 +161,11 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             End If
 
             'Mandotory List
-            MandList = MandatoryList(Table_No, dtColumns.Rows(i)("COLUMN_NAME"))
+            Mandatory = MandatoryList(Table_No, dtColumns.Rows(i)("COLUMN_NAME"))
             If i = 0 Then
-                strMandatoryList = MandList
+                strMandatoryList = Mandatory
             Else
-                strMandatoryList = strMandatoryList + "," + MandList
+                strMandatoryList = strMandatoryList + "," + Mandatory
             End If
 
             'Format List
@@ -191,14 +191,14 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                     Else
                         VType = "ed"
                     End If
-                    TypeList = "FT"
+                    FieldType = "FT"
                 Else
                     VType = ValidationList(Table_No, dtColumns.Rows(i)("COLUMN_NAME"))
-                    TypeList = "coro"
+                    FieldType = "coro"
                 End If
             Else
                 VType = ValidationList(Table_No, dtColumns.Rows(i)("COLUMN_NAME"))
-                TypeList = "coro"
+                FieldType = "coro"
             End If
 
             If i = 0 Then
@@ -215,9 +215,9 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                 End If
 
                 If strFieldTypeList = "" Then
-                    strFieldTypeList = TypeList
+                    strFieldTypeList = FieldType
                 Else
-                    strFieldTypeList = strFieldTypeList + "," + TypeList
+                    strFieldTypeList = strFieldTypeList + "," + FieldType
                 End If
             Else
                 strColName = dtColumns.Rows(i)("COLUMN_NAME").ToString
