@@ -167,10 +167,10 @@ Public Class DataGridDataEntry_DataSummary
                 If RowCount Mod PageSize > 0 Then
 
                     Dim newStrArray As Array
-                    Dim tempstr As New Double
+                    Dim pageCount As New Double
 
-                    tempstr = RowCount / PageSize
-                    newStrArray = tempstr.ToString.Split(".")
+                    pageCount = RowCount / PageSize
+                    newStrArray = pageCount.ToString.Split(".")
 
                     hdnTotPage.Value = newStrArray(0) + 1
                     hdnLastPageSize.Value = RowCount Mod PageSize
@@ -598,10 +598,10 @@ Public Class DataGridDataEntry_DataSummary
             If RowCount Mod pageSize > 0 Then
 
                 Dim newStrArray As Array
-                Dim tempstr As New Double
+                Dim pageCount As New Double
 
-                tempstr = RowCount / pageSize
-                newStrArray = tempstr.ToString.Split(".")
+                pageCount = RowCount / pageSize
+                newStrArray = pageCount.ToString.Split(".")
 
                 totPage = newStrArray(0) + 1
                 lastPageSize = RowCount Mod pageSize
