@@ -94,9 +94,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
 
 
     Public Sub TableActiveType(ByVal Table_No As Integer)
-        Dim EditType As Integer
-        EditType = CheckTableActive(Table_No)
-        If EditType = 0 Then
+        If CheckTableActive(Table_No) = 0 Then
             btnNewRow.Visible = False
             hdnTableActive.Value = "N"
         Else
@@ -105,17 +103,14 @@ Partial Class DataGridDataEntry_DataGridDataEntry
     End Sub
 
     Public Function CheckTableActive(ByVal Table_No As Integer) As Integer
-        Dim intActive As Integer
-        intActive = oDgDe.ACTIVE_MMTABLEDEF(Table_No)
-
-        Return intActive
+        Return oDgDe.ACTIVE_MMTABLEDEF(Table_No)
     End Function
 
     Public Function GetColumnList(ByVal Table_No As Integer) As String
         Dim dtColumns As DataTable
-        Dim MandList As String
+        Dim Mandatory As String
         Dim ColFormat As String
-        Dim TypeList As String
+        Dim FieldType As String
         Dim strLabelList As String = ""
         Dim VType As String
         Dim strColName As String
@@ -166,11 +161,11 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             End If
 
             'Mandotory List
-            MandList = MandatoryList(Table_No, dtColumns.Rows(i)("COLUMN_NAME"))
+            Mandatory = MandatoryList(Table_No, dtColumns.Rows(i)("COLUMN_NAME"))
             If i = 0 Then
-                strMandatoryList = MandList
+                strMandatoryList = Mandatory
             Else
-                strMandatoryList = strMandatoryList + "," + MandList
+                strMandatoryList = strMandatoryList + "," + Mandatory
             End If
 
             'Format List
@@ -196,14 +191,14 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                     Else
                         VType = "ed"
                     End If
-                    TypeList = "FT"
+                    FieldType = "FT"
                 Else
                     VType = ValidationList(Table_No, dtColumns.Rows(i)("COLUMN_NAME"))
-                    TypeList = "coro"
+                    FieldType = "coro"
                 End If
             Else
                 VType = ValidationList(Table_No, dtColumns.Rows(i)("COLUMN_NAME"))
-                TypeList = "coro"
+                FieldType = "coro"
             End If
 
             If i = 0 Then
@@ -220,9 +215,9 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                 End If
 
                 If strFieldTypeList = "" Then
-                    strFieldTypeList = TypeList
+                    strFieldTypeList = FieldType
                 Else
-                    strFieldTypeList = strFieldTypeList + "," + TypeList
+                    strFieldTypeList = strFieldTypeList + "," + FieldType
                 End If
             Else
                 strColName = dtColumns.Rows(i)("COLUMN_NAME").ToString
@@ -358,16 +353,11 @@ Partial Class DataGridDataEntry_DataGridDataEntry
     End Function
 
     Private Function FormatList(ByVal TableNo As Integer, ByVal ColumnName As String) As String
-        Dim ColFormat As String = ""
-        ColFormat = oDgDe.FORMAT_MMCOLUMNDEF(TableNo, ColumnName)
-        Return ColFormat
+        Return oDgDe.FORMAT_MMCOLUMNDEF(TableNo, ColumnName)
     End Function
 
     Private Function MandatoryList(ByVal TableNo As Integer, ByVal ColumnName As String) As String
-        Dim Mandatory As String = ""
-        Mandatory = oDgDe.MANDATORY_MMCOLUMNDEF(TableNo, ColumnName)
-
-        Return Mandatory
+        Return oDgDe.MANDATORY_MMCOLUMNDEF(TableNo, ColumnName)
     End Function
 
     Private Sub LoadGrid(ByVal Table_No As Integer)
@@ -444,14 +434,14 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         Dim Tperiod As String
         Dim strSelect As String = ""
         Dim ResultDt As DataTable
-        Dim oselect As String
+        Dim strLookupCols As String
 
         'To make options for combo boxes.
         For i = 0 To Type_List.Length - 1
             If Type_List(i) = "coro" Then
                 If FieldType_List(i) = "lookup" Then
-                    oselect = ValidColumn_List(i) & "," & ValidDisplay_List(i)
-                    Dim strColDetails() As String = oselect.Split(",")
+                    strLookupCols = ValidColumn_List(i) & "," & ValidDisplay_List(i)
+                    Dim strColDetails() As String = strLookupCols.Split(",")
                     Tperiod = oDgDe.TP_MMTABLEDEF(VaildTable_List(i))
                     For colct = 0 To strColDetails.Length - 1
                         If IND = "" Then
@@ -670,17 +660,17 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                     sbXml.Append("<cell></cell>")
                 End If
 
-                Dim intEdit As String
-                intEdit = CheckEditable(TableNo, UserID, rowIndex, i, intEditType, intOwnedBY, Nodeno)
+                Dim strEdit As String
+                strEdit = CheckEditable(TableNo, UserID, rowIndex, i, intEditType, intOwnedBY, Nodeno)
 
                 If strEditing = "" Then
-                    If intEdit = "" Then
+                    If strEdit = "" Then
                         strEditing = "#"
                     Else
-                        strEditing = intEdit & "#"
+                        strEditing = strEdit & "#"
                     End If
                 Else
-                    strEditing = strEditing & intEdit & "#"
+                    strEditing = strEditing & strEdit & "#"
                 End If
 
             Next
@@ -816,7 +806,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
 
     <AjaxMethod()> _
     Public Function dataLookup(ByVal strValidColumn As String, ByVal strVDisplay As String, ByVal strVTableNo As Integer, ByVal RowId As Integer) As String
-        Dim oselect As String
+        Dim strRowTimePeriod As String
         Dim strNewColName As String
         Dim ResultDt As DataTable
         Dim Tperiod As String
@@ -825,7 +815,6 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         Dim IND As String = ""
         Dim strColval As String = ""
         Dim strColText As String = ""
-        Dim ReplytoCombo As String
 
         strNewColName = strValidColumn & "," & strVDisplay
         strColDetails = strNewColName.Split(",")
@@ -840,8 +829,8 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             End If
         Next
 
-        oselect = SharedValues.SharedDgDe.Rows(RowId).Item("TAB_TIMEPERIOD")
-        ResultDt = oDgDe.LOOKUP_LIST(oselect, strTimePeriod, Tperiod, strVTableNo, IND)
+        strRowTimePeriod = SharedValues.SharedDgDe.Rows(RowId).Item("TAB_TIMEPERIOD")
+        ResultDt = oDgDe.LOOKUP_LIST(strRowTimePeriod, strTimePeriod, Tperiod, strVTableNo, IND)
 
         For rct = 0 To ResultDt.Rows.Count - 1
             If rct = 0 Then
@@ -866,9 +855,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             End If
         Next
 
-        ReplytoCombo = strColText & "[##]" & strColval
-
-        Return ReplytoCombo
+        Return strColText & "[##]" & strColval
     End Function
 
     <AjaxMethod()> _
@@ -936,7 +923,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         Dim error_Val As String = ""
         Dim error_Msg As String = ""
         Dim error_List As String = ""
-        Dim valefalse As Boolean = True
+        Dim rowIsEmpty As Boolean = True
         Dim valueNo As Integer = 0
         Dim oRowEmptyArray As New ArrayList
         Dim rowNo As Integer
@@ -984,7 +971,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                     End If
                 End If
             Else
-                valefalse = False
+                rowIsEmpty = False
                 ' Finding for the valid record in the rows
                 If type(valueNo) <> "coro" Then
                     If format(valueNo) <> "" Then
@@ -1003,7 +990,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             End If
 
             ' finding the empty rows
-            If valefalse = False And (rowNo + 1) Mod type.Length = 0 And Not error_Msg = "" Then
+            If rowIsEmpty = False And (rowNo + 1) Mod type.Length = 0 And Not error_Msg = "" Then
 
                 If error_List = "" Then
                     error_List = error_Msg
@@ -1013,14 +1000,14 @@ Partial Class DataGridDataEntry_DataGridDataEntry
 
                 End If
 
-                valefalse = True
+                rowIsEmpty = True
                 error_Msg = ""
-            ElseIf valefalse = True And (rowNo + 1) Mod type.Length = 0 Then
+            ElseIf rowIsEmpty = True And (rowNo + 1) Mod type.Length = 0 Then
                 oRowEmptyArray.Add(rowCal)
-                valefalse = True
+                rowIsEmpty = True
                 error_Msg = ""
-            ElseIf valefalse = False And (rowNo + 1) Mod type.Length = 0 Then
-                valefalse = True
+            ElseIf rowIsEmpty = False And (rowNo + 1) Mod type.Length = 0 Then
+                rowIsEmpty = True
                 error_Msg = ""
             End If
             If valueNo = type.Length - 1 Then
@@ -1277,16 +1264,16 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         Return MonthSt
     End Function
 
-    Public Function CalRowNo(ByVal cCount As Integer, ByVal colCount As Integer) As Integer
-        Dim strRowNo As Integer
+    Public Function CalRowNo(ByVal cellNo As Integer, ByVal colCount As Integer) As Integer
+        Dim RowNo As Integer
         Dim currentVal As Integer
-        currentVal = cCount Mod colCount
+        currentVal = cellNo Mod colCount
         If currentVal > 0 Then
-            strRowNo = CInt((cCount - currentVal) / colCount + 1)
+            RowNo = CInt((cellNo - currentVal) / colCount + 1)
         Else
-            strRowNo = CInt(cCount / colCount)
+            RowNo = CInt(cellNo / colCount)
         End If
-        Return strRowNo
+        Return RowNo
     End Function
 
     <AjaxMethod()> _
@@ -1317,9 +1304,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
 
     <AjaxMethod()> _
     Public Function ajax_ValidEntry(ByVal txt As String, ByVal format As String, ByVal type As String) As String
-        Dim value As String = ""
-        value = ValidEntry(txt, format, type)
-        Return value
+        Return ValidEntry(txt, format, type)
     End Function
 
     Public Function NewColValue(ByVal Colvalue As String, ByVal ColFormat As String) As String

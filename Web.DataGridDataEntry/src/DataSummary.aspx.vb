@@ -131,9 +131,7 @@ Public Class DataGridDataEntry_DataSummary
     End Sub
     Public Function CheckTableActive(ByVal Table_No As Integer) As Integer
         'Function to get the Table active status
-        Dim Active As Integer
-        Active = oDgDe.ACTIVE_MMTABLEDEF(Table_No)
-        Return Active
+        Return oDgDe.ACTIVE_MMTABLEDEF(Table_No)
     End Function
     Private Sub LoadGrid(ByVal Table_No As Integer)
         'Declaring variables
@@ -169,10 +167,10 @@ Public Class DataGridDataEntry_DataSummary
                 If RowCount Mod PageSize > 0 Then
 
                     Dim newStrArray As Array
-                    Dim tempstr As New Double
+                    Dim pageCount As New Double
 
-                    tempstr = RowCount / PageSize
-                    newStrArray = tempstr.ToString.Split(".")
+                    pageCount = RowCount / PageSize
+                    newStrArray = pageCount.ToString.Split(".")
 
                     hdnTotPage.Value = newStrArray(0) + 1
                     hdnLastPageSize.Value = RowCount Mod PageSize
@@ -205,7 +203,6 @@ Public Class DataGridDataEntry_DataSummary
         'Declaring variables
         Dim GridXml As StringBuilder = New StringBuilder
         Dim colValue As String
-        Dim Table_xml As String
         Dim totRow As Integer
         Dim startRow As Integer
         Dim endRow As Integer
@@ -266,8 +263,7 @@ Public Class DataGridDataEntry_DataSummary
         Next
 
         GridXml.Append("</rows>")
-        Table_xml = GridXml.ToString
-        Return Table_xml
+        Return GridXml.ToString
     End Function
     Public Function GetColumnList(ByVal Table_No As Integer) As String
         'Function to get the column list
@@ -311,9 +307,7 @@ Public Class DataGridDataEntry_DataSummary
                 ColumnList = ColumnList & "," & dtColumns.Rows(i)("COLUMN_NAME")
             End If
             hdnColumnList.Value = ColumnList
-            Dim strFrmtList As String
-            strFrmtList = FormatList(Table_No, dtColumns.Rows(i)("COLUMN_NAME"))
-            strFormatList = strFormatList & "," & strFrmtList
+            strFormatList = strFormatList & "," & FormatList(Table_No, dtColumns.Rows(i)("COLUMN_NAME"))
             ColAlignList = ColAlignList & "," & ColAllign(dtColumns.Rows(i)("COLUMN_NAME"))
             Dim strcol As String = dtColumns.Rows(i)("COLUMN_NAME").ToString
             If strcol = "NAME" Or strcol = "ID" Then
@@ -341,9 +335,7 @@ Public Class DataGridDataEntry_DataSummary
     End Function
     Private Function FormatList(ByVal TableNo As Integer, ByVal ColumnName As String) As String
         'function to get format list
-        Dim strFormatList As String = ""
-        strFormatList = oDgDe.FORMAT_MMCOLUMNDEF(TableNo, ColumnName)
-        Return strFormatList
+        Return oDgDe.FORMAT_MMCOLUMNDEF(TableNo, ColumnName)
     End Function
     Public Function ColAllign(ByVal ColName As String) As String
         'Function ti get the text allignment 
@@ -445,10 +437,9 @@ Public Class DataGridDataEntry_DataSummary
 
     Public Sub GetTimePeriod(ByVal Table_No As Integer)
         'declaring variables
-        Dim YrNo As Integer
+        Dim fullWeeks As Integer
         Dim month As Integer
         Dim week As Integer
-        Dim yearQua As Integer
         'Calling the function GetTimePeriod of class PseudoTables
         strTimePeriod = oPseduoTable.GetTimePeriod(Table_No)
         'storing time peiod to a hiddenfield
@@ -473,22 +464,22 @@ Public Class DataGridDataEntry_DataSummary
             End If
 
         ElseIf strTimePeriod = "Q" Then
-            yearQua = System.DateTime.Now.Month
-            If yearQua > 0 And yearQua <= 3 Then
+            month = System.DateTime.Now.Month
+            If month > 0 And month <= 3 Then
                 txtTimePeriod.Text = "Q1" & "-" & System.DateTime.Now.Year
 
-            ElseIf yearQua > 3 And yearQua <= 6 Then
+            ElseIf month > 3 And month <= 6 Then
                 txtTimePeriod.Text = "Q2" & "-" & System.DateTime.Now.Year
 
-            ElseIf yearQua > 6 And yearQua <= 9 Then
+            ElseIf month > 6 And month <= 9 Then
                 txtTimePeriod.Text = "Q3" & "-" & System.DateTime.Now.Year
-            ElseIf yearQua > 9 And yearQua <= 12 Then
+            ElseIf month > 9 And month <= 12 Then
                 txtTimePeriod.Text = "Q4" & "-" & System.DateTime.Now.Year
 
             End If
         ElseIf strTimePeriod = "W" Then
-            YrNo = CInt(Math.Truncate((System.DateTime.Now.DayOfYear / 7)))
-            week = IIf((System.DateTime.Now.DayOfYear / 7) > YrNo, YrNo + 1, YrNo)
+            fullWeeks = CInt(Math.Truncate((System.DateTime.Now.DayOfYear / 7)))
+            week = IIf((System.DateTime.Now.DayOfYear / 7) > fullWeeks, fullWeeks + 1, fullWeeks)
             If week < 10 Then
                 txtTimePeriod.Text = "0" & week & "-" & System.DateTime.Now.Year
             Else
@@ -528,24 +519,22 @@ Public Class DataGridDataEntry_DataSummary
     <AjaxPro.AjaxMethod()> _
     Public Function Ajax_PageChange(ByVal Cur_page As String, ByVal Tot_page As String, ByVal strFieldTypeList As String, ByVal Pagesize As Integer) As String
         Dim intDefaultView As Boolean = False
-        Dim str As String
-        Dim str1 As String
+        Dim strTableXml As String
 
         If SharedValues.SharedDataSummary.Rows.Count > 0 Then
-            str1 = getTableXml(SharedValues.SharedDataSummary, Cur_page, Pagesize, strFieldTypeList)
+            strTableXml = getTableXml(SharedValues.SharedDataSummary, Cur_page, Pagesize, strFieldTypeList)
         Else
-            str1 = 0
+            strTableXml = 0
         End If
 
-        str = MakePageList(Cur_page, Tot_page)
-        Return str & "[##]" & str1
+        Return MakePageList(Cur_page, Tot_page) & "[##]" & strTableXml
     End Function
 
     <AjaxPro.AjaxMethod()> _
     Public Function Ajax_OnDelete(ByVal strDeleteRow As String, ByVal Cur_page As Integer, ByVal pageSize As Integer, ByVal intTabNo As Integer) As String
         Dim NewStrArray As Array = strDeleteRow.Split(",")
-        Dim nodeNumber As Integer
-        Dim intTabID As String
+        Dim tableNumber As Integer
+        Dim TabID As String
         Dim strTimePeriod As String
         Dim i As Integer
         Dim rowIndex As Integer
@@ -558,22 +547,19 @@ Public Class DataGridDataEntry_DataSummary
         End If
         For i = 0 To NewStrArray.Length - 1
             rowIndex = ((Cur_page - 1) * pageSize) + NewStrArray(i) - 1
-            nodeNumber = intTabNo
-            intTabID = SharedValues.SharedDataSummary.Rows(rowIndex)("TAB_ID")
+            tableNumber = intTabNo
+            TabID = SharedValues.SharedDataSummary.Rows(rowIndex)("TAB_ID")
             strTimePeriod = SharedValues.SharedDataSummary.Rows(rowIndex)("TAB_TIMEPERIOD")
-            oDgDe.DeleteMMData(nodeNumber, intTabID, strTimePeriod)
+            oDgDe.DeleteMMData(tableNumber, TabID, strTimePeriod)
         Next
-        Dim RecalcpResult As Integer
-        RecalcpResult = oDgDe.META_INTABLE(nodeNumber)
-        If RecalcpResult > 0 Then
-            oDgDe.SET_RECALC_MMTABLEDEF(nodeNumber)
+        If oDgDe.META_INTABLE(tableNumber) > 0 Then
+            oDgDe.SET_RECALC_MMTABLEDEF(tableNumber)
         End If
         Return 0
     End Function
 
     <AjaxPro.AjaxMethod()> _
     Public Function Ajax_OnFilter(ByVal Table_No As Integer, ByVal ColumnList As String, ByVal TimePeriod As String, ByVal NodeNo As Integer, ByVal IncludeComplete As String, ByVal FilterFieldList As String, ByVal FilterValueList As String, ByVal pageSize As Integer, ByVal FieldTypeList As String) As String
-        Dim xmlReturnString As String
         Dim totRow As Integer
         Dim lastPageSize As Integer
         Dim totPage As Integer
@@ -612,10 +598,10 @@ Public Class DataGridDataEntry_DataSummary
             If RowCount Mod pageSize > 0 Then
 
                 Dim newStrArray As Array
-                Dim tempstr As New Double
+                Dim pageCount As New Double
 
-                tempstr = RowCount / pageSize
-                newStrArray = tempstr.ToString.Split(".")
+                pageCount = RowCount / pageSize
+                newStrArray = pageCount.ToString.Split(".")
 
                 totPage = newStrArray(0) + 1
                 lastPageSize = RowCount Mod pageSize
@@ -626,23 +612,19 @@ Public Class DataGridDataEntry_DataSummary
             xmlString = getTableXml(SharedValues.SharedDataSummary, 1, pageSize, FieldTypeList)
             pagelist = MakePageList(1, totPage)
         End If
-        xmlReturnString = xmlString & "[##]" & totPage & "[##]" & lastPageSize & "[##]" & pagelist & "[##]" & RowCount
-
-        Return xmlReturnString
+        Return xmlString & "[##]" & totPage & "[##]" & lastPageSize & "[##]" & pagelist & "[##]" & RowCount
     End Function
     <AjaxPro.AjaxMethod()> _
     Public Function Ajax_OpenDataSheetPanel(ByVal Table_No As Integer, ByVal RowNo As Integer) As String
         Dim NodeNo As Integer
         Dim TimePeriod As String
         Dim TabID As String
-        Dim returnstring As String
         oDgDe = New Data_Grid_Data_Entry(System.Configuration.ConfigurationManager.AppSettings("Provider"), System.Configuration.ConfigurationManager.AppSettings("ConnectionString"))
         NodeNo = SharedValues.SharedDataSummary.Rows(RowNo)("NODE_NO")
         TimePeriod = SharedValues.SharedDataSummary.Rows(RowNo)("TAB_TIMEPERIOD")
         TabID = SharedValues.SharedDataSummary.Rows(RowNo)("TAB_ID")
 
-        returnstring = Table_No & "[#]" & TimePeriod & "[#]" & TabID & "[#]" & NodeNo
-        Return returnstring
+        Return Table_No & "[#]" & TimePeriod & "[#]" & TabID & "[#]" & NodeNo
     End Function
     ' <summary>
     ' function to validate the column
