@@ -213,23 +213,23 @@ Public Class AddNewUser
 
         If dr IsNot Nothing Then
             dr.Read()
-            txtUserCode.Text = CType(dr.Item("USER_CODE").ToString(), String)
+            txtUserCode.Text = dr.Item("USER_CODE").ToString()
             txtUserCode.ReadOnly = True
-            txtUserName.Text = CType(dr.Item("USER_NAME").ToString(), String)
+            txtUserName.Text = dr.Item("USER_NAME").ToString()
 
 
             If drpDepartments.Items.FindByValue(dr.Item("DEPARTMENT").ToString()) Is Nothing Then
                 drpDepartments.SelectedValue = "Other"
-                txtDepartment.Text = CType(dr.Item("DEPARTMENT").ToString(), String)
+                txtDepartment.Text = dr.Item("DEPARTMENT").ToString()
             Else
-                drpDepartments.SelectedValue = CType(dr.Item("DEPARTMENT").ToString(), String)
+                drpDepartments.SelectedValue = dr.Item("DEPARTMENT").ToString()
             End If
 
-            drpStatus.SelectedValue = CType(dr.Item("USER_ACTIVE").ToString(), String)
-            drpUserType.SelectedValue = CType(dr.Item("USER_TYPE").ToString(), String)
-            txtUserEmail.Text = CType(dr.Item("EMAIL").ToString(), String)
+            drpStatus.SelectedValue = dr.Item("USER_ACTIVE").ToString()
+            drpUserType.SelectedValue = dr.Item("USER_TYPE").ToString()
+            txtUserEmail.Text = dr.Item("EMAIL").ToString()
 
-            ViewState.Item("vemail") = CType(dr.Item("EMAIL").ToString(), String)
+            ViewState.Item("vemail") = dr.Item("EMAIL").ToString()
 
             dr.Close()
         End If
