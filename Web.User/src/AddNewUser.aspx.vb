@@ -74,7 +74,6 @@ Public Class AddNewUser
     End Sub
     Private Sub LoadCreationAndLogonDetails()
         Dim LogonTime As String
-        Dim CreationDetails As String
 
         If Request.QueryString("uid") IsNot Nothing Then
             UserID = Request.QueryString("uid")
@@ -208,7 +207,6 @@ Public Class AddNewUser
 
     Private Sub LoadUserData(ByVal UserID As Integer)
         Dim dr As IDataReader
-        Dim Email As String = ""
         dr = oUser.GetUserDetailsForUserID(UserID)
 
         If dr IsNot Nothing Then
