@@ -12,7 +12,7 @@ Partial Class Document_DocumentCheckIn
 
     Protected ParamDocNo As Int32
     Dim CallerPage As String
-    Dim ObjCommonDocument As CommonFunctions
+    Dim ObjCommonFunctions As CommonFunctions
     Dim ObjDocument As Document
     Dim DtDocument As DataTable
     Dim UserID As Integer
@@ -28,7 +28,7 @@ Partial Class Document_DocumentCheckIn
         UserID = CInt(Page.User.Identity.Name)
         Connection = ConfigurationManager.AppSettings("ConnectionString")
         Provider = ConfigurationManager.AppSettings("Provider")
-        ObjCommonDocument = New CommonFunctions(Provider, Connection)
+        ObjCommonFunctions = New CommonFunctions(Provider, Connection)
         ObjDocument = New Document(Provider, Connection)
 
         ClearControls()
