@@ -190,7 +190,6 @@ Partial Class Document_DocumentCheckIn
             lblError.Visible = True
         Else
             If DtDocument.Rows(0).Item("VERSION").ToString.Length > 0 Then
-                Dim IsDocExistsInDocHist As Boolean = ObjDocument.DocumentExistsInDocHist(ParamDocNo, txtDocumentVersion.Text)
                 If ObjDocument.DocumentExistsInDocHist(ParamDocNo, txtDocumentVersion.Text.Trim) = True Then
                     'Version is not Null.Doc also existed in doc_hist...
                     lblError.Text = "Doc version " & txtDocumentVersion.Text.Trim & " already in Document History.Check In is not possible"
