@@ -178,8 +178,8 @@ Partial Class Document_DocumentCheckIn
         Dim ReturnedValue As Integer
         TransactionList = New ArrayList
         DOC_LAST_MODIFIED_DATE = Nothing
-        DOC_VERSION = IIf(txtDocumentVersion.Text.Trim.Trim.Length > 0, txtDocumentVersion.Text.Trim, Nothing)
-        DOC_SYNOPSIS = IIf(txtSynopsis.Text.Trim.Trim.Length > 0, txtSynopsis.Text.Trim, Nothing)
+        DOC_VERSION = IIf(txtDocumentVersion.Text.Trim.Length > 0, txtDocumentVersion.Text.Trim, Nothing)
+        DOC_SYNOPSIS = IIf(txtSynopsis.Text.Trim.Length > 0, txtSynopsis.Text.Trim, Nothing)
         UPLOAD_FILE_URL = IIf(FileUpd.FileName.ToString.Trim.Length > 0, FileUpd.PostedFile.FileName.ToString.Trim, Nothing)
 
         'Checking version in DtDocument table
@@ -263,8 +263,8 @@ Partial Class Document_DocumentCheckIn
         Dim ReturnedValue As Integer
         TransactionList = New ArrayList
         DOC_LAST_MODIFIED_DATE = Nothing
-        DOC_VERSION = IIf(txtDocumentVersion.Text.Trim.Trim.Length > 0, txtDocumentVersion.Text.Trim, Nothing)
-        DOC_SYNOPSIS = IIf(txtSynopsis.Text.Trim.Trim.Length > 0, txtSynopsis.Text.Trim, Nothing)
+        DOC_VERSION = IIf(txtDocumentVersion.Text.Trim.Length > 0, txtDocumentVersion.Text.Trim, Nothing)
+        DOC_SYNOPSIS = IIf(txtSynopsis.Text.Trim.Length > 0, txtSynopsis.Text.Trim, Nothing)
         UPLOAD_FILE_URL = IIf(FileUpd.FileName.ToString.Trim.Length > 0, FileUpd.PostedFile.FileName.ToString.Trim, Nothing)
         Try
             'Checking whether the version selected exist in DOC_HIST
