@@ -77,7 +77,7 @@ Partial Class Document_DocumentCheckIn
     Private Function ValidBrowsedDocument() As Boolean
         ValidBrowsedDocument = True
         If FileUpd.HasFile = True Then
-            If CheckValidDocumentType(Right(FileUpd.FileName.ToString, 3), DtDocument.Rows(0).Item("DOC_TYPE")) = False Then
+            If CheckValidDocumentType(Right(FileUpd.FileName, 3), DtDocument.Rows(0).Item("DOC_TYPE")) = False Then
                 lblError.Text = "WARNING: File selected is a different type than the catalogue assumes."
                 lblError.Visible = True
                 Return False
@@ -132,7 +132,7 @@ Partial Class Document_DocumentCheckIn
         Try
             Return True
         Catch ex As Exception
-            lblError.Text = ex.Message.ToString()
+            lblError.Text = ex.Message
             lblError.Visible = True
             Return False
         End Try
@@ -180,7 +180,7 @@ Partial Class Document_DocumentCheckIn
         DOC_LAST_MODIFIED_DATE = Nothing
         DOC_VERSION = IIf(txtDocumentVersion.Text.Trim.Length > 0, txtDocumentVersion.Text.Trim, Nothing)
         DOC_SYNOPSIS = IIf(txtSynopsis.Text.Trim.Length > 0, txtSynopsis.Text.Trim, Nothing)
-        UPLOAD_FILE_URL = IIf(FileUpd.FileName.ToString.Trim.Length > 0, FileUpd.PostedFile.FileName.ToString.Trim, Nothing)
+        UPLOAD_FILE_URL = IIf(FileUpd.FileName.Trim.Length > 0, FileUpd.PostedFile.FileName.Trim, Nothing)
 
         'Checking version in DtDocument table
         'Version is Not Null...Check if it exist in doc_hist
@@ -210,7 +210,7 @@ Partial Class Document_DocumentCheckIn
                 If UPLOAD_FILE_URL Is Nothing = False Then
                     DOC_LAST_MODIFIED_DATE = Now
                 End If
-                ObjDocument.UpdateMMDocumentForCheckIn(TransactionList, ParamDocNo, DOC_LAST_MODIFIED_DATE, Now, "I", UserID, UserID, FileUpd.PostedFile.FileName.ToString, DOC_VERSION, DOC_SYNOPSIS)
+                ObjDocument.UpdateMMDocumentForCheckIn(TransactionList, ParamDocNo, DOC_LAST_MODIFIED_DATE, Now, "I", UserID, UserID, FileUpd.PostedFile.FileName, DOC_VERSION, DOC_SYNOPSIS)
                 ReturnedValue = ObjDocument.ExecuteCheckInTransction(TransactionList)
                 If ReturnedValue = -1 Then
                     lblError.Text = "Error occured while processing your request"
@@ -265,7 +265,7 @@ Partial Class Document_DocumentCheckIn
         DOC_LAST_MODIFIED_DATE = Nothing
         DOC_VERSION = IIf(txtDocumentVersion.Text.Trim.Length > 0, txtDocumentVersion.Text.Trim, Nothing)
         DOC_SYNOPSIS = IIf(txtSynopsis.Text.Trim.Length > 0, txtSynopsis.Text.Trim, Nothing)
-        UPLOAD_FILE_URL = IIf(FileUpd.FileName.ToString.Trim.Length > 0, FileUpd.PostedFile.FileName.ToString.Trim, Nothing)
+        UPLOAD_FILE_URL = IIf(FileUpd.FileName.Trim.Length > 0, FileUpd.PostedFile.FileName.Trim, Nothing)
         Try
             'Checking whether the version selected exist in DOC_HIST
             ReturnedValue = 0
