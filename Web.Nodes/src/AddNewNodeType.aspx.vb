@@ -83,14 +83,14 @@ Partial Class Nodes_AddNewNodeType
                                                 " on " & _
                                                 Format(Now, "dd/MM/yyyy") & _
                                                 " at " & _
-                                                Format(Now(), "HH:mm tt").ToString
+                                                Format(Now(), "HH:mm tt")
             End If
         Else
             lblCreationDetails.Text = "Created by " & oUser.GetUserNameForUserID(UserID) & _
                                             " on " & _
                                             Format(Now, "dd/MM/yyyy") & _
                                             " at " & _
-                                            Format(Now(), "HH:mm tt").ToString
+                                            Format(Now(), "HH:mm tt")
         End If
     End Sub
 
