@@ -322,22 +322,22 @@ Public Class Search
     Function Match_MMData_Result(ByVal TableList As ArrayList, ByVal SearchWord As String) As DataTable
         Dim dt As DataTable
         Dim sCommand As String
-        Dim DminReq As New DataRequest(_Provider)
+        Dim DataReq As New DataRequest(_Provider)
         Dim sTables As String = MakeTableList(TableList)
         SearchWord = EscapeSql(SearchWord)
         sCommand = "SELECT TABLENO,NAME,TIMEPERIOD,ID"
         sCommand += " FROM MMDATA WHERE NAME LIKE '%" & SearchWord & "%' AND TABLENO IN("
         sCommand += sTables & ")"
-        DminReq.RequestCommand = sCommand
-        DminReq.RequestCommandType = CommandType.Text
-        dt = _Helper.ExecuteDataTable(DminReq)
+        DataReq.RequestCommand = sCommand
+        DataReq.RequestCommandType = CommandType.Text
+        dt = _Helper.ExecuteDataTable(DataReq)
         Return dt
     End Function
 
     Function Match_MMData_AdvResult(ByVal TableList As ArrayList, ByVal SearchWord As String) As DataTable
         Dim dt As DataTable
         Dim sCommand As String
-        Dim DminReq As New DataRequest(_Provider)
+        Dim DataReq As New DataRequest(_Provider)
         Dim sTables As String = MakeTableList(TableList)
         SearchWord = EscapeSql(SearchWord)
         sCommand = "SELECT TABLENO,NAME,TIMEPERIOD,ID,NODE_NO,NAME "
@@ -359,9 +359,9 @@ Public Class Search
         sCommand += " OR(REF3 LIKE '%" & SearchWord & "%' AND TABLENO IN(" & sTables & "))"
         sCommand += " OR(REF4 LIKE '%" & SearchWord & "%' AND TABLENO IN(" & sTables & "))"
         sCommand += " OR(REF5 LIKE '%" & SearchWord & "%' AND TABLENO IN(" & sTables & "))"
-        DminReq.RequestCommand = sCommand
-        DminReq.RequestCommandType = CommandType.Text
-        dt = _Helper.ExecuteDataTable(DminReq)
+        DataReq.RequestCommand = sCommand
+        DataReq.RequestCommandType = CommandType.Text
+        dt = _Helper.ExecuteDataTable(DataReq)
         Return dt
     End Function
 
