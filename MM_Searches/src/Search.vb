@@ -453,19 +453,19 @@ Public Class Search
     ''' Nothing list, or one with no items, gives "0".
     ''' </summary>
     Function MakeDocClassList(ByVal ItemList As ArrayList) As String
-        Dim NodeList As String = ""
+        Dim DocClassList As String = ""
         If ItemList IsNot Nothing Then
             For i As Integer = 0 To ItemList.Count - 1
                 If i > 0 Then
                     ' Appending "" turns a Nothing item into an empty string before escaping.
-                    NodeList = NodeList & ",'" & EscapeSql(ItemList.Item(i) & "") & "'"
+                    DocClassList = DocClassList & ",'" & EscapeSql(ItemList.Item(i) & "") & "'"
                 Else
-                    NodeList = NodeList & "'" & EscapeSql(ItemList.Item(i) & "") & "'"
+                    DocClassList = DocClassList & "'" & EscapeSql(ItemList.Item(i) & "") & "'"
                 End If
             Next
         End If
-        If NodeList = "" Then NodeList = "0"
-        Return NodeList
+        If DocClassList = "" Then DocClassList = "0"
+        Return DocClassList
     End Function
 
     Private Function MakeTableList(ByVal TabList As ArrayList) As String
