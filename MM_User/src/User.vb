@@ -245,14 +245,14 @@ Public Class User : Implements IDisposable
     End Function
 
     Public Function GetLoginUsername(ByVal userid As Integer) As String
-        Dim LastLogin As String = ""
+        Dim UserName As String = ""
         Dim rqst As DataRequest = New DataRequest(_Provider)
         With rqst
             .RequestCommandType = CommandType.Text
             .RequestCommand = "SELECT USER_NAME from MMUSER WHERE USER_ID =" & userid
         End With
-        LastLogin = _Helper.ExecuteAndReadString(rqst, "USER_NAME")
-        Return LastLogin
+        UserName = _Helper.ExecuteAndReadString(rqst, "USER_NAME")
+        Return UserName
     End Function
 
     ''' <summary>
