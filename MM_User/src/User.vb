@@ -183,7 +183,7 @@ Public Class User : Implements IDisposable
     End Function
 
     Public Function GetAllUserFavourites(ByVal UserID As String) As DataTable
-        Dim rtnds As New DataTable
+        Dim rtnDt As New DataTable
         Dim rqst As DataRequest = New DataRequest(_Provider)
         With rqst
             .RequestCommand = "SEL_USERS_FAVOURITES"
@@ -191,8 +191,8 @@ Public Class User : Implements IDisposable
             .AddParameter("USER_ID", UserID, DataRequest.datatype.long)
             .RequestTransactional = False
         End With
-        rtnds = _Helper.ExecuteDataTable(rqst)
-        Return rtnds
+        rtnDt = _Helper.ExecuteDataTable(rqst)
+        Return rtnDt
     End Function
     Public Function GetUserNameForUserID(ByVal UserID As Integer) As String
         Dim Username As String = ""
