@@ -23,7 +23,7 @@ Public Partial Class Document_DocumentTempalteDownload
         objDocument = New Document(Provider, Connection)
         objCommFunction = New CommonFunctions(Provider, Connection)
 
-        If (Not Request.QueryString("DOCPROPDOCHIST") Is Nothing) AndAlso (Request.QueryString("DOCPROPDOCHIST").ToString = "Y") Then
+        If (Not Request.QueryString("DOCPROPDOCHIST") Is Nothing) AndAlso (Request.QueryString("DOCPROPDOCHIST") = "Y") Then
             
             GetDocumentBlobForDocHistory(CInt(Request.QueryString("DOC_NO")), Request.QueryString("VERSION"))
             If TemplateName.Length > 0 Then
@@ -31,7 +31,7 @@ Public Partial Class Document_DocumentTempalteDownload
             End If
         End If
 
-        If (Not Request.QueryString("TemplateDownload") Is Nothing) AndAlso (Request.QueryString("TemplateDownload").ToString = "Y") And (Not Request.QueryString("NodeNum") Is Nothing) And (Not Request.QueryString("DocClass") Is Nothing) And (Not Request.QueryString("TemplateDownload") Is Nothing) Then
+        If (Not Request.QueryString("TemplateDownload") Is Nothing) AndAlso (Request.QueryString("TemplateDownload") = "Y") And (Not Request.QueryString("NodeNum") Is Nothing) And (Not Request.QueryString("DocClass") Is Nothing) And (Not Request.QueryString("TemplateDownload") Is Nothing) Then
             GetDocumentTemplate(Request.QueryString("NodeNum"), (Request.QueryString("DocClass")))
             If TemplateName.Length > 0 Then
                 FileDownLoad(objCommFunction.GetMIMEType(Microsoft.VisualBasic.Right(TemplateName, 3)), Request.QueryString("FileName").ToString & Microsoft.VisualBasic.Right(TemplateName, 4), Template, 3000)
@@ -62,7 +62,7 @@ Public Partial Class Document_DocumentTempalteDownload
 
         If Not Request.QueryString("DOC_NO") And (Not Request.QueryString("DOC_CHECK_OUT") Is Nothing) Then
             Dim CallerPage As String = ""
-            If Not IsNothing(Request.QueryString("CallerPage")) Then CallerPage = Request.QueryString("CallerPage").ToString
+            If Not IsNothing(Request.QueryString("CallerPage")) Then CallerPage = Request.QueryString("CallerPage")
             GetDocumentFileData(Request.QueryString("DOC_NO"))
 
             If TemplateName.Length > 0 Then
