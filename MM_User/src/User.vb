@@ -183,7 +183,7 @@ Public Class User : Implements IDisposable
     End Function
 
     Public Function GetAllUserFavourites(ByVal UserID As String) As DataTable
-        Dim rtnds As New DataTable
+        Dim rtnDt As New DataTable
         Dim rqst As DataRequest = New DataRequest(_Provider)
         With rqst
             .RequestCommand = "SEL_USERS_FAVOURITES"
@@ -191,8 +191,8 @@ Public Class User : Implements IDisposable
             .AddParameter("USER_ID", UserID, DataRequest.datatype.long)
             .RequestTransactional = False
         End With
-        rtnds = _Helper.ExecuteDataTable(rqst)
-        Return rtnds
+        rtnDt = _Helper.ExecuteDataTable(rqst)
+        Return rtnDt
     End Function
     Public Function GetUserNameForUserID(ByVal UserID As Integer) As String
         Dim Username As String = ""
@@ -245,14 +245,14 @@ Public Class User : Implements IDisposable
     End Function
 
     Public Function GetLoginUsername(ByVal userid As Integer) As String
-        Dim LastLogin As String = ""
+        Dim UserName As String = ""
         Dim rqst As DataRequest = New DataRequest(_Provider)
         With rqst
             .RequestCommandType = CommandType.Text
             .RequestCommand = "SELECT USER_NAME from MMUSER WHERE USER_ID =" & userid
         End With
-        LastLogin = _Helper.ExecuteAndReadString(rqst, "USER_NAME")
-        Return LastLogin
+        UserName = _Helper.ExecuteAndReadString(rqst, "USER_NAME")
+        Return UserName
     End Function
 
     ''' <summary>

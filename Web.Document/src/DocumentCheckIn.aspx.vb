@@ -12,7 +12,7 @@ Partial Class Document_DocumentCheckIn
 
     Protected ParamDocNo As Int32
     Dim CallerPage As String
-    Dim ObjCommonDocument As CommonFunctions
+    Dim ObjCommonFunctions As CommonFunctions
     Dim ObjDocument As Document
     Dim DtDocument As DataTable
     Dim UserID As Integer
@@ -28,7 +28,7 @@ Partial Class Document_DocumentCheckIn
         UserID = CInt(Page.User.Identity.Name)
         Connection = ConfigurationManager.AppSettings("ConnectionString")
         Provider = ConfigurationManager.AppSettings("Provider")
-        ObjCommonDocument = New CommonFunctions(Provider, Connection)
+        ObjCommonFunctions = New CommonFunctions(Provider, Connection)
         ObjDocument = New Document(Provider, Connection)
 
         ClearControls()
@@ -77,7 +77,7 @@ Partial Class Document_DocumentCheckIn
     Private Function ValidBrowsedDocument() As Boolean
         ValidBrowsedDocument = True
         If FileUpd.HasFile = True Then
-            If CheckValidDocumentType(Right(FileUpd.FileName.ToString, 3), DtDocument.Rows(0).Item("DOC_TYPE")) = False Then
+            If CheckValidDocumentType(Right(FileUpd.FileName, 3), DtDocument.Rows(0).Item("DOC_TYPE")) = False Then
                 lblError.Text = "WARNING: File selected is a different type than the catalogue assumes."
                 lblError.Visible = True
                 Return False
@@ -132,7 +132,7 @@ Partial Class Document_DocumentCheckIn
         Try
             Return True
         Catch ex As Exception
-            lblError.Text = ex.Message.ToString()
+            lblError.Text = ex.Message
             lblError.Visible = True
             Return False
         End Try
@@ -178,9 +178,9 @@ Partial Class Document_DocumentCheckIn
         Dim ReturnedValue As Integer
         TransactionList = New ArrayList
         DOC_LAST_MODIFIED_DATE = Nothing
-        DOC_VERSION = IIf(txtDocumentVersion.Text.Trim.Trim.Length > 0, txtDocumentVersion.Text.Trim, Nothing)
-        DOC_SYNOPSIS = IIf(txtSynopsis.Text.Trim.Trim.Length > 0, txtSynopsis.Text.Trim, Nothing)
-        UPLOAD_FILE_URL = IIf(FileUpd.FileName.ToString.Trim.Length > 0, FileUpd.PostedFile.FileName.ToString.Trim, Nothing)
+        DOC_VERSION = IIf(txtDocumentVersion.Text.Trim.Length > 0, txtDocumentVersion.Text.Trim, Nothing)
+        DOC_SYNOPSIS = IIf(txtSynopsis.Text.Trim.Length > 0, txtSynopsis.Text.Trim, Nothing)
+        UPLOAD_FILE_URL = IIf(FileUpd.FileName.Trim.Length > 0, FileUpd.PostedFile.FileName.Trim, Nothing)
 
         'Checking version in DtDocument table
         'Version is Not Null...Check if it exist in doc_hist
@@ -190,7 +190,6 @@ Partial Class Document_DocumentCheckIn
             lblError.Visible = True
         Else
             If DtDocument.Rows(0).Item("VERSION").ToString.Length > 0 Then
-                Dim IsDocExistsInDocHist As Boolean = ObjDocument.DocumentExistsInDocHist(ParamDocNo, txtDocumentVersion.Text)
                 If ObjDocument.DocumentExistsInDocHist(ParamDocNo, txtDocumentVersion.Text.Trim) = True Then
                     'Version is not Null.Doc also existed in doc_hist...
                     lblError.Text = "Doc version " & txtDocumentVersion.Text.Trim & " already in Document History.Check In is not possible"
@@ -211,7 +210,7 @@ Partial Class Document_DocumentCheckIn
                 If UPLOAD_FILE_URL Is Nothing = False Then
                     DOC_LAST_MODIFIED_DATE = Now
                 End If
-                ObjDocument.UpdateMMDocumentForCheckIn(TransactionList, ParamDocNo, DOC_LAST_MODIFIED_DATE, Now, "I", UserID, UserID, FileUpd.PostedFile.FileName.ToString, DOC_VERSION, DOC_SYNOPSIS)
+                ObjDocument.UpdateMMDocumentForCheckIn(TransactionList, ParamDocNo, DOC_LAST_MODIFIED_DATE, Now, "I", UserID, UserID, FileUpd.PostedFile.FileName, DOC_VERSION, DOC_SYNOPSIS)
                 ReturnedValue = ObjDocument.ExecuteCheckInTransction(TransactionList)
                 If ReturnedValue = -1 Then
                     lblError.Text = "Error occured while processing your request"
@@ -264,9 +263,9 @@ Partial Class Document_DocumentCheckIn
         Dim ReturnedValue As Integer
         TransactionList = New ArrayList
         DOC_LAST_MODIFIED_DATE = Nothing
-        DOC_VERSION = IIf(txtDocumentVersion.Text.Trim.Trim.Length > 0, txtDocumentVersion.Text.Trim, Nothing)
-        DOC_SYNOPSIS = IIf(txtSynopsis.Text.Trim.Trim.Length > 0, txtSynopsis.Text.Trim, Nothing)
-        UPLOAD_FILE_URL = IIf(FileUpd.FileName.ToString.Trim.Length > 0, FileUpd.PostedFile.FileName.ToString.Trim, Nothing)
+        DOC_VERSION = IIf(txtDocumentVersion.Text.Trim.Length > 0, txtDocumentVersion.Text.Trim, Nothing)
+        DOC_SYNOPSIS = IIf(txtSynopsis.Text.Trim.Length > 0, txtSynopsis.Text.Trim, Nothing)
+        UPLOAD_FILE_URL = IIf(FileUpd.FileName.Trim.Length > 0, FileUpd.PostedFile.FileName.Trim, Nothing)
         Try
             'Checking whether the version selected exist in DOC_HIST
             ReturnedValue = 0
