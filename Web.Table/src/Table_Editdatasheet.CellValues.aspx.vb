@@ -68,8 +68,7 @@ Partial Public Class Table_Editdatasheet
 
         oRowCalc.Start_RowCalculation(tabno, tid, TP, ColName, ColValue, Valid_Format)
 
-        Dim returnstring As String = "0"
-        Return returnstring
+        Return "0"
     End Function
     <AjaxPro.AjaxMethod()> _
     Public Function StoreSubGrid(ByVal tabno As Integer, ByVal tid As String, ByVal TP As String, ByVal ColName As String, ByVal ColValue As String, ByVal nodeno As String) As String
@@ -118,8 +117,7 @@ Partial Public Class Table_Editdatasheet
         End If
 
 
-        Dim returnstring As String = ""
-        Return returnstring
+        Return ""
     End Function
 
     Public Function NewColValue(ByVal Colvalue As String, ByVal ColFormat As String) As String

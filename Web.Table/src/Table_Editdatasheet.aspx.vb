@@ -144,7 +144,6 @@ Partial Public Class Table_Editdatasheet
         Dim Message As String
         Dim MaxLen As Integer
         Dim Format As String
-        Dim mVal As String = ""
         Connection = System.Configuration.ConfigurationManager.AppSettings("ConnectionString")
         Provider = System.Configuration.ConfigurationManager.AppSettings("Provider")
 
@@ -173,8 +172,7 @@ Partial Public Class Table_Editdatasheet
                 ElseIf CheckTextFreeEntry(CtrlText, Format) = False Then
                     Message = "Error: Entry does not match format  " & CtrlText & ", Where  " & Format & "  is the format recorded in VALID_FORMAT "
                 Else
-                    mVal = FormatedColValue(CtrlText, Format)
-                    Message = mVal
+                    Message = FormatedColValue(CtrlText, Format)
                 End If
             End If
         Else
