@@ -87,9 +87,9 @@ Partial Public Class Table_Editdatasheet
             editType = DT.Rows(0).Item(0).ToString
             Tablestatus = DT.Rows(0).Item(1).ToString
 
-            Dim DT0 As Data.DataTable = oTable.SelectOwnedBy(nodeno)
-            If DT0.Rows.Count > 0 Then
-                OwnedBy = DT0.Rows(0).Item(0).ToString
+            Dim dtOwner As Data.DataTable = oTable.SelectOwnedBy(nodeno)
+            If dtOwner.Rows.Count > 0 Then
+                OwnedBy = dtOwner.Rows(0).Item(0).ToString
             End If
 
             If Tablestatus = "N" Then
