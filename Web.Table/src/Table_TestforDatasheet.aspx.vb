@@ -79,9 +79,9 @@ Partial Public Class Table_TestforDatasheet
     ''' masks.
     ''' </summary>
     <AjaxPro.AjaxMethod()> Public Function Column_Validation(ByVal tabNo As Integer, ByVal ColumnName As String, ByVal CtrlText As String) As String
-        Dim strMlandatory As String = ""
+        Dim strMandatory As String = ""
         Dim strFormat As String
-        Dim strMaxLength As Integer
+        Dim intMaxLength As Integer
         Dim Msg As String = ""
         ' Settings are read again here so this method does not depend on Page_Load having run.
         Me.Connection = System.Configuration.ConfigurationManager.AppSettings("ConnectionString")
@@ -90,18 +90,18 @@ Partial Public Class Table_TestforDatasheet
         dr = oTable.SEL_DATA_FROM_MMCOLUMNDEF(tabNo, ColumnName)
         ' Expects a definition row for this table and column, and only the first row is read.
         dr.Read()
-        strMlandatory = IIf(IsDBNull(dr("Column_Mandatory")), "", dr("Column_Mandatory"))
+        strMandatory = IIf(IsDBNull(dr("Column_Mandatory")), "", dr("Column_Mandatory"))
         strFormat = IIf(IsDBNull(dr("Valid_Format")), "", dr("Valid_Format"))
-        strMaxLength = IIf(IsDBNull(dr("Column_MaxLen")), Integer.MaxValue, dr("Column_MaxLen"))
+        intMaxLength = IIf(IsDBNull(dr("Column_MaxLen")), Integer.MaxValue, dr("Column_MaxLen"))
         dr.Dispose()
 
         ' Only an exact "Y" makes the column mandatory. Empty text in an optional column passes.
-        If CtrlText = "" And strMlandatory = "Y" Then
+        If CtrlText = "" And strMandatory = "Y" Then
             Msg = "Error: Mandatory error !!!"
         Else
             ' For example, with a maximum of 10, an entry of 11 characters returns this error.
-            If CtrlText.Length > strMaxLength Then
-                Msg = "Error: Entry exceeds maximum length of (" & strMaxLength & ") Characters - entry truncated."
+            If CtrlText.Length > intMaxLength Then
+                Msg = "Error: Entry exceeds maximum length of (" & intMaxLength & ") Characters - entry truncated."
             Else
 
                 If strFormat = "" Or CtrlText = "" Then
