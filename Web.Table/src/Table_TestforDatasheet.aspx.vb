@@ -133,7 +133,7 @@ Partial Public Class Table_TestforDatasheet
                             Dim intSource As Int32 = charValue.Length
                             Dim i As Integer = strFormat.Length
                             Dim j As Integer
-                            Dim SernoValue As String = ""
+                            Dim FormattedValue As String = ""
                             If strFormat.Length > 0 Then
                                 ' A mask starting with # is a decimal number padded to at least
                                 ' two decimals: 5 gives 5.00, .5 gives 0.50, 3.1 gives 3.10, and
@@ -142,20 +142,20 @@ Partial Public Class Table_TestforDatasheet
                                     If CtrlText.Contains(".") Then
                                         Dim arrr As Array = CtrlText.Split(".")
                                         If arrr(0).ToString = "" Then
-                                            SernoValue = "0"
+                                            FormattedValue = "0"
                                         Else
-                                            SernoValue = arrr(0).ToString
+                                            FormattedValue = arrr(0).ToString
                                         End If
                                         If arrr(1).ToString.Length = 1 Then
-                                            SernoValue = SernoValue & "." & arrr(1).ToString & "0"
+                                            FormattedValue = FormattedValue & "." & arrr(1).ToString & "0"
                                         Else
-                                            SernoValue = SernoValue & "." & arrr(1).ToString
+                                            FormattedValue = FormattedValue & "." & arrr(1).ToString
                                         End If
                                     Else
-                                        SernoValue = CtrlText & ".00"
+                                        FormattedValue = CtrlText & ".00"
                                     End If
 
-                                    Msg = SernoValue
+                                    Msg = FormattedValue
                                 Else
                                     ' Copies the entry into the slots right-aligned, past the quoted
                                     ' text's slots, so a short entry leaves the leading slots unset.
@@ -216,10 +216,10 @@ Partial Public Class Table_TestforDatasheet
                                 ' Unset slots are skipped, so they add nothing to the result.
                                 For j = 0 To charWord.Length - 1
                                     If IsNothing(charWord(j)) = False Then
-                                        SernoValue += charWord(j)
+                                        FormattedValue += charWord(j)
                                     End If
                                 Next
-                                Msg = SernoValue
+                                Msg = FormattedValue
                             End If
                         End If
                     End If
