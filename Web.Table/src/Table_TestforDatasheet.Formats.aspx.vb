@@ -50,9 +50,9 @@ Partial Public Class Table_TestforDatasheet
         ' Only formats that begin with "#" drop a ".00" part. "150.50" stays as it is.
         If ColFormat.IndexOf("#") = 0 Then
             If Colvalue.Contains(".") Then
-                Dim ColFormat1 As Array = Colvalue.ToString.Split(".")
-                If ColFormat1(1).ToString = "00" Then
-                    Colvalue = ColFormat1(0).ToString
+                Dim ValueParts As Array = Colvalue.ToString.Split(".")
+                If ValueParts(1).ToString = "00" Then
+                    Colvalue = ValueParts(0).ToString
                 End If
             End If
         Else
