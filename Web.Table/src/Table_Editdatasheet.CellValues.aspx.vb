@@ -139,7 +139,7 @@ Partial Public Class Table_Editdatasheet
             End Select
         Next
         If StrVal <> "" Then
-            Colvalue = Colvalue.ToString.Replace(StrVal, "")
+            Colvalue = Colvalue.Replace(StrVal, "")
         End If
         Return (Colvalue)
     End Function

@@ -50,7 +50,7 @@ Partial Public Class Table_TestforDatasheet
         ' Only formats that begin with "#" drop a ".00" part. "150.50" stays as it is.
         If ColFormat.IndexOf("#") = 0 Then
             If Colvalue.Contains(".") Then
-                Dim ValueParts As Array = Colvalue.ToString.Split(".")
+                Dim ValueParts As Array = Colvalue.Split(".")
                 If ValueParts(1).ToString = "00" Then
                     Colvalue = ValueParts(0).ToString
                 End If
@@ -76,7 +76,7 @@ Partial Public Class Table_TestforDatasheet
                 j = j - 1
             End While
             If RemovableString <> "" Then
-                Colvalue = Colvalue.ToString.Replace(RemovableString, "")
+                Colvalue = Colvalue.Replace(RemovableString, "")
             End If
         End If
         Return Colvalue
