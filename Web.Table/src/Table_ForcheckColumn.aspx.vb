@@ -30,10 +30,7 @@ Public Class Table_ForcheckColumn
         connection = ConfigurationManager.AppSettings("ConnectionString")
         oPseduoTable = New PseudoTables(Provider, connection)
 
-        Dim dt As New DataTable
-
-        dt = oPseduoTable.GetAllColumnsDefinitionForTable(2)
-        MMDataTable1.DataSource = dt
+        MMDataTable1.DataSource = oPseduoTable.GetAllColumnsDefinitionForTable(2)
         MMDataTable1.DataBind()
     End Sub
 
