@@ -13,7 +13,7 @@ Public Class Table_DataTableDefinition
     Protected WithEvents drpDataEditMode As Global.System.Web.UI.WebControls.DropDownList
     Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
     Protected WithEvents grdColumns As Global.System.Web.UI.WebControls.GridView
-    Protected ParamString As Integer
+    Protected TableNo As Integer
 
     Protected ReadOnly Property Profile() As Global.System.Web.Profile.DefaultProfile
         Get
@@ -23,17 +23,17 @@ Public Class Table_DataTableDefinition
 
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        ParamString = If(Not Request.Params("RefNo") Is Nothing, CInt(Request.Params("RefNo").ToString), 0)
+        TableNo = If(Not Request.Params("RefNo") Is Nothing, CInt(Request.Params("RefNo").ToString), 0)
         Dim oPseudoTables As New MM_PseudoTables.PseudoTables(System.Configuration.ConfigurationManager.AppSettings("Provider"), System.Configuration.ConfigurationManager.AppSettings("ConnectionString"))
-        Des.Text = oPseudoTables.GetTableDescription(ParamString)
-        drpRecordType.SelectedValue = oPseudoTables.GetTimePeriod(ParamString)
-        txtSynopsis.Text = oPseudoTables.GetSynopsis(ParamString)
-        Dim dtEditType As System.Data.DataTable = oPseudoTables.SelectEditTypeAndStatus(ParamString)
+        Des.Text = oPseudoTables.GetTableDescription(TableNo)
+        drpRecordType.SelectedValue = oPseudoTables.GetTimePeriod(TableNo)
+        txtSynopsis.Text = oPseudoTables.GetSynopsis(TableNo)
+        Dim dtEditType As System.Data.DataTable = oPseudoTables.SelectEditTypeAndStatus(TableNo)
         If dtEditType.Rows.Count > 0 Then drpDataEditMode.SelectedValue = dtEditType.Rows(0).Item("EDIT_TYPE").ToString
         ' The table's columns, their groups and group orders, for Table/GroupOrderNo.aspx to change.
         ' Loaded again only for another table, so the changes made there show here.
-        If SharedValues.SharedTableLayoutdt Is Nothing OrElse SharedValues.SharedTableLayoutdt.Select("TABLENO = " & ParamString).Length = 0 Then
-            SharedValues.SharedTableLayoutdt = oPseudoTables.GetAllColumnsDefinitionForTable(ParamString)
+        If SharedValues.SharedTableLayoutdt Is Nothing OrElse SharedValues.SharedTableLayoutdt.Select("TABLENO = " & TableNo).Length = 0 Then
+            SharedValues.SharedTableLayoutdt = oPseudoTables.GetAllColumnsDefinitionForTable(TableNo)
             SharedValues.SharedGroupNamedt = SharedValues.SharedTableLayoutdt.DefaultView.ToTable(True, "GROUP_NAME", "GROUP_ORDER")
         End If
         grdColumns.DataSource = SharedValues.SharedTableLayoutdt
