@@ -23,7 +23,7 @@ Public Class Table_DataTableDefinition
 
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        TableNo = If(Not Request.Params("RefNo") Is Nothing, CInt(Request.Params("RefNo").ToString), 0)
+        TableNo = If(Not Request.Params("RefNo") Is Nothing, CInt(Request.Params("RefNo")), 0)
         Dim oPseudoTables As New MM_PseudoTables.PseudoTables(System.Configuration.ConfigurationManager.AppSettings("Provider"), System.Configuration.ConfigurationManager.AppSettings("ConnectionString"))
         Des.Text = oPseudoTables.GetTableDescription(TableNo)
         drpRecordType.SelectedValue = oPseudoTables.GetTimePeriod(TableNo)
