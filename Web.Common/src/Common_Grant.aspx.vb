@@ -234,10 +234,10 @@ Partial Public Class Common_Grant
         MMGrantGrid1.DataBind()
 
         Dim htmlTW As HtmlTextWriter
-        Dim stringbuilder As System.IO.StringWriter = New System.IO.StringWriter()
-        htmlTW = New HtmlTextWriter(stringbuilder)
+        Dim stringW As System.IO.StringWriter = New System.IO.StringWriter()
+        htmlTW = New HtmlTextWriter(stringW)
         MMGrantGrid1.RenderControl(htmlTW)
-        DrawAjaxGrid = stringbuilder.ToString()
+        DrawAjaxGrid = stringW.ToString()
 
     End Function
 
