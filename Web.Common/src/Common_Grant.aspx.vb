@@ -166,7 +166,7 @@ Partial Public Class Common_Grant
     <AjaxMethod()> _
     Public Function DeleteValueTempTable(ByVal usercode As String) As String
         Dim GrantTable As DataTable
-        Dim TTable As New DataTable()
+        Dim UserTable As New DataTable()
         connection = ConfigurationManager.AppSettings("ConnectionString")
         Provider = ConfigurationManager.AppSettings("Provider")
         ocomfunction = New CommonFunctions(Provider, connection)
@@ -190,8 +190,8 @@ Partial Public Class Common_Grant
 
         MMGrantGrid1 = New MMGrantGrid()
 
-        TTable = ouser.GetActiveUsers_Exclude_CurLogin(CInt(Page.User.Identity.Name()))
-        MMGrantGrid1.UserDataSource = TTable
+        UserTable = ouser.GetActiveUsers_Exclude_CurLogin(CInt(Page.User.Identity.Name()))
+        MMGrantGrid1.UserDataSource = UserTable
         MMGrantGrid1.DataSource = GrantTable.DefaultView.ToTable
         MMGrantGrid1.DataBind()
         Dim stringW As StringWriter = New StringWriter()
