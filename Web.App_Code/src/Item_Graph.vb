@@ -80,7 +80,7 @@ Public Class SelectGraph
     Private _Val9 As Object
     Private _Val10 As Object
 
-    Private _Val111 As Object
+    Private _Val11 As Object
     Private _Val12 As Object
     Private _Val13 As Object
     Private _Val14 As Object
