@@ -52,7 +52,7 @@ Imports System.Windows.Forms
     Public Overrides Sub Install(ByVal stateSaver As System.Collections.IDictionary)
         Dim psiDBOSQL As ProcessStartInfo
         Dim psiWebConfig As ProcessStartInfo
-        Dim strPath As String = System.Environment.SystemDirectory.ToString()
+        Dim strPath As String = System.Environment.SystemDirectory
 
         If objDialog.ShowDialog = DialogResult.OK Then
 
