@@ -150,7 +150,7 @@ Partial Public Class Table_Editdatasheet
         Dim ValueChars As Array
         Dim strChar As String
 
-        Dim TrailingDec As String
+        Dim FormattedValue As String
         Dim charLen As Integer
 
         CtrlText = NewColValue(CtrlText, Valid_Format)
@@ -158,7 +158,7 @@ Partial Public Class Table_Editdatasheet
 
         charLen = ValueChars.Length
         i = Valid_Format.Length
-        TrailingDec = ""
+        FormattedValue = ""
 
         If Valid_Format.Length > 0 Then
 
@@ -166,18 +166,18 @@ Partial Public Class Table_Editdatasheet
                 If CtrlText.Contains(".") Then
                     arr = CtrlText.Split(".")
                     If (arr(0).ToString()) = "" Then
-                        TrailingDec = "0"
+                        FormattedValue = "0"
                     Else
-                        TrailingDec = arr(0).ToString()
+                        FormattedValue = arr(0).ToString()
                     End If
                     If arr(1).ToString().Length = 1 Then
 
-                        TrailingDec = TrailingDec + "." + arr(1).ToString() + "0"
+                        FormattedValue = FormattedValue + "." + arr(1).ToString() + "0"
                     Else
-                        TrailingDec = TrailingDec + "." + arr(1).ToString()
+                        FormattedValue = FormattedValue + "." + arr(1).ToString()
                     End If
                 Else
-                    TrailingDec = (CtrlText + ".00")
+                    FormattedValue = (CtrlText + ".00")
                 End If
 
             Else
@@ -240,11 +240,11 @@ Partial Public Class Table_Editdatasheet
 
             For j = 0 To TempArray.Length - 1
                 If Not IsNothing(TempArray(j)) Then
-                    TrailingDec = TrailingDec + TempArray(j)
+                    FormattedValue = FormattedValue + TempArray(j)
                 End If
             Next
         End If
-        Return (TrailingDec)
+        Return (FormattedValue)
     End Function
 
     Protected Sub Page_Error(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Error
