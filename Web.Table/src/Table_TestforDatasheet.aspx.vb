@@ -140,16 +140,16 @@ Partial Public Class Table_TestforDatasheet
                                 ' 3.125 stays as it is.
                                 If strFormat.IndexOf("#") = 0 Then
                                     If CtrlText.Contains(".") Then
-                                        Dim arrr As Array = CtrlText.Split(".")
-                                        If arrr(0).ToString = "" Then
+                                        Dim arr As Array = CtrlText.Split(".")
+                                        If arr(0).ToString = "" Then
                                             FormattedValue = "0"
                                         Else
-                                            FormattedValue = arrr(0).ToString
+                                            FormattedValue = arr(0).ToString
                                         End If
-                                        If arrr(1).ToString.Length = 1 Then
-                                            FormattedValue = FormattedValue & "." & arrr(1).ToString & "0"
+                                        If arr(1).ToString.Length = 1 Then
+                                            FormattedValue = FormattedValue & "." & arr(1).ToString & "0"
                                         Else
-                                            FormattedValue = FormattedValue & "." & arrr(1).ToString
+                                            FormattedValue = FormattedValue & "." & arr(1).ToString
                                         End If
                                     Else
                                         FormattedValue = CtrlText & ".00"
