@@ -162,7 +162,7 @@ Partial Public Class Table_Editdatasheet
             Message = "Error: Entry exceeds maximum length of " & MaxLen & "characters -entry truncated."
         ElseIf Format <> "" And CtrlText <> "" Then
             If Format IsNot DBNull.Value Then
-                If Trim(Format.ToString) = "MM/DD/YY" Or Trim(Format) = "MM/DD/YYYY" Or Trim(Format) = "DD/MM/YY" Or Trim(Format) = "DD/MM/YYYY" Or Trim(Format) = "HH:MM" Or _
+                If Trim(Format) = "MM/DD/YY" Or Trim(Format) = "MM/DD/YYYY" Or Trim(Format) = "DD/MM/YY" Or Trim(Format) = "DD/MM/YYYY" Or Trim(Format) = "HH:MM" Or _
                 Trim(Format) = "HH:MM:SS" Or Trim(Format) = "DD MMM YY" Or Trim(Format) = "DD MMM YYYY" Or Trim(Format) = "MM DDD YY" Or Trim(Format) = "MM DDD YYYY" Then
                     If CheckDateAndTime(CtrlText, Format) = False Then
                         Message = "Error: Entry does not match format  " & CtrlText & ", Where  " & Format & "  is the format recorded in VALID_FORMAT "

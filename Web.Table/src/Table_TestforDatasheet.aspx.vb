@@ -110,7 +110,7 @@ Partial Public Class Table_TestforDatasheet
 
                     ' These names select the fixed date and time patterns. Any other format is a
                     ' custom mask built from A, N, #, - and quoted text.
-                    If (Trim(strFormat.ToString()) = "MM/DD/YY" Or Trim(strFormat) = "MM/DD/YYYY" Or Trim(strFormat) = "DD/MM/YY" Or Trim(strFormat) = "DD/MM/YYYY" Or Trim(strFormat) = "HH:MM" Or Trim(strFormat) = "HH:MM:SS" _
+                    If (Trim(strFormat) = "MM/DD/YY" Or Trim(strFormat) = "MM/DD/YYYY" Or Trim(strFormat) = "DD/MM/YY" Or Trim(strFormat) = "DD/MM/YYYY" Or Trim(strFormat) = "HH:MM" Or Trim(strFormat) = "HH:MM:SS" _
                                              Or Trim(strFormat) = "DD MMM YY" Or Trim(strFormat) = "DD MMM YYYY" Or Trim(strFormat) = "MM DDD YY" Or Trim(strFormat) = "MM DDD YYYY") Then
 
                         If Not CheckDateAndTime(CtrlText, strFormat) Then
