@@ -166,7 +166,7 @@ Partial Public Class Common_Grant
     <AjaxMethod()> _
     Public Function DeleteValueTempTable(ByVal usercode As String) As String
         Dim GrantTable As DataTable
-        Dim TTable As New DataTable()
+        Dim UserTable As New DataTable()
         connection = ConfigurationManager.AppSettings("ConnectionString")
         Provider = ConfigurationManager.AppSettings("Provider")
         ocomfunction = New CommonFunctions(Provider, connection)
@@ -190,8 +190,8 @@ Partial Public Class Common_Grant
 
         MMGrantGrid1 = New MMGrantGrid()
 
-        TTable = ouser.GetActiveUsers_Exclude_CurLogin(CInt(Page.User.Identity.Name()))
-        MMGrantGrid1.UserDataSource = TTable
+        UserTable = ouser.GetActiveUsers_Exclude_CurLogin(CInt(Page.User.Identity.Name()))
+        MMGrantGrid1.UserDataSource = UserTable
         MMGrantGrid1.DataSource = GrantTable.DefaultView.ToTable
         MMGrantGrid1.DataBind()
         Dim stringW As StringWriter = New StringWriter()
@@ -234,10 +234,10 @@ Partial Public Class Common_Grant
         MMGrantGrid1.DataBind()
 
         Dim htmlTW As HtmlTextWriter
-        Dim stringbuilder As System.IO.StringWriter = New System.IO.StringWriter()
-        htmlTW = New HtmlTextWriter(stringbuilder)
+        Dim stringW As System.IO.StringWriter = New System.IO.StringWriter()
+        htmlTW = New HtmlTextWriter(stringW)
         MMGrantGrid1.RenderControl(htmlTW)
-        DrawAjaxGrid = stringbuilder.ToString()
+        DrawAjaxGrid = stringW.ToString()
 
     End Function
 

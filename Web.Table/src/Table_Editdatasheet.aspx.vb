@@ -87,9 +87,9 @@ Partial Public Class Table_Editdatasheet
             editType = DT.Rows(0).Item(0).ToString
             Tablestatus = DT.Rows(0).Item(1).ToString
 
-            Dim DT0 As Data.DataTable = oTable.SelectOwnedBy(nodeno)
-            If DT0.Rows.Count > 0 Then
-                OwnedBy = DT0.Rows(0).Item(0).ToString
+            Dim dtOwner As Data.DataTable = oTable.SelectOwnedBy(nodeno)
+            If dtOwner.Rows.Count > 0 Then
+                OwnedBy = dtOwner.Rows(0).Item(0).ToString
             End If
 
             If Tablestatus = "N" Then
@@ -144,7 +144,6 @@ Partial Public Class Table_Editdatasheet
         Dim Message As String
         Dim MaxLen As Integer
         Dim Format As String
-        Dim mVal As String = ""
         Connection = System.Configuration.ConfigurationManager.AppSettings("ConnectionString")
         Provider = System.Configuration.ConfigurationManager.AppSettings("Provider")
 
@@ -163,7 +162,7 @@ Partial Public Class Table_Editdatasheet
             Message = "Error: Entry exceeds maximum length of " & MaxLen & "characters -entry truncated."
         ElseIf Format <> "" And CtrlText <> "" Then
             If Format IsNot DBNull.Value Then
-                If Trim(Format.ToString) = "MM/DD/YY" Or Trim(Format) = "MM/DD/YYYY" Or Trim(Format) = "DD/MM/YY" Or Trim(Format) = "DD/MM/YYYY" Or Trim(Format) = "HH:MM" Or _
+                If Trim(Format) = "MM/DD/YY" Or Trim(Format) = "MM/DD/YYYY" Or Trim(Format) = "DD/MM/YY" Or Trim(Format) = "DD/MM/YYYY" Or Trim(Format) = "HH:MM" Or _
                 Trim(Format) = "HH:MM:SS" Or Trim(Format) = "DD MMM YY" Or Trim(Format) = "DD MMM YYYY" Or Trim(Format) = "MM DDD YY" Or Trim(Format) = "MM DDD YYYY" Then
                     If CheckDateAndTime(CtrlText, Format) = False Then
                         Message = "Error: Entry does not match format  " & CtrlText & ", Where  " & Format & "  is the format recorded in VALID_FORMAT "
@@ -173,8 +172,7 @@ Partial Public Class Table_Editdatasheet
                 ElseIf CheckTextFreeEntry(CtrlText, Format) = False Then
                     Message = "Error: Entry does not match format  " & CtrlText & ", Where  " & Format & "  is the format recorded in VALID_FORMAT "
                 Else
-                    mVal = FormatedColValue(CtrlText, Format)
-                    Message = mVal
+                    Message = FormatedColValue(CtrlText, Format)
                 End If
             End If
         Else

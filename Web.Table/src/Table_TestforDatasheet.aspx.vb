@@ -2,16 +2,12 @@ Imports System.Configuration
 Imports System.Data.SqlClient
 Imports System.Web.UI
 Imports System.Data.OleDb
-Imports MM.Documents
 Imports MM_PseudoTables
 Imports MM_User
-Imports MMCOMLib11.ConnClass
 Imports MM_CustomControls
 Imports System.Security.Principal
 Imports System.Text
 Imports System.Web.UI.WebControls
-Imports MM.Database
-Imports MM.EmailSMSFunctions.SMSEmail
 
 Partial Public Class Table_TestforDatasheet
     Inherits System.Web.UI.Page
@@ -83,9 +79,9 @@ Partial Public Class Table_TestforDatasheet
     ''' masks.
     ''' </summary>
     <AjaxPro.AjaxMethod()> Public Function Column_Validation(ByVal tabNo As Integer, ByVal ColumnName As String, ByVal CtrlText As String) As String
-        Dim strMlandatory As String = ""
+        Dim strMandatory As String = ""
         Dim strFormat As String
-        Dim strMaxLength As Integer
+        Dim intMaxLength As Integer
         Dim Msg As String = ""
         ' Settings are read again here so this method does not depend on Page_Load having run.
         Me.Connection = System.Configuration.ConfigurationManager.AppSettings("ConnectionString")
@@ -94,18 +90,18 @@ Partial Public Class Table_TestforDatasheet
         dr = oTable.SEL_DATA_FROM_MMCOLUMNDEF(tabNo, ColumnName)
         ' Expects a definition row for this table and column, and only the first row is read.
         dr.Read()
-        strMlandatory = IIf(IsDBNull(dr("Column_Mandatory")), "", dr("Column_Mandatory"))
+        strMandatory = IIf(IsDBNull(dr("Column_Mandatory")), "", dr("Column_Mandatory"))
         strFormat = IIf(IsDBNull(dr("Valid_Format")), "", dr("Valid_Format"))
-        strMaxLength = IIf(IsDBNull(dr("Column_MaxLen")), Integer.MaxValue, dr("Column_MaxLen"))
+        intMaxLength = IIf(IsDBNull(dr("Column_MaxLen")), Integer.MaxValue, dr("Column_MaxLen"))
         dr.Dispose()
 
         ' Only an exact "Y" makes the column mandatory. Empty text in an optional column passes.
-        If CtrlText = "" And strMlandatory = "Y" Then
+        If CtrlText = "" And strMandatory = "Y" Then
             Msg = "Error: Mandatory error !!!"
         Else
             ' For example, with a maximum of 10, an entry of 11 characters returns this error.
-            If CtrlText.Length > strMaxLength Then
-                Msg = "Error: Entry exceeds maximum length of (" & strMaxLength & ") Characters - entry truncated."
+            If CtrlText.Length > intMaxLength Then
+                Msg = "Error: Entry exceeds maximum length of (" & intMaxLength & ") Characters - entry truncated."
             Else
 
                 If strFormat = "" Or CtrlText = "" Then
@@ -114,7 +110,7 @@ Partial Public Class Table_TestforDatasheet
 
                     ' These names select the fixed date and time patterns. Any other format is a
                     ' custom mask built from A, N, #, - and quoted text.
-                    If (Trim(strFormat.ToString()) = "MM/DD/YY" Or Trim(strFormat) = "MM/DD/YYYY" Or Trim(strFormat) = "DD/MM/YY" Or Trim(strFormat) = "DD/MM/YYYY" Or Trim(strFormat) = "HH:MM" Or Trim(strFormat) = "HH:MM:SS" _
+                    If (Trim(strFormat) = "MM/DD/YY" Or Trim(strFormat) = "MM/DD/YYYY" Or Trim(strFormat) = "DD/MM/YY" Or Trim(strFormat) = "DD/MM/YYYY" Or Trim(strFormat) = "HH:MM" Or Trim(strFormat) = "HH:MM:SS" _
                                              Or Trim(strFormat) = "DD MMM YY" Or Trim(strFormat) = "DD MMM YYYY" Or Trim(strFormat) = "MM DDD YY" Or Trim(strFormat) = "MM DDD YYYY") Then
 
                         If Not CheckDateAndTime(CtrlText, strFormat) Then
@@ -137,29 +133,29 @@ Partial Public Class Table_TestforDatasheet
                             Dim intSource As Int32 = charValue.Length
                             Dim i As Integer = strFormat.Length
                             Dim j As Integer
-                            Dim SernoValue As String = ""
+                            Dim FormattedValue As String = ""
                             If strFormat.Length > 0 Then
                                 ' A mask starting with # is a decimal number padded to at least
                                 ' two decimals: 5 gives 5.00, .5 gives 0.50, 3.1 gives 3.10, and
                                 ' 3.125 stays as it is.
                                 If strFormat.IndexOf("#") = 0 Then
                                     If CtrlText.Contains(".") Then
-                                        Dim arrr As Array = CtrlText.Split(".")
-                                        If arrr(0).ToString = "" Then
-                                            SernoValue = "0"
+                                        Dim arr As Array = CtrlText.Split(".")
+                                        If arr(0).ToString = "" Then
+                                            FormattedValue = "0"
                                         Else
-                                            SernoValue = arrr(0).ToString
+                                            FormattedValue = arr(0).ToString
                                         End If
-                                        If arrr(1).ToString.Length = 1 Then
-                                            SernoValue = SernoValue & "." & arrr(1).ToString & "0"
+                                        If arr(1).ToString.Length = 1 Then
+                                            FormattedValue = FormattedValue & "." & arr(1).ToString & "0"
                                         Else
-                                            SernoValue = SernoValue & "." & arrr(1).ToString
+                                            FormattedValue = FormattedValue & "." & arr(1).ToString
                                         End If
                                     Else
-                                        SernoValue = CtrlText & ".00"
+                                        FormattedValue = CtrlText & ".00"
                                     End If
 
-                                    Msg = SernoValue
+                                    Msg = FormattedValue
                                 Else
                                     ' Copies the entry into the slots right-aligned, past the quoted
                                     ' text's slots, so a short entry leaves the leading slots unset.
@@ -220,10 +216,10 @@ Partial Public Class Table_TestforDatasheet
                                 ' Unset slots are skipped, so they add nothing to the result.
                                 For j = 0 To charWord.Length - 1
                                     If IsNothing(charWord(j)) = False Then
-                                        SernoValue += charWord(j)
+                                        FormattedValue += charWord(j)
                                     End If
                                 Next
-                                Msg = SernoValue
+                                Msg = FormattedValue
                             End If
                         End If
                     End If
