@@ -5,6 +5,7 @@ Imports System.Web.Security
 Imports System.Web.SessionState
 Imports System.Configuration
 Imports System.IO.StringReader
+Imports MetaFunctionsNet
 Imports MM_PseudoTables
 
 

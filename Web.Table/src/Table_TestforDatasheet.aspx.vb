@@ -2,12 +2,16 @@ Imports System.Configuration
 Imports System.Data.SqlClient
 Imports System.Web.UI
 Imports System.Data.OleDb
+Imports MM.Documents
 Imports MM_PseudoTables
 Imports MM_User
+Imports MMCOMLib11.ConnClass
 Imports MM_CustomControls
 Imports System.Security.Principal
 Imports System.Text
 Imports System.Web.UI.WebControls
+Imports MM.Database
+Imports MM.EmailSMSFunctions.SMSEmail
 
 Partial Public Class Table_TestforDatasheet
     Inherits System.Web.UI.Page
