@@ -538,20 +538,20 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                         strvalue = DataTab.Rows(rowIndex).Item(i)
                         If format(i) = "MM/DD/YYYY" Then
                         ElseIf format(i) = "MM/DD/YY" Then
-                            strDateVal = strvalue.ToString.Split("/")
-                            strvalue = (strDateVal(0) & "/" & strDateVal(1) & "/") & strDateVal(2).ToString.Substring(2, 2)
+                            strDateVal = strvalue.Split("/")
+                            strvalue = (strDateVal(0) & "/" & strDateVal(1) & "/") & strDateVal(2).Substring(2, 2)
                         ElseIf format(i) = "DD/MM/YY" Then
-                            strDateVal = strvalue.ToString.Split("/")
-                            strvalue = (strDateVal(1) & "/" & strDateVal(0) & "/") & strDateVal(2).ToString.Substring(2, 2)
+                            strDateVal = strvalue.Split("/")
+                            strvalue = (strDateVal(1) & "/" & strDateVal(0) & "/") & strDateVal(2).Substring(2, 2)
                         ElseIf format(i) = "DD/MM/YYYY" Then
-                            strDateVal = strvalue.ToString.Split("/")
+                            strDateVal = strvalue.Split("/")
                             strvalue = (strDateVal(1) & "/" & strDateVal(0) & "/") & strDateVal(2)
                         ElseIf format(i) = "DD MMM YYYY" Then
-                            strDateVal = strvalue.ToString.Split("/")
+                            strDateVal = strvalue.Split("/")
                             strvalue = ((strDateVal(1) & " ") & MonthName(strDateVal(0)) & " ") & strDateVal(2)
                         ElseIf format(i) = "DD MMM YY" Then
-                            strDateVal = strvalue.ToString.Split("/")
-                            strvalue = ((strDateVal(1) & "/") & MonthName(strDateVal(0)) & "/") & strDateVal(2).ToString.Substring(2, 2)
+                            strDateVal = strvalue.Split("/")
+                            strvalue = ((strDateVal(1) & "/") & MonthName(strDateVal(0)) & "/") & strDateVal(2).Substring(2, 2)
                         End If
                     ElseIf gridFieldType(i) = "FT" And format(i) <> "" Then
                         strvalue = DataTab.Rows(rowIndex).Item(i)
@@ -574,15 +574,15 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                             If strvalue.Contains(".") Then
                                 Dim strdecVal() As String
                                 strdecVal = strvalue.Split(".")
-                                If strdecVal(0).ToString = "" Then
+                                If strdecVal(0) = "" Then
                                     strDecimal = "0"
                                 Else
-                                    strDecimal = strdecVal(0).ToString
+                                    strDecimal = strdecVal(0)
                                 End If
-                                If strdecVal(1).ToString.Length = 1 Then
-                                    strDecimal = strDecimal & ".0" & strdecVal(1).ToString
+                                If strdecVal(1).Length = 1 Then
+                                    strDecimal = strDecimal & ".0" & strdecVal(1)
                                 Else
-                                    strDecimal = strDecimal & "." & strdecVal(1).ToString
+                                    strDecimal = strDecimal & "." & strdecVal(1)
                                 End If
                             Else
                                 strvalue = strvalue & ".00"
@@ -1053,22 +1053,22 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                                             If ColValue.Contains(".") = True Then
                                                 Dim strdecVal() As String
                                                 strdecVal = ColValue.ToString.Split(".")
-                                                If strdecVal(1).ToString = "00" Then
-                                                    ColValue = strdecVal(0).ToString
+                                                If strdecVal(1) = "00" Then
+                                                    ColValue = strdecVal(0)
                                                 End If
                                             End If
                                         Else
                                             While formatLen > 0
                                                 EachChar = valueMatch(formatLen - 1)
-                                                If (EachChar.ToString = """") Then
+                                                If (EachChar = """") Then
                                                     formatLen = formatLen - 1
                                                     While formatLen > 0
                                                         EachChar = valueMatch(formatLen - 1)
-                                                        If (EachChar.ToString = """") Then
+                                                        If (EachChar = """") Then
                                                             Exit While
                                                         End If
                                                         EachChar = valueMatch(formatLen - 1)
-                                                        strInsert = EachChar.ToString & strInsert
+                                                        strInsert = EachChar & strInsert
                                                         formatLen = formatLen - 1
                                                     End While
                                                 End If
@@ -1318,9 +1318,9 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         If ColFormat.IndexOf("#") = 0 Then
             If Colvalue.Contains(".") Then
                 Dim strdecVal() As String
-                strdecVal = Colvalue.ToString.Split(".")
-                If strdecVal(1).ToString = "00" Then
-                    Colvalue = strdecVal(0).ToString
+                strdecVal = Colvalue.Split(".")
+                If strdecVal(1) = "00" Then
+                    Colvalue = strdecVal(0)
                 End If
             End If
         Else
@@ -1343,7 +1343,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             End While
 
             If innerCharFormat <> "" Then
-                Colvalue = Colvalue.ToString.Replace(innerCharFormat, "")
+                Colvalue = Colvalue.Replace(innerCharFormat, "")
             End If
 
         End If
@@ -1405,17 +1405,17 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             End If
 
             regex1 = New System.Text.RegularExpressions.Regex(verifyformat, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-            bResult = regex1.IsMatch(txt.ToString)
+            bResult = regex1.IsMatch(txt)
 
         ElseIf type = "D" Or type = "T" Then
 
             Select Case format.ToUpper
                 Case "HH:MM"
                     regex2 = New System.Text.RegularExpressions.Regex("^((?:0?[0-9]|1[0-9]|2[0-3]):[0-5][0-9])$")
-                    bResult = regex2.IsMatch(txt.ToString)
+                    bResult = regex2.IsMatch(txt)
                 Case "HH:MM:SS"
                     regex3 = New System.Text.RegularExpressions.Regex("^((?:0?[0-9]|1[0-9]|2[0-3]):[0-5][0-9]:[0-5][0-9])$")
-                    bResult = regex3.IsMatch(txt.ToString)
+                    bResult = regex3.IsMatch(txt)
             End Select
         End If
 
@@ -1442,15 +1442,15 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                         If txt.Contains(".") Then
                             Dim strdecVal() As String
                             strdecVal = txt.Split(".")
-                            If strdecVal(0).ToString = "" Then
+                            If strdecVal(0) = "" Then
                                 strDefault = "0"
                             Else
-                                strDefault = strdecVal(0).ToString
+                                strDefault = strdecVal(0)
                             End If
-                            If strdecVal(1).ToString.Length = 1 Then
-                                strDefault = strDefault & "." & strdecVal(1).ToString & "0"
+                            If strdecVal(1).Length = 1 Then
+                                strDefault = strDefault & "." & strdecVal(1) & "0"
                             Else
-                                strDefault = strDefault & "." & strdecVal(1).ToString
+                                strDefault = strDefault & "." & strdecVal(1)
                             End If
 
                         Else

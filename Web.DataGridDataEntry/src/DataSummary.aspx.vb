@@ -661,7 +661,7 @@ Public Class DataGridDataEntry_DataSummary
 
         ElseIf valid_Format <> "" Then
             If (Not valid_Format Is DBNull.Value) Then
-                If Trim(valid_Format.ToString) = "MM/DD/YY" Or Trim(valid_Format) = "MM/DD/YYYY" _
+                If Trim(valid_Format) = "MM/DD/YY" Or Trim(valid_Format) = "MM/DD/YYYY" _
                     Or Trim(valid_Format) = "DD/MM/YY" Or Trim(valid_Format) = "DD/MM/YYYY" Or Trim(valid_Format) = "HH:MM" _
                     Or Trim(valid_Format) = "HH:MM:SS" Or Trim(valid_Format) = "DD MMM YY" Or Trim(valid_Format) = "DD MMM YYYY" _
                     Or Trim(valid_Format) = "MM DDD YY" Or Trim(valid_Format) = "MM DDD YYYY" Then
@@ -738,7 +738,7 @@ Public Class DataGridDataEntry_DataSummary
 
         objRegx = New Regex(strPattern, RegexOptions.IgnoreCase)
 
-        CheckFormat = objRegx.IsMatch(txt.ToString)
+        CheckFormat = objRegx.IsMatch(txt)
         Return CheckFormat
     End Function
 
@@ -754,43 +754,43 @@ Public Class DataGridDataEntry_DataSummary
         Select Case format.ToUpper
             Case "MM/DD/YY"
                 Dim date1 As Regex = New Regex("^(0?[1-9]|1[012])[/](0?[1-9]|[12][0-9]|3[01])[/][0-9][0-9]$", RegexOptions.IgnoreCase)
-                CheckFormat = date1.IsMatch(txt.ToString)
+                CheckFormat = date1.IsMatch(txt)
 
             Case "MM/DD/YYYY"
                 Dim date2 As Regex = New Regex("^(0?[1-9]|1[012])[/](0?[1-9]|[12][0-9]|3[01])[/](19|20)[0-9][0-9]$")
-                CheckFormat = date2.IsMatch(txt.ToString)
+                CheckFormat = date2.IsMatch(txt)
 
             Case "DD/MM/YY"
                 Dim date3 As Regex = New Regex("^(0?[1-9]|[12][0-9]|3[01])[/](0?[1-9]|1[012])[/][0-9][0-9]$")
-                CheckFormat = date3.IsMatch(txt.ToString)
+                CheckFormat = date3.IsMatch(txt)
 
             Case "DD/MM/YYYY"
                 Dim date4 As Regex = New Regex("^(0?[1-9]|[12][0-9]|3[01])[/](0?[1-9]|1[012])[/](19|20)[0-9][0-9]$")
-                CheckFormat = date4.IsMatch(txt.ToString)
+                CheckFormat = date4.IsMatch(txt)
 
             Case "HH:MM"
                 Dim time1 As Regex = New Regex("^((?:0?[0-9]|1[0-9]|2[0-3]):[0-5][0-9])$")
-                CheckFormat = time1.IsMatch(txt.ToString)
+                CheckFormat = time1.IsMatch(txt)
 
             Case "HH:MM:SS"
                 Dim time2 As Regex = New Regex("^((?:0?[0-9]|1[0-9]|2[0-3]):[0-5][0-9]:[0-5][0-9])$")
-                CheckFormat = time2.IsMatch(txt.ToString)
+                CheckFormat = time2.IsMatch(txt)
 
             Case "DD MMM YY"
                 Dim DateTime1 As Regex = New Regex("^(0?[1-9]|[12][0-9]|3[01])[- /.](0?[1-9]|1[012]|jan|feb|mar|apr|may|jun|jul|aug|sep|oct|nov|dec)[- /.][0-9][0-9]\b", RegexOptions.IgnoreCase)
-                CheckFormat = DateTime1.IsMatch(txt.ToString)
+                CheckFormat = DateTime1.IsMatch(txt)
 
             Case "DD MMM YYYY"
                 Dim DateTime2 As Regex = New Regex("^(0?[1-9]|[12][0-9]|3[01])[- /.](0?[1-9]|1[012]|jan|feb|mar|apr|may|jun|jul|aug|sep|oct|nov|dec)[- /.](19|20)[0-9][0-9]\b", RegexOptions.IgnoreCase)
-                CheckFormat = DateTime2.IsMatch(txt.ToString)
+                CheckFormat = DateTime2.IsMatch(txt)
 
             Case "MM DDD YY"
                 Dim DateTime3 As Regex = New Regex("^(0?[1-9]|1[012])[- /.](0?[1-9]|[12][0-9]|3[01]|sun|mon|tue|wed|thu|fri|sat)[- /.][0-9][0-9]\b", RegexOptions.IgnoreCase)
-                CheckFormat = DateTime3.IsMatch(txt.ToString)
+                CheckFormat = DateTime3.IsMatch(txt)
 
             Case "MM DDD YYYY"
                 Dim DateTime4 As Regex = New Regex("^(0?[1-9]|1[012])[- /.](0?[1-9]|[12][0-9]|3[01]|sun|mon|tue|wed|thu|fri|sat)[- /.](19|20)[0-9][0-9]\b", RegexOptions.IgnoreCase)
-                CheckFormat = DateTime4.IsMatch(txt.ToString)
+                CheckFormat = DateTime4.IsMatch(txt)
 
         End Select
         Return CheckFormat
