@@ -17,7 +17,6 @@ Partial Class DataGridDataEntry_DataGridDataEntry
     Dim oPseduoTable As PseudoTables
     Dim oDgDe As Data_Grid_Data_Entry
     Dim oRowcalc As RowCalculation
-    Dim DtCol As DataTable
     Dim XMLDoc As New MM_CustomControls.ControlsXMLDocument(ConfigurationManager.AppSettings("Provider"), ConfigurationManager.AppSettings("ConnectionString"))
     Dim DOCXMLDataSource As XmlDataSource
     Dim ColumnList As String
@@ -41,7 +40,6 @@ Partial Class DataGridDataEntry_DataGridDataEntry
     Dim RowCount As Integer
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim dt As New DataTable()
 
         Utility.RegisterTypeForAjax(GetType(DataGridDataEntry_DataGridDataEntry))
 
@@ -362,7 +360,6 @@ Partial Class DataGridDataEntry_DataGridDataEntry
 
     Private Sub LoadGrid(ByVal Table_No As Integer)
         Dim strXml As String = ""
-        Dim XmlDocument As Boolean = False
         Dim NodeNo As Integer
 
 
@@ -505,17 +502,12 @@ Partial Class DataGridDataEntry_DataGridDataEntry
     Public Function getTableXml(ByVal DataTab As DataTable, ByVal intEditType As Integer, ByVal intOwnedBY As Integer, ByVal Nodeno As Integer, ByVal TableNo As Integer) As String
         Dim sbXml As New System.Text.StringBuilder
         Dim strvalue As String
-        Dim strValBk As String
         Dim rowIndex As Integer
 
-        Dim colType() As String = strEditTypeList.Split(",")
-        Dim colName() As String = strColList.Split(",")
-        Dim gridName() As String = ColumnList.Split(",")
         Dim gridFieldType() As String = strFieldTypeList.Split(",")
         Dim format As Array = strFormatList.Split(",")
         Dim strDateVal() As String
         strvalue = ""
-        strValBk = ""
         strEditMsg = ""
         UserID = HttpContext.Current.User.Identity.Name
 
@@ -685,7 +677,6 @@ Partial Class DataGridDataEntry_DataGridDataEntry
     Public Sub GetTimePeriod(ByVal Table_No As Integer)
         strTimePeriod = oPseduoTable.GetTimePeriod(Table_No)
         hdnTimePeriod.Value = strTimePeriod
-        Dim Qr As Integer
         Dim Wk As Integer
         Dim WkNo As Integer = CInt(Int(Date.Now.DayOfYear / 7))
         Dim Mth As Integer
@@ -810,7 +801,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         Dim strNewColName As String
         Dim ResultDt As DataTable
         Dim Tperiod As String
-        Dim i, colct, rct, cct As Integer
+        Dim colct, rct, cct As Integer
         Dim strColDetails() As String
         Dim IND As String = ""
         Dim strColval As String = ""
@@ -861,7 +852,6 @@ Partial Class DataGridDataEntry_DataGridDataEntry
     <AjaxMethod()> _
     Public Function Grid_Reload(ByVal TimePeriod As String, ByVal NodeNo As Integer, ByVal Table_No As Integer, ByVal IncludeComplete As Integer, ByVal intEditType As Integer, ByVal intOwnedBY As Integer) As String
         strXml = ""
-        Dim XmlDocument As Boolean = False
 
         oDgDe = New Data_Grid_Data_Entry(ConfigurationManager.AppSettings("Provider"), ConfigurationManager.AppSettings("ConnectionString"))
         strColList = ""
@@ -1308,11 +1298,9 @@ Partial Class DataGridDataEntry_DataGridDataEntry
     End Function
 
     Public Function NewColValue(ByVal Colvalue As String, ByVal ColFormat As String) As String
-        Dim length As Integer
         Dim innerCharFormat As String = ""
         Dim formatLen As Integer
         Dim EachChar As Char
-        length = ColFormat.Length
 
         'Default Format
         If ColFormat.IndexOf("#") = 0 Then
