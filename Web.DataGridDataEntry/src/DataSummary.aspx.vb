@@ -60,7 +60,6 @@ Public Class DataGridDataEntry_DataSummary
     Dim connection As String
     Dim oPseduoTable As PseudoTables
     Private oDgDe As Data_Grid_Data_Entry
-    Dim DtCol As DataTable
     Dim strTimePeriod As String
     Dim EditType As Integer
     Dim ColumnList As String
@@ -69,8 +68,6 @@ Public Class DataGridDataEntry_DataSummary
     Dim ColAlignList As String
     Dim strColList As String
     Dim RowCount As Integer
-    Dim OwnedBY As Integer
-    Dim intNodeno As Integer
     Dim strEditTypeList As String
     Dim strFieldTypeList As String
     Dim dr As IDataReader
@@ -79,7 +76,6 @@ Public Class DataGridDataEntry_DataSummary
 
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim DtFilterList As New DataTable
         AjaxPro.Utility.RegisterTypeForAjax(GetType(DataGridDataEntry_DataSummary))
         If Not IsPostBack Then
             'Getting User id
@@ -135,23 +131,11 @@ Public Class DataGridDataEntry_DataSummary
     End Function
     Private Sub LoadGrid(ByVal Table_No As Integer)
         'Declaring variables
-        Dim intDefaultView As Boolean = False
         Dim NodeNo As Integer
-        Dim dtSummaryData As DataTable
         Dim strTableXml As String
         Dim curr_page As Integer
-        Dim strEditType As String
-        Dim str_FieldTypeList As String
-        Dim chk As Boolean
-        Dim nweight As Integer
-        Dim strcolAllign As String
-        Dim totRow As Integer
-        Dim lastPageSize As Integer
-        Dim totPage As Integer
 
         Dim PageSize As Integer
-        Dim Rowshow As Integer
-        Dim xmlReturnstring As String
         hdnPageSize.Value = Page_Size
         curr_page = 1
         PageSize = Page_Size
@@ -206,11 +190,8 @@ Public Class DataGridDataEntry_DataSummary
         Dim totRow As Integer
         Dim startRow As Integer
         Dim endRow As Integer
-        Dim str As String
-        Dim strArr As Array
         Dim strArr_fieldtype As Array
         strArr_fieldtype = strFieldTypeList.Split(",")
-        str = ""
         colValue = ""
         totRow = DataTab.Rows.Count
         startRow = ((cur_page - 1) * PageSize) + 1
@@ -219,14 +200,11 @@ Public Class DataGridDataEntry_DataSummary
             endRow = totRow
         End If
         GridXml.Append("<rows>")
-        Dim j As String = ""
         Dim i As Integer = 1
 
         For var As Integer = startRow - 1 To endRow - 1
             GridXml.Append("<row id=""" & i.ToString() & """>")
             GridXml.Append("<cell></cell>")
-
-            Dim k As String = ""
 
             For col As Integer = 0 To DataTab.Columns.Count - 4
 
@@ -268,19 +246,7 @@ Public Class DataGridDataEntry_DataSummary
     Public Function GetColumnList(ByVal Table_No As Integer) As String
         'Function to get the column list
         Dim dtColumns As DataTable
-        Dim strEditType As String
-        Dim strArrFT() As String
-        Dim strArrFormatList() As String
-        Dim strHeader As String
-        Dim strFieldType As String
-        Dim j As Integer
         Dim tmpCols As String
-        Dim ColHeader As Array
-        Dim ColWidth As Array
-        Dim ColAlign As Array
-        Dim ColID As Array
-        Dim ColEdit As Array
-        Dim strFieldTypesLst As String
         tmpCols = ""
 
         dtColumns = oDgDe.SelColumnsMMColumndef(Table_No)
@@ -490,7 +456,6 @@ Public Class DataGridDataEntry_DataSummary
     End Sub
 
     Public Sub CheckEditable(ByVal Table_No As Integer, ByVal uid As Integer)
-        Dim Owned As String = ""
         oDgDe = New Data_Grid_Data_Entry(System.Configuration.ConfigurationManager.AppSettings("Provider"), System.Configuration.ConfigurationManager.AppSettings("ConnectionString"))
         Dim EditType As Integer = oDgDe.EDIT_TYPE_MMTABLEDEF(Table_No)
         Dim OwnedBY As Integer = oDgDe.OWNEDBY_MMNODES(TableNo)
@@ -518,7 +483,6 @@ Public Class DataGridDataEntry_DataSummary
 
     <AjaxPro.AjaxMethod()> _
     Public Function Ajax_PageChange(ByVal Cur_page As String, ByVal Tot_page As String, ByVal strFieldTypeList As String, ByVal Pagesize As Integer) As String
-        Dim intDefaultView As Boolean = False
         Dim strTableXml As String
 
         If SharedValues.SharedDataSummary.Rows.Count > 0 Then
