@@ -657,13 +657,13 @@ Public Class DataGridDataEntry_DataSummary
         Dim CheckFormat As Boolean = False
         Dim strPattern As String
         Dim strsub As String
-        Dim DeciNum1 As Integer
-        Dim DeciNum2 As Integer
+        Dim firstHash As Integer
+        Dim lastHash As Integer
         Dim objRegx As Regex
         Dim j As Integer
-        'Finding the index of the dot in the format
-        DeciNum1 = format.IndexOf("#")
-        DeciNum2 = format.LastIndexOf("#")
+        'Finding the index of the first and the last # in the format
+        firstHash = format.IndexOf("#")
+        lastHash = format.LastIndexOf("#")
         strPattern = "^"
         If format.Length > 0 Then
             For i As Integer = 0 To format.Length - 1
@@ -673,11 +673,11 @@ Public Class DataGridDataEntry_DataSummary
                     Case "N" 'Numeric
                         strPattern = strPattern & "[0-9]"
                     Case "#" ' Decimal point
-                        If DeciNum1 = 0 Then
+                        If firstHash = 0 Then
                             strPattern = strPattern & "([0-9]*[.]?[0-9]*)"
                         Else
-                            strPattern = strPattern & "[0-9]{0," & (DeciNum2 - DeciNum1) + 1 & "}"
-                            i = i + (DeciNum2 - DeciNum1)
+                            strPattern = strPattern & "[0-9]{0," & (lastHash - firstHash) + 1 & "}"
+                            i = i + (lastHash - firstHash)
                         End If
 
                     Case "-"
