@@ -427,7 +427,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
 
         Dim strColval As String = ""
         Dim strColText As String = ""
-        Dim IND As String = ""
+        Dim strSelectCols As String = ""
         Dim Tperiod As String
         Dim strSelect As String = ""
         Dim ResultDt As DataTable
@@ -441,13 +441,13 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                     Dim strColDetails() As String = strLookupCols.Split(",")
                     Tperiod = oDgDe.TP_MMTABLEDEF(VaildTable_List(i))
                     For colct = 0 To strColDetails.Length - 1
-                        If IND = "" Then
-                            IND = oDgDe.COL_MMDATA(VaildTable_List(i), strColDetails(colct))
+                        If strSelectCols = "" Then
+                            strSelectCols = oDgDe.COL_MMDATA(VaildTable_List(i), strColDetails(colct))
                         Else
-                            IND = IND & "," & oDgDe.COL_MMDATA(VaildTable_List(i), strColDetails(colct))
+                            strSelectCols = strSelectCols & "," & oDgDe.COL_MMDATA(VaildTable_List(i), strColDetails(colct))
                         End If
                     Next
-                    ResultDt = oDgDe.LOOKUP_LIST("Q1-2005", strTimePeriod, Tperiod, VaildTable_List(i), IND)
+                    ResultDt = oDgDe.LOOKUP_LIST("Q1-2005", strTimePeriod, Tperiod, VaildTable_List(i), strSelectCols)
                     For rct = 0 To ResultDt.Rows.Count - 1
                         If rct = 0 Then
                             strColval = ResultDt.Rows(rct).Item(0)
@@ -803,7 +803,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         Dim Tperiod As String
         Dim colct, rct, cct As Integer
         Dim strColDetails() As String
-        Dim IND As String = ""
+        Dim strSelectCols As String = ""
         Dim strColval As String = ""
         Dim strColText As String = ""
 
@@ -813,15 +813,15 @@ Partial Class DataGridDataEntry_DataGridDataEntry
 
         Tperiod = oDgDe.TP_MMTABLEDEF(strVTableNo)
         For colct = 0 To strColDetails.Length - 1
-            If IND = "" Then
-                IND = oDgDe.COL_MMDATA(strVTableNo, strColDetails(colct))
+            If strSelectCols = "" Then
+                strSelectCols = oDgDe.COL_MMDATA(strVTableNo, strColDetails(colct))
             Else
-                IND = IND & "," & oDgDe.COL_MMDATA(strVTableNo, strColDetails(colct))
+                strSelectCols = strSelectCols & "," & oDgDe.COL_MMDATA(strVTableNo, strColDetails(colct))
             End If
         Next
 
         strRowTimePeriod = SharedValues.SharedDgDe.Rows(RowId).Item("TAB_TIMEPERIOD")
-        ResultDt = oDgDe.LOOKUP_LIST(strRowTimePeriod, strTimePeriod, Tperiod, strVTableNo, IND)
+        ResultDt = oDgDe.LOOKUP_LIST(strRowTimePeriod, strTimePeriod, Tperiod, strVTableNo, strSelectCols)
 
         For rct = 0 To ResultDt.Rows.Count - 1
             If rct = 0 Then
