@@ -906,7 +906,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         Dim format As Array = FormatList.Split(",")
         Dim type As Array = TypeList.Split(",")
         Dim Mand As Array = MandList.Split(",")
-        Dim EachField As Array = FieldList.Split(",")
+        Dim fieldType As Array = FieldList.Split(",")
         Dim Val As String
         Dim formatLen As Integer
         Dim valueMatch As String
@@ -966,7 +966,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                 If type(valueNo) <> "coro" Then
                     If format(valueNo) <> "" Then
                         error_Val = ""
-                        error_Val = ValidEntry(Val, format(valueNo), EachField(valueNo))
+                        error_Val = ValidEntry(Val, format(valueNo), fieldType(valueNo))
                         'validating format of value
                         If error_Val <> "" AndAlso error_Val.Length >= 5 AndAlso error_Val.Substring(0, 5) = "Entry" Then
                             If error_Msg = "" Then
@@ -1032,9 +1032,9 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                         Else
                             ColValue = ColValueSplit(valueNo).ToString.Replace("'", "''")
                             If ColValue <> "" Then
-                                If EachField(colCal) = "D" Or EachField(colCal) = "T" Then
+                                If fieldType(colCal) = "D" Or fieldType(colCal) = "T" Then
                                     ColValue = CDate(ColValue)
-                                ElseIf EachField(colCal) = "FT" Then
+                                ElseIf fieldType(colCal) = "FT" Then
                                     If format(colCal) <> "" Then
                                         strInsert = ""
                                         formatLen = format(colCal).Length
