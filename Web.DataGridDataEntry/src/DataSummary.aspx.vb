@@ -322,7 +322,7 @@ Public Class DataGridDataEntry_DataSummary
         Return ColAll
     End Function
     Public Function MakePageList(ByVal Cur_Page As Integer, ByVal Tot_Page As Integer) As String
-        Dim newStrArry As Array
+        Dim pageNumbers As Array
         Dim strPages As String = ""
         Dim i As Integer
         If Cur_Page - 4 > 0 Then
@@ -367,7 +367,7 @@ Public Class DataGridDataEntry_DataSummary
             End If
         End If
 
-        newStrArry = strPages.Split(",")
+        pageNumbers = strPages.Split(",")
 
         Dim sbPagelist As System.Text.StringBuilder = New System.Text.StringBuilder
 
@@ -379,11 +379,11 @@ Public Class DataGridDataEntry_DataSummary
             sbPagelist.Append("<a href='#' onclick='PageChange(" & """P""" & ")' class='NextPrev' TITLE='Prev Page'><b><</b></a>&nbsp;&nbsp;")
 
         End If
-        For i = 0 To newStrArry.Length - 1
-            If newStrArry(i) = Cur_Page Then
-                sbPagelist.Append("<font color='#0000FF'>" & newStrArry(i) & "</font>&nbsp;&nbsp;")
+        For i = 0 To pageNumbers.Length - 1
+            If pageNumbers(i) = Cur_Page Then
+                sbPagelist.Append("<font color='#0000FF'>" & pageNumbers(i) & "</font>&nbsp;&nbsp;")
             Else
-                sbPagelist.Append("<a href='#' onclick='PageChange(" & newStrArry(i) & ")' class='pagelink'>" & newStrArry(i) & "</a>&nbsp;&nbsp;")
+                sbPagelist.Append("<a href='#' onclick='PageChange(" & pageNumbers(i) & ")' class='pagelink'>" & pageNumbers(i) & "</a>&nbsp;&nbsp;")
 
             End If
 
