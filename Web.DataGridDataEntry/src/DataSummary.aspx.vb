@@ -496,7 +496,7 @@ Public Class DataGridDataEntry_DataSummary
 
     <AjaxPro.AjaxMethod()> _
     Public Function Ajax_OnDelete(ByVal strDeleteRow As String, ByVal Cur_page As Integer, ByVal pageSize As Integer, ByVal intTabNo As Integer) As String
-        Dim NewStrArray As Array = strDeleteRow.Split(",")
+        Dim deleteRows As Array = strDeleteRow.Split(",")
         Dim tableNumber As Integer
         Dim TabID As String
         Dim strTimePeriod As String
@@ -509,8 +509,8 @@ Public Class DataGridDataEntry_DataSummary
         If CheckTableActive(intTabNo) = 0 Or EditType = 0 Or (EditType = 1 And oDgDe.OWNEDBY_MMNODES(intTabNo) <> UserID) Then
             Return "ERROR: Table data column cannot be changed"
         End If
-        For i = 0 To NewStrArray.Length - 1
-            rowIndex = ((Cur_page - 1) * pageSize) + NewStrArray(i) - 1
+        For i = 0 To deleteRows.Length - 1
+            rowIndex = ((Cur_page - 1) * pageSize) + deleteRows(i) - 1
             tableNumber = intTabNo
             TabID = SharedValues.SharedDataSummary.Rows(rowIndex)("TAB_ID")
             strTimePeriod = SharedValues.SharedDataSummary.Rows(rowIndex)("TAB_TIMEPERIOD")
