@@ -150,13 +150,13 @@ Public Class DataGridDataEntry_DataSummary
             If SharedValues.SharedDataSummary.Rows.Count > 0 Then
                 If RowCount Mod PageSize > 0 Then
 
-                    Dim newStrArray As Array
+                    Dim pageCountParts As Array
                     Dim pageCount As New Double
 
                     pageCount = RowCount / PageSize
-                    newStrArray = pageCount.ToString.Split(".")
+                    pageCountParts = pageCount.ToString.Split(".")
 
-                    hdnTotPage.Value = newStrArray(0) + 1
+                    hdnTotPage.Value = pageCountParts(0) + 1
                     hdnLastPageSize.Value = RowCount Mod PageSize
 
                 Else
@@ -561,13 +561,13 @@ Public Class DataGridDataEntry_DataSummary
 
             If RowCount Mod pageSize > 0 Then
 
-                Dim newStrArray As Array
+                Dim pageCountParts As Array
                 Dim pageCount As New Double
 
                 pageCount = RowCount / pageSize
-                newStrArray = pageCount.ToString.Split(".")
+                pageCountParts = pageCount.ToString.Split(".")
 
-                totPage = newStrArray(0) + 1
+                totPage = pageCountParts(0) + 1
                 lastPageSize = RowCount Mod pageSize
             Else
                 totPage = RowCount / pageSize
