@@ -246,8 +246,8 @@ Public Class DataGridDataEntry_DataSummary
     Public Function GetColumnList(ByVal Table_No As Integer) As String
         'Function to get the column list
         Dim dtColumns As DataTable
-        Dim tmpCols As String
-        tmpCols = ""
+        Dim strLabelList As String
+        strLabelList = ""
 
         dtColumns = oDgDe.SelColumnsMMColumndef(Table_No)
         ColumnList = ""
@@ -257,7 +257,7 @@ Public Class DataGridDataEntry_DataSummary
         strEditTypeList = "ch"
         For i As Integer = 0 To dtColumns.Rows.Count - 1
             If IsDBNull(dtColumns.Rows(i)("COLUMN_MAXLEN")) Then dtColumns.Rows(i)("COLUMN_MAXLEN") = Integer.MaxValue 'no maximum length
-            tmpCols = tmpCols & "," & dtColumns.Rows(i)("COLUMN_LABEL")
+            strLabelList = strLabelList & "," & dtColumns.Rows(i)("COLUMN_LABEL")
             If dtColumns.Rows(i)("COLUMN_MAXLEN") < 10 Then
                 ColumnWidthList = ColumnWidthList & "," & 60
 
@@ -295,8 +295,8 @@ Public Class DataGridDataEntry_DataSummary
 
 
         Next
-        SharedValues.SharedDDColumnNameList = tmpCols
-        Return tmpCols
+        SharedValues.SharedDDColumnNameList = strLabelList
+        Return strLabelList
 
     End Function
     Private Function FormatList(ByVal TableNo As Integer, ByVal ColumnName As String) As String
