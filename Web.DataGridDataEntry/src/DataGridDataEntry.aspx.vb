@@ -17,7 +17,6 @@ Partial Class DataGridDataEntry_DataGridDataEntry
     Dim oPseduoTable As PseudoTables
     Dim oDgDe As Data_Grid_Data_Entry
     Dim oRowcalc As RowCalculation
-    Dim DtCol As DataTable
     Dim XMLDoc As New MM_CustomControls.ControlsXMLDocument(ConfigurationManager.AppSettings("Provider"), ConfigurationManager.AppSettings("ConnectionString"))
     Dim DOCXMLDataSource As XmlDataSource
     Dim ColumnList As String
@@ -41,7 +40,6 @@ Partial Class DataGridDataEntry_DataGridDataEntry
     Dim RowCount As Integer
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim dt As New DataTable()
 
         Utility.RegisterTypeForAjax(GetType(DataGridDataEntry_DataGridDataEntry))
 
@@ -362,7 +360,6 @@ Partial Class DataGridDataEntry_DataGridDataEntry
 
     Private Sub LoadGrid(ByVal Table_No As Integer)
         Dim strXml As String = ""
-        Dim XmlDocument As Boolean = False
         Dim NodeNo As Integer
 
 
@@ -430,7 +427,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
 
         Dim strColval As String = ""
         Dim strColText As String = ""
-        Dim IND As String = ""
+        Dim strSelectCols As String = ""
         Dim Tperiod As String
         Dim strSelect As String = ""
         Dim ResultDt As DataTable
@@ -444,13 +441,13 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                     Dim strColDetails() As String = strLookupCols.Split(",")
                     Tperiod = oDgDe.TP_MMTABLEDEF(VaildTable_List(i))
                     For colct = 0 To strColDetails.Length - 1
-                        If IND = "" Then
-                            IND = oDgDe.COL_MMDATA(VaildTable_List(i), strColDetails(colct))
+                        If strSelectCols = "" Then
+                            strSelectCols = oDgDe.COL_MMDATA(VaildTable_List(i), strColDetails(colct))
                         Else
-                            IND = IND & "," & oDgDe.COL_MMDATA(VaildTable_List(i), strColDetails(colct))
+                            strSelectCols = strSelectCols & "," & oDgDe.COL_MMDATA(VaildTable_List(i), strColDetails(colct))
                         End If
                     Next
-                    ResultDt = oDgDe.LOOKUP_LIST("Q1-2005", strTimePeriod, Tperiod, VaildTable_List(i), IND)
+                    ResultDt = oDgDe.LOOKUP_LIST("Q1-2005", strTimePeriod, Tperiod, VaildTable_List(i), strSelectCols)
                     For rct = 0 To ResultDt.Rows.Count - 1
                         If rct = 0 Then
                             strColval = ResultDt.Rows(rct).Item(0)
@@ -505,17 +502,12 @@ Partial Class DataGridDataEntry_DataGridDataEntry
     Public Function getTableXml(ByVal DataTab As DataTable, ByVal intEditType As Integer, ByVal intOwnedBY As Integer, ByVal Nodeno As Integer, ByVal TableNo As Integer) As String
         Dim sbXml As New System.Text.StringBuilder
         Dim strvalue As String
-        Dim strValBk As String
         Dim rowIndex As Integer
 
-        Dim colType() As String = strEditTypeList.Split(",")
-        Dim colName() As String = strColList.Split(",")
-        Dim gridName() As String = ColumnList.Split(",")
         Dim gridFieldType() As String = strFieldTypeList.Split(",")
         Dim format As Array = strFormatList.Split(",")
         Dim strDateVal() As String
         strvalue = ""
-        strValBk = ""
         strEditMsg = ""
         UserID = HttpContext.Current.User.Identity.Name
 
@@ -538,20 +530,20 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                         strvalue = DataTab.Rows(rowIndex).Item(i)
                         If format(i) = "MM/DD/YYYY" Then
                         ElseIf format(i) = "MM/DD/YY" Then
-                            strDateVal = strvalue.ToString.Split("/")
-                            strvalue = (strDateVal(0) & "/" & strDateVal(1) & "/") & strDateVal(2).ToString.Substring(2, 2)
+                            strDateVal = strvalue.Split("/")
+                            strvalue = (strDateVal(0) & "/" & strDateVal(1) & "/") & strDateVal(2).Substring(2, 2)
                         ElseIf format(i) = "DD/MM/YY" Then
-                            strDateVal = strvalue.ToString.Split("/")
-                            strvalue = (strDateVal(1) & "/" & strDateVal(0) & "/") & strDateVal(2).ToString.Substring(2, 2)
+                            strDateVal = strvalue.Split("/")
+                            strvalue = (strDateVal(1) & "/" & strDateVal(0) & "/") & strDateVal(2).Substring(2, 2)
                         ElseIf format(i) = "DD/MM/YYYY" Then
-                            strDateVal = strvalue.ToString.Split("/")
+                            strDateVal = strvalue.Split("/")
                             strvalue = (strDateVal(1) & "/" & strDateVal(0) & "/") & strDateVal(2)
                         ElseIf format(i) = "DD MMM YYYY" Then
-                            strDateVal = strvalue.ToString.Split("/")
+                            strDateVal = strvalue.Split("/")
                             strvalue = ((strDateVal(1) & " ") & MonthName(strDateVal(0)) & " ") & strDateVal(2)
                         ElseIf format(i) = "DD MMM YY" Then
-                            strDateVal = strvalue.ToString.Split("/")
-                            strvalue = ((strDateVal(1) & "/") & MonthName(strDateVal(0)) & "/") & strDateVal(2).ToString.Substring(2, 2)
+                            strDateVal = strvalue.Split("/")
+                            strvalue = ((strDateVal(1) & "/") & MonthName(strDateVal(0)) & "/") & strDateVal(2).Substring(2, 2)
                         End If
                     ElseIf gridFieldType(i) = "FT" And format(i) <> "" Then
                         strvalue = DataTab.Rows(rowIndex).Item(i)
@@ -574,15 +566,15 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                             If strvalue.Contains(".") Then
                                 Dim strdecVal() As String
                                 strdecVal = strvalue.Split(".")
-                                If strdecVal(0).ToString = "" Then
+                                If strdecVal(0) = "" Then
                                     strDecimal = "0"
                                 Else
-                                    strDecimal = strdecVal(0).ToString
+                                    strDecimal = strdecVal(0)
                                 End If
-                                If strdecVal(1).ToString.Length = 1 Then
-                                    strDecimal = strDecimal & ".0" & strdecVal(1).ToString
+                                If strdecVal(1).Length = 1 Then
+                                    strDecimal = strDecimal & ".0" & strdecVal(1)
                                 Else
-                                    strDecimal = strDecimal & "." & strdecVal(1).ToString
+                                    strDecimal = strDecimal & "." & strdecVal(1)
                                 End If
                             Else
                                 strvalue = strvalue & ".00"
@@ -685,7 +677,6 @@ Partial Class DataGridDataEntry_DataGridDataEntry
     Public Sub GetTimePeriod(ByVal Table_No As Integer)
         strTimePeriod = oPseduoTable.GetTimePeriod(Table_No)
         hdnTimePeriod.Value = strTimePeriod
-        Dim Qr As Integer
         Dim Wk As Integer
         Dim WkNo As Integer = CInt(Int(Date.Now.DayOfYear / 7))
         Dim Mth As Integer
@@ -810,9 +801,9 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         Dim strNewColName As String
         Dim ResultDt As DataTable
         Dim Tperiod As String
-        Dim i, colct, rct, cct As Integer
+        Dim colct, rct, cct As Integer
         Dim strColDetails() As String
-        Dim IND As String = ""
+        Dim strSelectCols As String = ""
         Dim strColval As String = ""
         Dim strColText As String = ""
 
@@ -822,15 +813,15 @@ Partial Class DataGridDataEntry_DataGridDataEntry
 
         Tperiod = oDgDe.TP_MMTABLEDEF(strVTableNo)
         For colct = 0 To strColDetails.Length - 1
-            If IND = "" Then
-                IND = oDgDe.COL_MMDATA(strVTableNo, strColDetails(colct))
+            If strSelectCols = "" Then
+                strSelectCols = oDgDe.COL_MMDATA(strVTableNo, strColDetails(colct))
             Else
-                IND = IND & "," & oDgDe.COL_MMDATA(strVTableNo, strColDetails(colct))
+                strSelectCols = strSelectCols & "," & oDgDe.COL_MMDATA(strVTableNo, strColDetails(colct))
             End If
         Next
 
         strRowTimePeriod = SharedValues.SharedDgDe.Rows(RowId).Item("TAB_TIMEPERIOD")
-        ResultDt = oDgDe.LOOKUP_LIST(strRowTimePeriod, strTimePeriod, Tperiod, strVTableNo, IND)
+        ResultDt = oDgDe.LOOKUP_LIST(strRowTimePeriod, strTimePeriod, Tperiod, strVTableNo, strSelectCols)
 
         For rct = 0 To ResultDt.Rows.Count - 1
             If rct = 0 Then
@@ -861,7 +852,6 @@ Partial Class DataGridDataEntry_DataGridDataEntry
     <AjaxMethod()> _
     Public Function Grid_Reload(ByVal TimePeriod As String, ByVal NodeNo As Integer, ByVal Table_No As Integer, ByVal IncludeComplete As Integer, ByVal intEditType As Integer, ByVal intOwnedBY As Integer) As String
         strXml = ""
-        Dim XmlDocument As Boolean = False
 
         oDgDe = New Data_Grid_Data_Entry(ConfigurationManager.AppSettings("Provider"), ConfigurationManager.AppSettings("ConnectionString"))
         strColList = ""
@@ -916,7 +906,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
         Dim format As Array = FormatList.Split(",")
         Dim type As Array = TypeList.Split(",")
         Dim Mand As Array = MandList.Split(",")
-        Dim EachField As Array = FieldList.Split(",")
+        Dim fieldType As Array = FieldList.Split(",")
         Dim Val As String
         Dim formatLen As Integer
         Dim valueMatch As String
@@ -976,7 +966,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                 If type(valueNo) <> "coro" Then
                     If format(valueNo) <> "" Then
                         error_Val = ""
-                        error_Val = ValidEntry(Val, format(valueNo), EachField(valueNo))
+                        error_Val = ValidEntry(Val, format(valueNo), fieldType(valueNo))
                         'validating format of value
                         If error_Val <> "" AndAlso error_Val.Length >= 5 AndAlso error_Val.Substring(0, 5) = "Entry" Then
                             If error_Msg = "" Then
@@ -1042,9 +1032,9 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                         Else
                             ColValue = ColValueSplit(valueNo).ToString.Replace("'", "''")
                             If ColValue <> "" Then
-                                If EachField(colCal) = "D" Or EachField(colCal) = "T" Then
+                                If fieldType(colCal) = "D" Or fieldType(colCal) = "T" Then
                                     ColValue = CDate(ColValue)
-                                ElseIf EachField(colCal) = "FT" Then
+                                ElseIf fieldType(colCal) = "FT" Then
                                     If format(colCal) <> "" Then
                                         strInsert = ""
                                         formatLen = format(colCal).Length
@@ -1053,22 +1043,22 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                                             If ColValue.Contains(".") = True Then
                                                 Dim strdecVal() As String
                                                 strdecVal = ColValue.ToString.Split(".")
-                                                If strdecVal(1).ToString = "00" Then
-                                                    ColValue = strdecVal(0).ToString
+                                                If strdecVal(1) = "00" Then
+                                                    ColValue = strdecVal(0)
                                                 End If
                                             End If
                                         Else
                                             While formatLen > 0
                                                 EachChar = valueMatch(formatLen - 1)
-                                                If (EachChar.ToString = """") Then
+                                                If (EachChar = """") Then
                                                     formatLen = formatLen - 1
                                                     While formatLen > 0
                                                         EachChar = valueMatch(formatLen - 1)
-                                                        If (EachChar.ToString = """") Then
+                                                        If (EachChar = """") Then
                                                             Exit While
                                                         End If
                                                         EachChar = valueMatch(formatLen - 1)
-                                                        strInsert = EachChar.ToString & strInsert
+                                                        strInsert = EachChar & strInsert
                                                         formatLen = formatLen - 1
                                                     End While
                                                 End If
@@ -1308,19 +1298,17 @@ Partial Class DataGridDataEntry_DataGridDataEntry
     End Function
 
     Public Function NewColValue(ByVal Colvalue As String, ByVal ColFormat As String) As String
-        Dim length As Integer
         Dim innerCharFormat As String = ""
         Dim formatLen As Integer
         Dim EachChar As Char
-        length = ColFormat.Length
 
         'Default Format
         If ColFormat.IndexOf("#") = 0 Then
             If Colvalue.Contains(".") Then
                 Dim strdecVal() As String
-                strdecVal = Colvalue.ToString.Split(".")
-                If strdecVal(1).ToString = "00" Then
-                    Colvalue = strdecVal(0).ToString
+                strdecVal = Colvalue.Split(".")
+                If strdecVal(1) = "00" Then
+                    Colvalue = strdecVal(0)
                 End If
             End If
         Else
@@ -1343,7 +1331,7 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             End While
 
             If innerCharFormat <> "" Then
-                Colvalue = Colvalue.ToString.Replace(innerCharFormat, "")
+                Colvalue = Colvalue.Replace(innerCharFormat, "")
             End If
 
         End If
@@ -1405,17 +1393,17 @@ Partial Class DataGridDataEntry_DataGridDataEntry
             End If
 
             regex1 = New System.Text.RegularExpressions.Regex(verifyformat, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-            bResult = regex1.IsMatch(txt.ToString)
+            bResult = regex1.IsMatch(txt)
 
         ElseIf type = "D" Or type = "T" Then
 
             Select Case format.ToUpper
                 Case "HH:MM"
                     regex2 = New System.Text.RegularExpressions.Regex("^((?:0?[0-9]|1[0-9]|2[0-3]):[0-5][0-9])$")
-                    bResult = regex2.IsMatch(txt.ToString)
+                    bResult = regex2.IsMatch(txt)
                 Case "HH:MM:SS"
                     regex3 = New System.Text.RegularExpressions.Regex("^((?:0?[0-9]|1[0-9]|2[0-3]):[0-5][0-9]:[0-5][0-9])$")
-                    bResult = regex3.IsMatch(txt.ToString)
+                    bResult = regex3.IsMatch(txt)
             End Select
         End If
 
@@ -1442,15 +1430,15 @@ Partial Class DataGridDataEntry_DataGridDataEntry
                         If txt.Contains(".") Then
                             Dim strdecVal() As String
                             strdecVal = txt.Split(".")
-                            If strdecVal(0).ToString = "" Then
+                            If strdecVal(0) = "" Then
                                 strDefault = "0"
                             Else
-                                strDefault = strdecVal(0).ToString
+                                strDefault = strdecVal(0)
                             End If
-                            If strdecVal(1).ToString.Length = 1 Then
-                                strDefault = strDefault & "." & strdecVal(1).ToString & "0"
+                            If strdecVal(1).Length = 1 Then
+                                strDefault = strDefault & "." & strdecVal(1) & "0"
                             Else
-                                strDefault = strDefault & "." & strdecVal(1).ToString
+                                strDefault = strDefault & "." & strdecVal(1)
                             End If
 
                         Else

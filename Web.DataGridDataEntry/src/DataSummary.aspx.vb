@@ -60,7 +60,6 @@ Public Class DataGridDataEntry_DataSummary
     Dim connection As String
     Dim oPseduoTable As PseudoTables
     Private oDgDe As Data_Grid_Data_Entry
-    Dim DtCol As DataTable
     Dim strTimePeriod As String
     Dim EditType As Integer
     Dim ColumnList As String
@@ -69,8 +68,6 @@ Public Class DataGridDataEntry_DataSummary
     Dim ColAlignList As String
     Dim strColList As String
     Dim RowCount As Integer
-    Dim OwnedBY As Integer
-    Dim intNodeno As Integer
     Dim strEditTypeList As String
     Dim strFieldTypeList As String
     Dim dr As IDataReader
@@ -79,7 +76,6 @@ Public Class DataGridDataEntry_DataSummary
 
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim DtFilterList As New DataTable
         AjaxPro.Utility.RegisterTypeForAjax(GetType(DataGridDataEntry_DataSummary))
         If Not IsPostBack Then
             'Getting User id
@@ -135,23 +131,11 @@ Public Class DataGridDataEntry_DataSummary
     End Function
     Private Sub LoadGrid(ByVal Table_No As Integer)
         'Declaring variables
-        Dim intDefaultView As Boolean = False
         Dim NodeNo As Integer
-        Dim dtSummaryData As DataTable
         Dim strTableXml As String
         Dim curr_page As Integer
-        Dim strEditType As String
-        Dim str_FieldTypeList As String
-        Dim chk As Boolean
-        Dim nweight As Integer
-        Dim strcolAllign As String
-        Dim totRow As Integer
-        Dim lastPageSize As Integer
-        Dim totPage As Integer
 
         Dim PageSize As Integer
-        Dim Rowshow As Integer
-        Dim xmlReturnstring As String
         hdnPageSize.Value = Page_Size
         curr_page = 1
         PageSize = Page_Size
@@ -166,13 +150,13 @@ Public Class DataGridDataEntry_DataSummary
             If SharedValues.SharedDataSummary.Rows.Count > 0 Then
                 If RowCount Mod PageSize > 0 Then
 
-                    Dim newStrArray As Array
+                    Dim pageCountParts As Array
                     Dim pageCount As New Double
 
                     pageCount = RowCount / PageSize
-                    newStrArray = pageCount.ToString.Split(".")
+                    pageCountParts = pageCount.ToString.Split(".")
 
-                    hdnTotPage.Value = newStrArray(0) + 1
+                    hdnTotPage.Value = pageCountParts(0) + 1
                     hdnLastPageSize.Value = RowCount Mod PageSize
 
                 Else
@@ -206,11 +190,8 @@ Public Class DataGridDataEntry_DataSummary
         Dim totRow As Integer
         Dim startRow As Integer
         Dim endRow As Integer
-        Dim str As String
-        Dim strArr As Array
         Dim strArr_fieldtype As Array
         strArr_fieldtype = strFieldTypeList.Split(",")
-        str = ""
         colValue = ""
         totRow = DataTab.Rows.Count
         startRow = ((cur_page - 1) * PageSize) + 1
@@ -219,14 +200,11 @@ Public Class DataGridDataEntry_DataSummary
             endRow = totRow
         End If
         GridXml.Append("<rows>")
-        Dim j As String = ""
         Dim i As Integer = 1
 
         For var As Integer = startRow - 1 To endRow - 1
             GridXml.Append("<row id=""" & i.ToString() & """>")
             GridXml.Append("<cell></cell>")
-
-            Dim k As String = ""
 
             For col As Integer = 0 To DataTab.Columns.Count - 4
 
@@ -268,20 +246,8 @@ Public Class DataGridDataEntry_DataSummary
     Public Function GetColumnList(ByVal Table_No As Integer) As String
         'Function to get the column list
         Dim dtColumns As DataTable
-        Dim strEditType As String
-        Dim strArrFT() As String
-        Dim strArrFormatList() As String
-        Dim strHeader As String
-        Dim strFieldType As String
-        Dim j As Integer
-        Dim tmpCols As String
-        Dim ColHeader As Array
-        Dim ColWidth As Array
-        Dim ColAlign As Array
-        Dim ColID As Array
-        Dim ColEdit As Array
-        Dim strFieldTypesLst As String
-        tmpCols = ""
+        Dim strLabelList As String
+        strLabelList = ""
 
         dtColumns = oDgDe.SelColumnsMMColumndef(Table_No)
         ColumnList = ""
@@ -291,7 +257,7 @@ Public Class DataGridDataEntry_DataSummary
         strEditTypeList = "ch"
         For i As Integer = 0 To dtColumns.Rows.Count - 1
             If IsDBNull(dtColumns.Rows(i)("COLUMN_MAXLEN")) Then dtColumns.Rows(i)("COLUMN_MAXLEN") = Integer.MaxValue 'no maximum length
-            tmpCols = tmpCols & "," & dtColumns.Rows(i)("COLUMN_LABEL")
+            strLabelList = strLabelList & "," & dtColumns.Rows(i)("COLUMN_LABEL")
             If dtColumns.Rows(i)("COLUMN_MAXLEN") < 10 Then
                 ColumnWidthList = ColumnWidthList & "," & 60
 
@@ -329,8 +295,8 @@ Public Class DataGridDataEntry_DataSummary
 
 
         Next
-        SharedValues.SharedDDColumnNameList = tmpCols
-        Return tmpCols
+        SharedValues.SharedDDColumnNameList = strLabelList
+        Return strLabelList
 
     End Function
     Private Function FormatList(ByVal TableNo As Integer, ByVal ColumnName As String) As String
@@ -356,7 +322,7 @@ Public Class DataGridDataEntry_DataSummary
         Return ColAll
     End Function
     Public Function MakePageList(ByVal Cur_Page As Integer, ByVal Tot_Page As Integer) As String
-        Dim newStrArry As Array
+        Dim pageNumbers As Array
         Dim strPages As String = ""
         Dim i As Integer
         If Cur_Page - 4 > 0 Then
@@ -401,7 +367,7 @@ Public Class DataGridDataEntry_DataSummary
             End If
         End If
 
-        newStrArry = strPages.Split(",")
+        pageNumbers = strPages.Split(",")
 
         Dim sbPagelist As System.Text.StringBuilder = New System.Text.StringBuilder
 
@@ -413,11 +379,11 @@ Public Class DataGridDataEntry_DataSummary
             sbPagelist.Append("<a href='#' onclick='PageChange(" & """P""" & ")' class='NextPrev' TITLE='Prev Page'><b><</b></a>&nbsp;&nbsp;")
 
         End If
-        For i = 0 To newStrArry.Length - 1
-            If newStrArry(i) = Cur_Page Then
-                sbPagelist.Append("<font color='#0000FF'>" & newStrArry(i) & "</font>&nbsp;&nbsp;")
+        For i = 0 To pageNumbers.Length - 1
+            If pageNumbers(i) = Cur_Page Then
+                sbPagelist.Append("<font color='#0000FF'>" & pageNumbers(i) & "</font>&nbsp;&nbsp;")
             Else
-                sbPagelist.Append("<a href='#' onclick='PageChange(" & newStrArry(i) & ")' class='pagelink'>" & newStrArry(i) & "</a>&nbsp;&nbsp;")
+                sbPagelist.Append("<a href='#' onclick='PageChange(" & pageNumbers(i) & ")' class='pagelink'>" & pageNumbers(i) & "</a>&nbsp;&nbsp;")
 
             End If
 
@@ -490,7 +456,6 @@ Public Class DataGridDataEntry_DataSummary
     End Sub
 
     Public Sub CheckEditable(ByVal Table_No As Integer, ByVal uid As Integer)
-        Dim Owned As String = ""
         oDgDe = New Data_Grid_Data_Entry(System.Configuration.ConfigurationManager.AppSettings("Provider"), System.Configuration.ConfigurationManager.AppSettings("ConnectionString"))
         Dim EditType As Integer = oDgDe.EDIT_TYPE_MMTABLEDEF(Table_No)
         Dim OwnedBY As Integer = oDgDe.OWNEDBY_MMNODES(TableNo)
@@ -518,7 +483,6 @@ Public Class DataGridDataEntry_DataSummary
 
     <AjaxPro.AjaxMethod()> _
     Public Function Ajax_PageChange(ByVal Cur_page As String, ByVal Tot_page As String, ByVal strFieldTypeList As String, ByVal Pagesize As Integer) As String
-        Dim intDefaultView As Boolean = False
         Dim strTableXml As String
 
         If SharedValues.SharedDataSummary.Rows.Count > 0 Then
@@ -532,7 +496,7 @@ Public Class DataGridDataEntry_DataSummary
 
     <AjaxPro.AjaxMethod()> _
     Public Function Ajax_OnDelete(ByVal strDeleteRow As String, ByVal Cur_page As Integer, ByVal pageSize As Integer, ByVal intTabNo As Integer) As String
-        Dim NewStrArray As Array = strDeleteRow.Split(",")
+        Dim deleteRows As Array = strDeleteRow.Split(",")
         Dim tableNumber As Integer
         Dim TabID As String
         Dim strTimePeriod As String
@@ -545,8 +509,8 @@ Public Class DataGridDataEntry_DataSummary
         If CheckTableActive(intTabNo) = 0 Or EditType = 0 Or (EditType = 1 And oDgDe.OWNEDBY_MMNODES(intTabNo) <> UserID) Then
             Return "ERROR: Table data column cannot be changed"
         End If
-        For i = 0 To NewStrArray.Length - 1
-            rowIndex = ((Cur_page - 1) * pageSize) + NewStrArray(i) - 1
+        For i = 0 To deleteRows.Length - 1
+            rowIndex = ((Cur_page - 1) * pageSize) + deleteRows(i) - 1
             tableNumber = intTabNo
             TabID = SharedValues.SharedDataSummary.Rows(rowIndex)("TAB_ID")
             strTimePeriod = SharedValues.SharedDataSummary.Rows(rowIndex)("TAB_TIMEPERIOD")
@@ -597,13 +561,13 @@ Public Class DataGridDataEntry_DataSummary
 
             If RowCount Mod pageSize > 0 Then
 
-                Dim newStrArray As Array
+                Dim pageCountParts As Array
                 Dim pageCount As New Double
 
                 pageCount = RowCount / pageSize
-                newStrArray = pageCount.ToString.Split(".")
+                pageCountParts = pageCount.ToString.Split(".")
 
-                totPage = newStrArray(0) + 1
+                totPage = pageCountParts(0) + 1
                 lastPageSize = RowCount Mod pageSize
             Else
                 totPage = RowCount / pageSize
@@ -661,7 +625,7 @@ Public Class DataGridDataEntry_DataSummary
 
         ElseIf valid_Format <> "" Then
             If (Not valid_Format Is DBNull.Value) Then
-                If Trim(valid_Format.ToString) = "MM/DD/YY" Or Trim(valid_Format) = "MM/DD/YYYY" _
+                If Trim(valid_Format) = "MM/DD/YY" Or Trim(valid_Format) = "MM/DD/YYYY" _
                     Or Trim(valid_Format) = "DD/MM/YY" Or Trim(valid_Format) = "DD/MM/YYYY" Or Trim(valid_Format) = "HH:MM" _
                     Or Trim(valid_Format) = "HH:MM:SS" Or Trim(valid_Format) = "DD MMM YY" Or Trim(valid_Format) = "DD MMM YYYY" _
                     Or Trim(valid_Format) = "MM DDD YY" Or Trim(valid_Format) = "MM DDD YYYY" Then
@@ -693,13 +657,13 @@ Public Class DataGridDataEntry_DataSummary
         Dim CheckFormat As Boolean = False
         Dim strPattern As String
         Dim strsub As String
-        Dim DeciNum1 As Integer
-        Dim DeciNum2 As Integer
+        Dim firstHash As Integer
+        Dim lastHash As Integer
         Dim objRegx As Regex
         Dim j As Integer
-        'Finding the index of the dot in the format
-        DeciNum1 = format.IndexOf("#")
-        DeciNum2 = format.LastIndexOf("#")
+        'Finding the index of the first and the last # in the format
+        firstHash = format.IndexOf("#")
+        lastHash = format.LastIndexOf("#")
         strPattern = "^"
         If format.Length > 0 Then
             For i As Integer = 0 To format.Length - 1
@@ -709,11 +673,11 @@ Public Class DataGridDataEntry_DataSummary
                     Case "N" 'Numeric
                         strPattern = strPattern & "[0-9]"
                     Case "#" ' Decimal point
-                        If DeciNum1 = 0 Then
+                        If firstHash = 0 Then
                             strPattern = strPattern & "([0-9]*[.]?[0-9]*)"
                         Else
-                            strPattern = strPattern & "[0-9]{0," & (DeciNum2 - DeciNum1) + 1 & "}"
-                            i = i + (DeciNum2 - DeciNum1)
+                            strPattern = strPattern & "[0-9]{0," & (lastHash - firstHash) + 1 & "}"
+                            i = i + (lastHash - firstHash)
                         End If
 
                     Case "-"
@@ -738,7 +702,7 @@ Public Class DataGridDataEntry_DataSummary
 
         objRegx = New Regex(strPattern, RegexOptions.IgnoreCase)
 
-        CheckFormat = objRegx.IsMatch(txt.ToString)
+        CheckFormat = objRegx.IsMatch(txt)
         Return CheckFormat
     End Function
 
@@ -754,43 +718,43 @@ Public Class DataGridDataEntry_DataSummary
         Select Case format.ToUpper
             Case "MM/DD/YY"
                 Dim date1 As Regex = New Regex("^(0?[1-9]|1[012])[/](0?[1-9]|[12][0-9]|3[01])[/][0-9][0-9]$", RegexOptions.IgnoreCase)
-                CheckFormat = date1.IsMatch(txt.ToString)
+                CheckFormat = date1.IsMatch(txt)
 
             Case "MM/DD/YYYY"
                 Dim date2 As Regex = New Regex("^(0?[1-9]|1[012])[/](0?[1-9]|[12][0-9]|3[01])[/](19|20)[0-9][0-9]$")
-                CheckFormat = date2.IsMatch(txt.ToString)
+                CheckFormat = date2.IsMatch(txt)
 
             Case "DD/MM/YY"
                 Dim date3 As Regex = New Regex("^(0?[1-9]|[12][0-9]|3[01])[/](0?[1-9]|1[012])[/][0-9][0-9]$")
-                CheckFormat = date3.IsMatch(txt.ToString)
+                CheckFormat = date3.IsMatch(txt)
 
             Case "DD/MM/YYYY"
                 Dim date4 As Regex = New Regex("^(0?[1-9]|[12][0-9]|3[01])[/](0?[1-9]|1[012])[/](19|20)[0-9][0-9]$")
-                CheckFormat = date4.IsMatch(txt.ToString)
+                CheckFormat = date4.IsMatch(txt)
 
             Case "HH:MM"
                 Dim time1 As Regex = New Regex("^((?:0?[0-9]|1[0-9]|2[0-3]):[0-5][0-9])$")
-                CheckFormat = time1.IsMatch(txt.ToString)
+                CheckFormat = time1.IsMatch(txt)
 
             Case "HH:MM:SS"
                 Dim time2 As Regex = New Regex("^((?:0?[0-9]|1[0-9]|2[0-3]):[0-5][0-9]:[0-5][0-9])$")
-                CheckFormat = time2.IsMatch(txt.ToString)
+                CheckFormat = time2.IsMatch(txt)
 
             Case "DD MMM YY"
                 Dim DateTime1 As Regex = New Regex("^(0?[1-9]|[12][0-9]|3[01])[- /.](0?[1-9]|1[012]|jan|feb|mar|apr|may|jun|jul|aug|sep|oct|nov|dec)[- /.][0-9][0-9]\b", RegexOptions.IgnoreCase)
-                CheckFormat = DateTime1.IsMatch(txt.ToString)
+                CheckFormat = DateTime1.IsMatch(txt)
 
             Case "DD MMM YYYY"
                 Dim DateTime2 As Regex = New Regex("^(0?[1-9]|[12][0-9]|3[01])[- /.](0?[1-9]|1[012]|jan|feb|mar|apr|may|jun|jul|aug|sep|oct|nov|dec)[- /.](19|20)[0-9][0-9]\b", RegexOptions.IgnoreCase)
-                CheckFormat = DateTime2.IsMatch(txt.ToString)
+                CheckFormat = DateTime2.IsMatch(txt)
 
             Case "MM DDD YY"
                 Dim DateTime3 As Regex = New Regex("^(0?[1-9]|1[012])[- /.](0?[1-9]|[12][0-9]|3[01]|sun|mon|tue|wed|thu|fri|sat)[- /.][0-9][0-9]\b", RegexOptions.IgnoreCase)
-                CheckFormat = DateTime3.IsMatch(txt.ToString)
+                CheckFormat = DateTime3.IsMatch(txt)
 
             Case "MM DDD YYYY"
                 Dim DateTime4 As Regex = New Regex("^(0?[1-9]|1[012])[- /.](0?[1-9]|[12][0-9]|3[01]|sun|mon|tue|wed|thu|fri|sat)[- /.](19|20)[0-9][0-9]\b", RegexOptions.IgnoreCase)
-                CheckFormat = DateTime4.IsMatch(txt.ToString)
+                CheckFormat = DateTime4.IsMatch(txt)
 
         End Select
         Return CheckFormat
