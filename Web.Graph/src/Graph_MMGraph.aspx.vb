@@ -1132,21 +1132,21 @@ Public Class Graph_MMGraph
                         ' over all rows with the same NODE_NO, for example rows (2, 3) and (4,
                         ' null) give (6, 3).
                         Dim TableNew As DataTable = dtFilterSTr.Clone
-                        Dim arrTimePeriod As New ArrayList
+                        Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim intCounter As Decimal
                         Dim dr() As DataRow
                         ' Collects the distinct NODE_NO values in first-seen order. They become
                         ' the rows of TableNew.
                         For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If arrTimePeriod.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                arrTimePeriod.Add(dtFilterSTr.Rows(intTim1)(0))
+                            If nodeNumbers.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
+                                nodeNumbers.Add(dtFilterSTr.Rows(intTim1)(0))
                             End If
                         Next
-                        For OutLoop As Integer = 0 To arrTimePeriod.Count - 1
+                        For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
-                            arrDataRow(0) = arrTimePeriod.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & arrTimePeriod.Item(OutLoop))
+                            arrDataRow(0) = nodeNumbers.Item(OutLoop)
+                            dr = dtFilterSTr.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
 
                             For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
 
@@ -1240,19 +1240,19 @@ Public Class Graph_MMGraph
                         End If
 
                         Dim TableNew As DataTable = dtFilterSTr.Clone
-                        Dim arrTimePeriod As New ArrayList
+                        Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
                         Dim intCounter As New Decimal
                         For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If arrTimePeriod.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                arrTimePeriod.Add(dtFilterSTr.Rows(intTim1)(0))
+                            If nodeNumbers.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
+                                nodeNumbers.Add(dtFilterSTr.Rows(intTim1)(0))
                             End If
                         Next
-                        For OutLoop As Integer = 0 To arrTimePeriod.Count - 1
+                        For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
-                            arrDataRow(0) = arrTimePeriod.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & arrTimePeriod.Item(OutLoop))
+                            arrDataRow(0) = nodeNumbers.Item(OutLoop)
+                            dr = dtFilterSTr.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
                             For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
@@ -1360,19 +1360,19 @@ Public Class Graph_MMGraph
 
                         End If
                         Dim TableNew As DataTable = dtFilterSTr.Clone
-                        Dim arrTimePeriod As New ArrayList
+                        Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
                         Dim intCounter As New Decimal
                         For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If arrTimePeriod.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                arrTimePeriod.Add(dtFilterSTr.Rows(intTim1)(0))
+                            If nodeNumbers.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
+                                nodeNumbers.Add(dtFilterSTr.Rows(intTim1)(0))
                             End If
                         Next
-                        For OutLoop As Integer = 0 To arrTimePeriod.Count - 1
+                        For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
-                            arrDataRow(0) = arrTimePeriod.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & arrTimePeriod.Item(OutLoop))
+                            arrDataRow(0) = nodeNumbers.Item(OutLoop)
+                            dr = dtFilterSTr.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
                             For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
@@ -1669,19 +1669,19 @@ Public Class Graph_MMGraph
                         ' as in the display-type handler.
                         dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
                         Dim TableNew As DataTable = dtFilterSTr.Clone
-                        Dim arrTimePeriod As New ArrayList
+                        Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim intCounter As Decimal
                         Dim dr() As DataRow
                         For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If arrTimePeriod.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                arrTimePeriod.Add(dtFilterSTr.Rows(intTim1)(0))
+                            If nodeNumbers.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
+                                nodeNumbers.Add(dtFilterSTr.Rows(intTim1)(0))
                             End If
                         Next
-                        For OutLoop As Integer = 0 To arrTimePeriod.Count - 1
+                        For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
-                            arrDataRow(0) = arrTimePeriod.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & arrTimePeriod.Item(OutLoop))
+                            arrDataRow(0) = nodeNumbers.Item(OutLoop)
+                            dr = dtFilterSTr.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
 
                             For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
 
@@ -1763,19 +1763,19 @@ Public Class Graph_MMGraph
                         dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
 
                         Dim TableNew As DataTable = dtFilterSTr.Clone
-                        Dim arrTimePeriod As New ArrayList
+                        Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
                         Dim intCounter As New Decimal
                         For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If arrTimePeriod.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                arrTimePeriod.Add(dtFilterSTr.Rows(intTim1)(0))
+                            If nodeNumbers.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
+                                nodeNumbers.Add(dtFilterSTr.Rows(intTim1)(0))
                             End If
                         Next
-                        For OutLoop As Integer = 0 To arrTimePeriod.Count - 1
+                        For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
-                            arrDataRow(0) = arrTimePeriod.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & arrTimePeriod.Item(OutLoop))
+                            arrDataRow(0) = nodeNumbers.Item(OutLoop)
+                            dr = dtFilterSTr.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
                             For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
@@ -1885,19 +1885,19 @@ Public Class Graph_MMGraph
                         End If
 
                         Dim TableNew As DataTable = dtFilterSTr.Clone
-                        Dim arrTimePeriod As New ArrayList
+                        Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
                         Dim intCounter As New Decimal
                         For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If arrTimePeriod.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                arrTimePeriod.Add(dtFilterSTr.Rows(intTim1)(0))
+                            If nodeNumbers.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
+                                nodeNumbers.Add(dtFilterSTr.Rows(intTim1)(0))
                             End If
                         Next
-                        For OutLoop As Integer = 0 To arrTimePeriod.Count - 1
+                        For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
-                            arrDataRow(0) = arrTimePeriod.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & arrTimePeriod.Item(OutLoop))
+                            arrDataRow(0) = nodeNumbers.Item(OutLoop)
+                            dr = dtFilterSTr.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
                             For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
