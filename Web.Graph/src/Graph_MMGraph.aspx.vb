@@ -1134,7 +1134,7 @@ Public Class Graph_MMGraph
                         Dim TableNew As DataTable = dtFilterSTr.Clone
                         Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
-                        Dim intCounter As Decimal
+                        Dim Total As Decimal
                         Dim dr() As DataRow
                         ' Collects the distinct NODE_NO values in first-seen order. They become
                         ' the rows of TableNew.
@@ -1153,15 +1153,15 @@ Public Class Graph_MMGraph
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
                                     ' DBNull counts as 0.
-                                    intCounter = intCounter + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
+                                    Total = Total + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
 
                                 Next
 
-                                arrDataRow(InnerLoop) = intCounter
+                                arrDataRow(InnerLoop) = Total
 
                                 ' Reset before the next column so the sums do not run into each
                                 ' other.
-                                intCounter = 0
+                                Total = 0
                             Next
 
 
@@ -1243,7 +1243,7 @@ Public Class Graph_MMGraph
                         Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
-                        Dim intCounter As New Decimal
+                        Dim Total As New Decimal
                         For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
                             If nodeNumbers.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
                                 nodeNumbers.Add(dtFilterSTr.Rows(intTim1)(0))
@@ -1257,13 +1257,13 @@ Public Class Graph_MMGraph
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
-                                    intCounter = intCounter + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
+                                    Total = Total + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
 
                                 Next
 
-                                arrDataRow(InnerLoop) = intCounter
+                                arrDataRow(InnerLoop) = Total
 
-                                intCounter = 0
+                                Total = 0
                             Next
 
 
@@ -1363,7 +1363,7 @@ Public Class Graph_MMGraph
                         Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
-                        Dim intCounter As New Decimal
+                        Dim Total As New Decimal
                         For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
                             If nodeNumbers.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
                                 nodeNumbers.Add(dtFilterSTr.Rows(intTim1)(0))
@@ -1377,13 +1377,13 @@ Public Class Graph_MMGraph
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
-                                    intCounter = intCounter + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
+                                    Total = Total + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
 
                                 Next
 
-                                arrDataRow(InnerLoop) = intCounter
+                                arrDataRow(InnerLoop) = Total
 
-                                intCounter = 0
+                                Total = 0
                             Next
 
 
@@ -1671,7 +1671,7 @@ Public Class Graph_MMGraph
                         Dim TableNew As DataTable = dtFilterSTr.Clone
                         Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
-                        Dim intCounter As Decimal
+                        Dim Total As Decimal
                         Dim dr() As DataRow
                         For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
                             If nodeNumbers.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
@@ -1687,13 +1687,13 @@ Public Class Graph_MMGraph
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
-                                    intCounter = intCounter + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
+                                    Total = Total + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
 
                                 Next
 
-                                arrDataRow(InnerLoop) = intCounter
+                                arrDataRow(InnerLoop) = Total
 
-                                intCounter = 0
+                                Total = 0
                             Next
 
 
@@ -1766,7 +1766,7 @@ Public Class Graph_MMGraph
                         Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
-                        Dim intCounter As New Decimal
+                        Dim Total As New Decimal
                         For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
                             If nodeNumbers.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
                                 nodeNumbers.Add(dtFilterSTr.Rows(intTim1)(0))
@@ -1780,13 +1780,13 @@ Public Class Graph_MMGraph
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
-                                    intCounter = intCounter + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
+                                    Total = Total + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
 
                                 Next
 
-                                arrDataRow(InnerLoop) = intCounter
+                                arrDataRow(InnerLoop) = Total
 
-                                intCounter = 0
+                                Total = 0
                             Next
 
 
@@ -1888,7 +1888,7 @@ Public Class Graph_MMGraph
                         Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
-                        Dim intCounter As New Decimal
+                        Dim Total As New Decimal
                         For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
                             If nodeNumbers.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
                                 nodeNumbers.Add(dtFilterSTr.Rows(intTim1)(0))
@@ -1902,13 +1902,13 @@ Public Class Graph_MMGraph
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
-                                    intCounter = intCounter + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
+                                    Total = Total + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
 
                                 Next
 
-                                arrDataRow(InnerLoop) = intCounter
+                                arrDataRow(InnerLoop) = Total
 
-                                intCounter = 0
+                                Total = 0
                             Next
 
 
