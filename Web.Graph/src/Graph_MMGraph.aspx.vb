@@ -285,8 +285,8 @@ Public Class Graph_MMGraph
 
 
                                 'Chart Value
-                                For MainTable As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                                    GraphReport.Append("<set value=""" & dtFilterSTr.Rows(MainTable)(colloop + 1) & """/>")
+                                For intRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
+                                    GraphReport.Append("<set value=""" & dtFilterSTr.Rows(intRow)(colloop + 1) & """/>")
 
 
                                 Next
@@ -370,20 +370,20 @@ Public Class Graph_MMGraph
                                 Next colloop
                                 strHTML.Append("</tr>")
 
-                                For MainTable As Integer = 0 To dtFilterSTr.Rows.Count - 1
+                                For intRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
                                     strHTML.Append("<tr>")
                                     ' Every row carries its node description.
-                                    strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(dtFilterSTr.Rows(MainTable)(0))) & "</td>")
+                                    strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(dtFilterSTr.Rows(intRow)(0))) & "</td>")
                                     For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                         ' The column for the current period is shaded
                                         ' TDYelloShadow. The other periods use TDBorder.
                                         If CurTP = timeperiod(intloop) And CurTP <> "'I'" Then
 
 
-                                            strHTML.Append("<td class='TDYelloShadow'>" & dtFilterSTr.Rows(MainTable)(colloop + 1) & "</td>")
+                                            strHTML.Append("<td class='TDYelloShadow'>" & dtFilterSTr.Rows(intRow)(colloop + 1) & "</td>")
                                         Else
 
-                                            strHTML.Append("<td class='TDBorder'>" & dtFilterSTr.Rows(MainTable)(colloop + 1) & "</td>")
+                                            strHTML.Append("<td class='TDBorder'>" & dtFilterSTr.Rows(intRow)(colloop + 1) & "</td>")
                                         End If
                                     Next colloop
                                     strHTML.Append("</tr>")
@@ -479,9 +479,9 @@ Public Class Graph_MMGraph
 
 
                                     'Chart Value
-                                    For MainTable As Integer = 0 To nodeRows.Length - 1
+                                    For intRow As Integer = 0 To nodeRows.Length - 1
                                         ' One point per returned row of this node, in row order.
-                                        GraphReport.Append("<set value=""" & nodeRows(MainTable)(colloop + 1) & """/>")
+                                        GraphReport.Append("<set value=""" & nodeRows(intRow)(colloop + 1) & """/>")
 
 
                                     Next
@@ -1138,9 +1138,9 @@ Public Class Graph_MMGraph
                         Dim dr() As DataRow
                         ' Collects the distinct NODE_NO values in first-seen order. They become
                         ' the rows of TableNew.
-                        For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If nodeNumbers.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                nodeNumbers.Add(dtFilterSTr.Rows(intTim1)(0))
+                        For intRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
+                            If nodeNumbers.Contains(dtFilterSTr.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dtFilterSTr.Rows(intRow)(0))
                             End If
                         Next
                         For OutLoop As Integer = 0 To nodeNumbers.Count - 1
@@ -1244,9 +1244,9 @@ Public Class Graph_MMGraph
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
                         Dim Total As New Decimal
-                        For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If nodeNumbers.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                nodeNumbers.Add(dtFilterSTr.Rows(intTim1)(0))
+                        For intRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
+                            If nodeNumbers.Contains(dtFilterSTr.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dtFilterSTr.Rows(intRow)(0))
                             End If
                         Next
                         For OutLoop As Integer = 0 To nodeNumbers.Count - 1
@@ -1298,8 +1298,8 @@ Public Class Graph_MMGraph
 
 
                                 'Chart Value
-                                For MainTable As Integer = 0 To TableNew.Rows.Count - 1
-                                    GraphReport.Append("<set value=""" & TableNew.Rows(MainTable)(colloop + 1) & """/>")
+                                For intRow As Integer = 0 To TableNew.Rows.Count - 1
+                                    GraphReport.Append("<set value=""" & TableNew.Rows(intRow)(colloop + 1) & """/>")
 
 
                                 Next
@@ -1364,9 +1364,9 @@ Public Class Graph_MMGraph
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
                         Dim Total As New Decimal
-                        For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If nodeNumbers.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                nodeNumbers.Add(dtFilterSTr.Rows(intTim1)(0))
+                        For intRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
+                            If nodeNumbers.Contains(dtFilterSTr.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dtFilterSTr.Rows(intRow)(0))
                             End If
                         Next
                         For OutLoop As Integer = 0 To nodeNumbers.Count - 1
@@ -1420,12 +1420,12 @@ Public Class Graph_MMGraph
 
                             ' As in the DrawMetrics grid, every merged row carries its node
                             ' description.
-                            For MainTable As Integer = 0 To TableNew.Rows.Count - 1
+                            For intRow As Integer = 0 To TableNew.Rows.Count - 1
                                 strHTML.Append("<tr>")
-                                strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(TableNew.Rows(MainTable)(0))) & "</td>")
+                                strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(TableNew.Rows(intRow)(0))) & "</td>")
 
                                 For colloop As Integer = 0 To valueColumnDefs.Length - 1
-                                    strHTML.Append("<td class='TDBorder'>" & TableNew.Rows(MainTable)(colloop + 1) & "</td>")
+                                    strHTML.Append("<td class='TDBorder'>" & TableNew.Rows(intRow)(colloop + 1) & "</td>")
                                 Next colloop
                                 strHTML.Append("</tr>")
                             Next
@@ -1504,8 +1504,8 @@ Public Class Graph_MMGraph
 
 
                                     'Chart Value
-                                    For MainTable As Integer = 0 To nodeRows.Length - 1
-                                        GraphReport.Append("<set value=""" & nodeRows(MainTable)(colloop + 1) & """/>")
+                                    For intRow As Integer = 0 To nodeRows.Length - 1
+                                        GraphReport.Append("<set value=""" & nodeRows(intRow)(colloop + 1) & """/>")
 
 
                                     Next
@@ -1673,9 +1673,9 @@ Public Class Graph_MMGraph
                         Dim arrDataRow As DataRow
                         Dim Total As Decimal
                         Dim dr() As DataRow
-                        For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If nodeNumbers.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                nodeNumbers.Add(dtFilterSTr.Rows(intTim1)(0))
+                        For intRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
+                            If nodeNumbers.Contains(dtFilterSTr.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dtFilterSTr.Rows(intRow)(0))
                             End If
                         Next
                         For OutLoop As Integer = 0 To nodeNumbers.Count - 1
@@ -1767,9 +1767,9 @@ Public Class Graph_MMGraph
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
                         Dim Total As New Decimal
-                        For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If nodeNumbers.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                nodeNumbers.Add(dtFilterSTr.Rows(intTim1)(0))
+                        For intRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
+                            If nodeNumbers.Contains(dtFilterSTr.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dtFilterSTr.Rows(intRow)(0))
                             End If
                         Next
                         For OutLoop As Integer = 0 To nodeNumbers.Count - 1
@@ -1820,8 +1820,8 @@ Public Class Graph_MMGraph
 
 
                                 'Chart Value
-                                For MainTable As Integer = 0 To TableNew.Rows.Count - 1
-                                    GraphReport.Append("<set value=""" & TableNew.Rows(MainTable)(colloop + 1) & """/>")
+                                For intRow As Integer = 0 To TableNew.Rows.Count - 1
+                                    GraphReport.Append("<set value=""" & TableNew.Rows(intRow)(colloop + 1) & """/>")
 
 
                                 Next
@@ -1889,9 +1889,9 @@ Public Class Graph_MMGraph
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
                         Dim Total As New Decimal
-                        For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If nodeNumbers.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                nodeNumbers.Add(dtFilterSTr.Rows(intTim1)(0))
+                        For intRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
+                            If nodeNumbers.Contains(dtFilterSTr.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dtFilterSTr.Rows(intRow)(0))
                             End If
                         Next
                         For OutLoop As Integer = 0 To nodeNumbers.Count - 1
@@ -1944,12 +1944,12 @@ Public Class Graph_MMGraph
                             Next colloop
                             strHTML.Append("</tr>")
 
-                            For MainTable As Integer = 0 To TableNew.Rows.Count - 1
+                            For intRow As Integer = 0 To TableNew.Rows.Count - 1
                                 strHTML.Append("<tr>")
-                                strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(TableNew.Rows(MainTable)(0))) & "</td>")
+                                strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(TableNew.Rows(intRow)(0))) & "</td>")
 
                                 For colloop As Integer = 0 To valueColumnDefs.Length - 1
-                                    strHTML.Append("<td class='TDBorder'>" & TableNew.Rows(MainTable)(colloop + 1) & "</td>")
+                                    strHTML.Append("<td class='TDBorder'>" & TableNew.Rows(intRow)(colloop + 1) & "</td>")
                                 Next colloop
                                 strHTML.Append("</tr>")
                             Next
@@ -2027,8 +2027,8 @@ Public Class Graph_MMGraph
 
 
                                     'Chart Value
-                                    For MainTable As Integer = 0 To nodeRows.Length - 1
-                                        GraphReport.Append("<set value=""" & nodeRows(MainTable)(colloop + 1) & """/>")
+                                    For intRow As Integer = 0 To nodeRows.Length - 1
+                                        GraphReport.Append("<set value=""" & nodeRows(intRow)(colloop + 1) & """/>")
 
 
                                     Next
