@@ -91,7 +91,7 @@ Public Class Graph_MMGraph
         Dim dbstr As String
         Dim DbRow As Integer
         Dim valueColumnDefs As System.Data.DataRow()
-        Dim DbDescStr As System.Data.DataRow()
+        Dim dataRowColumn As System.Data.DataRow()
         Dim cntRowIdx As Integer
         Dim intGraphType As Integer
 
@@ -201,10 +201,10 @@ Public Class Graph_MMGraph
 
                             For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                dataRowColumn = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 ' One slice per value column. The color depends only on the column
                                 ' position, so a series keeps the same color in every chart type.
-                                GraphReport.Append("<set name=""" & DbDescStr(0).Item(2) & """ value=""" & dtFilterSTr.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
+                                GraphReport.Append("<set name=""" & dataRowColumn(0).Item(2) & """ value=""" & dtFilterSTr.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
                             Next colloop
 
                             GraphReport.Append("</graph>")
@@ -280,8 +280,8 @@ Public Class Graph_MMGraph
                             ' order because both loops walk the same rows.
                             For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
+                                dataRowColumn = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                GraphReport.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
 
 
                                 'Chart Value
@@ -365,8 +365,8 @@ Public Class Graph_MMGraph
 
                                 For colloop As Integer = 0 To valueColumnDefs.Length - 1
 
-                                    DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                    strHTML.Append("<td class='TDColorBorder'>" & DbDescStr(0).Item(2) & "</td>")
+                                    dataRowColumn = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                    strHTML.Append("<td class='TDColorBorder'>" & dataRowColumn(0).Item(2) & "</td>")
                                 Next colloop
                                 strHTML.Append("</tr>")
 
@@ -474,8 +474,8 @@ Public Class Graph_MMGraph
 
                                 For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                     'get description value according to tabno and meta group.
-                                    DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                    GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
+                                    dataRowColumn = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                    GraphReport.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
 
 
                                     'Chart Value
@@ -1026,7 +1026,7 @@ Public Class Graph_MMGraph
         Dim dbstr As String
         Dim DbRow As Integer
         Dim valueColumnDefs As System.Data.DataRow()
-        Dim DbDescStr As System.Data.DataRow()
+        Dim dataRowColumn As System.Data.DataRow()
         Dim cntRowIdx As Integer
 
         Dim TPList As String
@@ -1183,8 +1183,8 @@ Public Class Graph_MMGraph
                             For colloop As Integer = 0 To valueColumnDefs.Length - 1
 
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                GraphReport.Append("<set name=""" & DbDescStr(0).Item(2) & """ value=""" & TableNew.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
+                                dataRowColumn = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                GraphReport.Append("<set name=""" & dataRowColumn(0).Item(2) & """ value=""" & TableNew.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
                             Next colloop
 
                             GraphReport.Append("</graph>")
@@ -1293,8 +1293,8 @@ Public Class Graph_MMGraph
 
                             For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
+                                dataRowColumn = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                GraphReport.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
 
 
                                 'Chart Value
@@ -1413,8 +1413,8 @@ Public Class Graph_MMGraph
 
                             For colloop As Integer = 0 To valueColumnDefs.Length - 1
 
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                strHTML.Append("<td class='TDColorBorder'>" & DbDescStr(0).Item(2) & "</td>")
+                                dataRowColumn = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                strHTML.Append("<td class='TDColorBorder'>" & dataRowColumn(0).Item(2) & "</td>")
                             Next colloop
                             strHTML.Append("</tr>")
 
@@ -1499,8 +1499,8 @@ Public Class Graph_MMGraph
 
                                 For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                     'get description value according to tabno and meta group.
-                                    DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                    GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
+                                    dataRowColumn = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                    GraphReport.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
 
 
                                     'Chart Value
@@ -1580,7 +1580,7 @@ Public Class Graph_MMGraph
         Dim dbstr As String
         Dim DbRow As Integer
         Dim valueColumnDefs As System.Data.DataRow()
-        Dim DbDescStr As System.Data.DataRow()
+        Dim dataRowColumn As System.Data.DataRow()
         Dim cntRowIdx As Integer
 
         Dim TPList As String
@@ -1715,8 +1715,8 @@ Public Class Graph_MMGraph
 
                             For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                GraphReport.Append("<set name=""" & DbDescStr(0).Item(2) & """ value=""" & TableNew.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
+                                dataRowColumn = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                GraphReport.Append("<set name=""" & dataRowColumn(0).Item(2) & """ value=""" & TableNew.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
                             Next colloop
 
                             GraphReport.Append("</graph>")
@@ -1815,8 +1815,8 @@ Public Class Graph_MMGraph
 
                             For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
+                                dataRowColumn = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                GraphReport.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
 
 
                                 'Chart Value
@@ -1939,8 +1939,8 @@ Public Class Graph_MMGraph
 
                             For colloop As Integer = 0 To valueColumnDefs.Length - 1
 
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                strHTML.Append("<td class='TDColorBorder'>" & DbDescStr(0).Item(2) & "</td>")
+                                dataRowColumn = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                strHTML.Append("<td class='TDColorBorder'>" & dataRowColumn(0).Item(2) & "</td>")
                             Next colloop
                             strHTML.Append("</tr>")
 
@@ -2022,8 +2022,8 @@ Public Class Graph_MMGraph
 
                                 For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                     'get description value according to tabno and meta group.
-                                    DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                    GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
+                                    dataRowColumn = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                    GraphReport.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
 
 
                                     'Chart Value
