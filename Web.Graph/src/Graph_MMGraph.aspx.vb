@@ -108,7 +108,7 @@ Public Class Graph_MMGraph
 
         Dim dtMMColDef As DataTable
         Dim dtTblListMetaGroup As New DataTable
-        Dim dtFilHead As String
+        Dim strIDList As String
         Dim NodeList As String
         Dim GraphReport As StringBuilder
         Dim strPath As String
@@ -125,7 +125,7 @@ Public Class Graph_MMGraph
         ' the ID list. Every lookup below reads them without a null check.
         dtMMColDef = SharedValues.ShMMColumnDefData
         dtTblListMetaGroup = SharedValues.ShTblListGroupByMeta
-        dtFilHead = SharedValues.ShIDList
+        strIDList = SharedValues.ShIDList
         NodeList = ""
         TPList = ""
         containerId = ""
@@ -181,7 +181,7 @@ Public Class Graph_MMGraph
                         ' Column 0 of the result is NODE_NO and columns 1 onward follow the dbstr
                         ' order. Below, definition row colloop is paired with result column
                         ' colloop + 1, so both orders must agree.
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, tabNo, CurTP)
+                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, tabNo, CurTP)
                         GraphReport = New StringBuilder
                         For pieRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
 
@@ -250,7 +250,7 @@ Public Class Graph_MMGraph
                     ElseIf intGraphType = 3 Or intGraphType = 1 Then
                         ' barchart; code 1, the stack bar, draws the same data with the columns stacked
 
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, tabNo, CurTP)
+                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, tabNo, CurTP)
 
 
                         ' No rows means no bar chart and no cell for it.
@@ -351,7 +351,7 @@ Public Class Graph_MMGraph
                         For intloop As Integer = 0 To timeperiod.Length - 1
                             ' One query per period. Each period with data becomes its own inner
                             ' table, side by side in a single row.
-                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, tabNo, CStr(timeperiod(intloop)))
+                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, tabNo, CStr(timeperiod(intloop)))
                             If dtFilterSTr.Rows.Count > 0 Then
                                 strHTML.Append("<td><table width='100%'>")
                                 ' The 'I' code has no period heading.
@@ -428,7 +428,7 @@ Public Class Graph_MMGraph
 
                         ' Line charts query every period in TPList rather than only CurTP, so each
                         ' node gets one point per period returned.
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, tabNo, TPList)
+                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, tabNo, TPList)
 
                         If dtFilterSTr.Rows.Count > 0 Then
                             Dim nodeNumbers As ArrayList = New ArrayList
@@ -1042,7 +1042,7 @@ Public Class Graph_MMGraph
 
         Dim dtMMColDef As DataTable
         Dim dtTblListMetaGroup As New DataTable
-        Dim dtFilHead As String
+        Dim strIDList As String
         Dim NodeList As String
         Dim GraphReport As StringBuilder
         Dim strPath As String
@@ -1058,7 +1058,7 @@ Public Class Graph_MMGraph
 
         dtMMColDef = SharedValues.ShMMColumnDefData
         dtTblListMetaGroup = SharedValues.ShTblListGroupByMeta
-        dtFilHead = SharedValues.ShIDList
+        strIDList = SharedValues.ShIDList
         NodeList = ""
         TPList = ""
         containerId = ""
@@ -1119,12 +1119,12 @@ Public Class Graph_MMGraph
                         ' full default list if the page was first drawn as a line chart, and
                         ' otherwise from the current period alone.
                         If hdnTPChanged.Value = 1 Then
-                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
                         Else
                             If hdnOriginalGraph.Value = 4 Then
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
                             Else
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, CurTP)
+                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, CurTP)
                             End If
 
                         End If
@@ -1229,12 +1229,12 @@ Public Class Graph_MMGraph
                         ' barchart; code 1, the stack bar, draws the same data with the columns stacked
 
                         If hdnTPChanged.Value = 1 Then
-                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
                         Else
                             If hdnOriginalGraph.Value = 4 Then
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
                             Else
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, CurTP)
+                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, CurTP)
                             End If
 
                         End If
@@ -1350,12 +1350,12 @@ Public Class Graph_MMGraph
                         ' Same row source rule as the pie branch. Under the default full list,
                         ' each grid cell is the total over all periods in it.
                         If hdnTPChanged.Value = 1 Then
-                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
                         Else
                             If hdnOriginalGraph.Value = 4 Then
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
                             Else
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, CurTP)
+                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, CurTP)
                             End If
 
                         End If
@@ -1463,7 +1463,7 @@ Public Class Graph_MMGraph
 
                         ' Line charts always query the whole TPList, whichever source the other
                         ' types use, and keep one point per returned row without merging.
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
 
                         If dtFilterSTr.Rows.Count > 0 Then
                             Dim nodeNumbers As ArrayList = New ArrayList
@@ -1596,7 +1596,7 @@ Public Class Graph_MMGraph
 
         Dim dtMMColDef As DataTable
         Dim dtTblListMetaGroup As New DataTable
-        Dim dtFilHead As String
+        Dim strIDList As String
         Dim NodeList As String
         Dim GraphReport As StringBuilder
         Dim strPath As String
@@ -1615,7 +1615,7 @@ Public Class Graph_MMGraph
 
         dtMMColDef = SharedValues.ShMMColumnDefData
         dtTblListMetaGroup = SharedValues.ShTblListGroupByMeta
-        dtFilHead = SharedValues.ShIDList
+        strIDList = SharedValues.ShIDList
         NodeList = ""
         TPList = ""
         containerId = ""
@@ -1667,7 +1667,7 @@ Public Class Graph_MMGraph
                     If intGraphType = 2 Then
                         ' Pie and bar query only the picked period list, then merge rows per node
                         ' as in the display-type handler.
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
                         Dim TableNew As DataTable = dtFilterSTr.Clone
                         Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
@@ -1760,7 +1760,7 @@ Public Class Graph_MMGraph
                     ElseIf intGraphType = 3 Or intGraphType = 1 Then
                         ' barchart; code 1, the stack bar, draws the same data with the columns stacked
 
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
 
                         Dim TableNew As DataTable = dtFilterSTr.Clone
                         Dim nodeNumbers As New ArrayList
@@ -1874,12 +1874,12 @@ Public Class Graph_MMGraph
                         ' hdnTPChanged was set to 1 at the top of this handler, so the picked
                         ' TPList is always used here.
                         If hdnTPChanged.Value = 1 Then
-                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
                         Else
                             If hdnOriginalGraph.Value = 4 Then
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
                             Else
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, CurTP)
+                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, CurTP)
                             End If
 
                         End If
@@ -1986,7 +1986,7 @@ Public Class Graph_MMGraph
                     ElseIf intGraphType = 4 Then
 
                         ' Line charts query the picked period list, one chart per node.
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
 
                         If dtFilterSTr.Rows.Count > 0 Then
                             Dim nodeNumbers As ArrayList = New ArrayList
