@@ -103,7 +103,7 @@ Public Class Graph_MMGraph
         Dim filetoCreate As String
 
         Dim rowloop As Integer
-        Dim dtFilterSTr As System.Data.DataTable
+        Dim dt As System.Data.DataTable
         Dim Counter As Integer = 0
 
         Dim dtMMColDef As DataTable
@@ -181,9 +181,9 @@ Public Class Graph_MMGraph
                         ' Column 0 of the result is NODE_NO and columns 1 onward follow the dbstr
                         ' order. Below, definition row colloop is paired with result column
                         ' colloop + 1, so both orders must agree.
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, tabNo, CurTP)
+                        dt = obj_Matrix.FindMatricData(dbstr, strIDList, tabNo, CurTP)
                         GraphReport = New StringBuilder
-                        For pieRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
+                        For pieRow As Integer = 0 To dt.Rows.Count - 1
 
                             ' Charts are laid out two per table row. A rowcount of 0 opens a new
                             ' row, 1 opens its second cell, and after the second chart the row is
@@ -197,14 +197,14 @@ Public Class Graph_MMGraph
                             GraphReport = New StringBuilder
                             ' Each node row gets its own pie, captioned with the node description
                             ' and the current period. CurTP still carries its quotes here.
-                            GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(dtFilterSTr.Rows(pieRow)(0))) & "-" & IIf(CurTP = "'I'", "", CurTP) & """ showNames=""1"">")
+                            GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(dt.Rows(pieRow)(0))) & "-" & IIf(CurTP = "'I'", "", CurTP) & """ showNames=""1"">")
 
                             For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
                                 dataRowColumn = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 ' One slice per value column. The color depends only on the column
                                 ' position, so a series keeps the same color in every chart type.
-                                GraphReport.Append("<set name=""" & dataRowColumn(0).Item(2) & """ value=""" & dtFilterSTr.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
+                                GraphReport.Append("<set name=""" & dataRowColumn(0).Item(2) & """ value=""" & dt.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
                             Next colloop
 
                             GraphReport.Append("</graph>")
@@ -217,7 +217,7 @@ Public Class Graph_MMGraph
 
                             ' The container id records the meta group, table, pie row and pie
                             ' count for this chart.
-                            containerId = "Pie_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo & "_" & pieRow & "_" & dtFilterSTr.Rows.Count
+                            containerId = "Pie_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo & "_" & pieRow & "_" & dt.Rows.Count
 
                             ' The data file is replaced on every draw, so the chart always reads
                             ' the data built in this request.
@@ -250,11 +250,11 @@ Public Class Graph_MMGraph
                     ElseIf intGraphType = 3 Or intGraphType = 1 Then
                         ' barchart; code 1, the stack bar, draws the same data with the columns stacked
 
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, tabNo, CurTP)
+                        dt = obj_Matrix.FindMatricData(dbstr, strIDList, tabNo, CurTP)
 
 
                         ' No rows means no bar chart and no cell for it.
-                        If dtFilterSTr.Rows.Count > 0 Then
+                        If dt.Rows.Count > 0 Then
 
                             If rowcount = 1 Then
                                 strHTML.Append("<td align=""left"">")
@@ -271,8 +271,8 @@ Public Class Graph_MMGraph
                             GraphReport.Append("<categories>")
 
                             ' Each node is one category, in the order the rows were returned.
-                            For catloop As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                                GraphReport.Append("<category name=""" & obj_Matrix.NodeDesc(CInt(dtFilterSTr.Rows(catloop)(0))) & """ hoverText=""0"" />")
+                            For catloop As Integer = 0 To dt.Rows.Count - 1
+                                GraphReport.Append("<category name=""" & obj_Matrix.NodeDesc(CInt(dt.Rows(catloop)(0))) & """ hoverText=""0"" />")
                             Next catloop
                             GraphReport.Append("</categories>")
 
@@ -285,8 +285,8 @@ Public Class Graph_MMGraph
 
 
                                 'Chart Value
-                                For intRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                                    GraphReport.Append("<set value=""" & dtFilterSTr.Rows(intRow)(colloop + 1) & """/>")
+                                For intRow As Integer = 0 To dt.Rows.Count - 1
+                                    GraphReport.Append("<set value=""" & dt.Rows(intRow)(colloop + 1) & """/>")
 
 
                                 Next
@@ -351,8 +351,8 @@ Public Class Graph_MMGraph
                         For intloop As Integer = 0 To timeperiod.Length - 1
                             ' One query per period. Each period with data becomes its own inner
                             ' table, side by side in a single row.
-                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, tabNo, CStr(timeperiod(intloop)))
-                            If dtFilterSTr.Rows.Count > 0 Then
+                            dt = obj_Matrix.FindMatricData(dbstr, strIDList, tabNo, CStr(timeperiod(intloop)))
+                            If dt.Rows.Count > 0 Then
                                 strHTML.Append("<td><table width='100%'>")
                                 ' The 'I' code has no period heading.
                                 If CurTP <> "'I'" Then
@@ -370,20 +370,20 @@ Public Class Graph_MMGraph
                                 Next colloop
                                 strHTML.Append("</tr>")
 
-                                For intRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
+                                For intRow As Integer = 0 To dt.Rows.Count - 1
                                     strHTML.Append("<tr>")
                                     ' Every row carries its node description.
-                                    strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(dtFilterSTr.Rows(intRow)(0))) & "</td>")
+                                    strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(dt.Rows(intRow)(0))) & "</td>")
                                     For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                         ' The column for the current period is shaded
                                         ' TDYelloShadow. The other periods use TDBorder.
                                         If CurTP = timeperiod(intloop) And CurTP <> "'I'" Then
 
 
-                                            strHTML.Append("<td class='TDYelloShadow'>" & dtFilterSTr.Rows(intRow)(colloop + 1) & "</td>")
+                                            strHTML.Append("<td class='TDYelloShadow'>" & dt.Rows(intRow)(colloop + 1) & "</td>")
                                         Else
 
-                                            strHTML.Append("<td class='TDBorder'>" & dtFilterSTr.Rows(intRow)(colloop + 1) & "</td>")
+                                            strHTML.Append("<td class='TDBorder'>" & dt.Rows(intRow)(colloop + 1) & "</td>")
                                         End If
                                     Next colloop
                                     strHTML.Append("</tr>")
@@ -399,9 +399,9 @@ Public Class Graph_MMGraph
                                 ' of this period. DBNull cells are skipped, and totsub is a Double
                                 ' so fractional values are kept.
                                 For TotalLoop As Integer = 0 To valueColumnDefs.Length - 1
-                                    For InternalLoop As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                                        If (Not IsDBNull(dtFilterSTr.Rows(InternalLoop)(TotalLoop + 1))) Then
-                                            totsub = totsub + dtFilterSTr.Rows(InternalLoop)(TotalLoop + 1)
+                                    For InternalLoop As Integer = 0 To dt.Rows.Count - 1
+                                        If (Not IsDBNull(dt.Rows(InternalLoop)(TotalLoop + 1))) Then
+                                            totsub = totsub + dt.Rows(InternalLoop)(TotalLoop + 1)
                                         End If
 
                                     Next
@@ -428,15 +428,15 @@ Public Class Graph_MMGraph
 
                         ' Line charts query every period in TPList rather than only CurTP, so each
                         ' node gets one point per period returned.
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, tabNo, TPList)
+                        dt = obj_Matrix.FindMatricData(dbstr, strIDList, tabNo, TPList)
 
-                        If dtFilterSTr.Rows.Count > 0 Then
+                        If dt.Rows.Count > 0 Then
                             Dim nodeNumbers As ArrayList = New ArrayList
-                            For grprow As Integer = 0 To dtFilterSTr.Rows.Count - 1
+                            For grprow As Integer = 0 To dt.Rows.Count - 1
                                 ' Collects the distinct NODE_NO values in first-seen order. There
                                 ' is one line chart per node.
-                                If Not nodeNumbers.Contains(dtFilterSTr.Rows(grprow)(0)) Then
-                                    nodeNumbers.Add(dtFilterSTr.Rows(grprow)(0))
+                                If Not nodeNumbers.Contains(dt.Rows(grprow)(0)) Then
+                                    nodeNumbers.Add(dt.Rows(grprow)(0))
 
                                 End If
 
@@ -445,7 +445,7 @@ Public Class Graph_MMGraph
                                 Dim nodeRows As DataRow()
                                 ' The filter assumes NODE_NO is numeric, since the value is
                                 ' inserted without quotes.
-                                nodeRows = dtFilterSTr.Select("NODE_NO=" & nodeNumbers(grouploop))
+                                nodeRows = dt.Select("NODE_NO=" & nodeNumbers(grouploop))
 
                                 GraphReport = New StringBuilder
                                 GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(nodeRows(0)(0))) & """>")
@@ -1037,7 +1037,7 @@ Public Class Graph_MMGraph
         Dim filetoCreate As String
 
         Dim rowloop As Integer
-        Dim dtFilterSTr As System.Data.DataTable
+        Dim dt As System.Data.DataTable
         Dim Counter As Integer = 0
 
         Dim dtMMColDef As DataTable
@@ -1119,36 +1119,36 @@ Public Class Graph_MMGraph
                         ' full default list if the page was first drawn as a line chart, and
                         ' otherwise from the current period alone.
                         If hdnTPChanged.Value = 1 Then
-                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                            dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
                         Else
                             If hdnOriginalGraph.Value = 4 Then
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                                dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
                             Else
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, CurTP)
+                                dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, CurTP)
                             End If
 
                         End If
                         ' Node rows are merged across periods. Each value column becomes the sum
                         ' over all rows with the same NODE_NO, for example rows (2, 3) and (4,
                         ' null) give (6, 3).
-                        Dim TableNew As DataTable = dtFilterSTr.Clone
+                        Dim TableNew As DataTable = dt.Clone
                         Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim Total As Decimal
                         Dim dr() As DataRow
                         ' Collects the distinct NODE_NO values in first-seen order. They become
                         ' the rows of TableNew.
-                        For intRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If nodeNumbers.Contains(dtFilterSTr.Rows(intRow)(0)) = False Then
-                                nodeNumbers.Add(dtFilterSTr.Rows(intRow)(0))
+                        For intRow As Integer = 0 To dt.Rows.Count - 1
+                            If nodeNumbers.Contains(dt.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dt.Rows(intRow)(0))
                             End If
                         Next
                         For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
                             arrDataRow(0) = nodeNumbers.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
+                            dr = dt.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
 
-                            For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
+                            For InnerLoop As Integer = 1 To dt.Columns.Count - 1
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
@@ -1229,31 +1229,31 @@ Public Class Graph_MMGraph
                         ' barchart; code 1, the stack bar, draws the same data with the columns stacked
 
                         If hdnTPChanged.Value = 1 Then
-                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                            dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
                         Else
                             If hdnOriginalGraph.Value = 4 Then
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                                dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
                             Else
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, CurTP)
+                                dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, CurTP)
                             End If
 
                         End If
 
-                        Dim TableNew As DataTable = dtFilterSTr.Clone
+                        Dim TableNew As DataTable = dt.Clone
                         Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
                         Dim Total As New Decimal
-                        For intRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If nodeNumbers.Contains(dtFilterSTr.Rows(intRow)(0)) = False Then
-                                nodeNumbers.Add(dtFilterSTr.Rows(intRow)(0))
+                        For intRow As Integer = 0 To dt.Rows.Count - 1
+                            If nodeNumbers.Contains(dt.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dt.Rows(intRow)(0))
                             End If
                         Next
                         For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
                             arrDataRow(0) = nodeNumbers.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
-                            For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
+                            dr = dt.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
+                            For InnerLoop As Integer = 1 To dt.Columns.Count - 1
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
@@ -1350,30 +1350,30 @@ Public Class Graph_MMGraph
                         ' Same row source rule as the pie branch. Under the default full list,
                         ' each grid cell is the total over all periods in it.
                         If hdnTPChanged.Value = 1 Then
-                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                            dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
                         Else
                             If hdnOriginalGraph.Value = 4 Then
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                                dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
                             Else
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, CurTP)
+                                dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, CurTP)
                             End If
 
                         End If
-                        Dim TableNew As DataTable = dtFilterSTr.Clone
+                        Dim TableNew As DataTable = dt.Clone
                         Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
                         Dim Total As New Decimal
-                        For intRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If nodeNumbers.Contains(dtFilterSTr.Rows(intRow)(0)) = False Then
-                                nodeNumbers.Add(dtFilterSTr.Rows(intRow)(0))
+                        For intRow As Integer = 0 To dt.Rows.Count - 1
+                            If nodeNumbers.Contains(dt.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dt.Rows(intRow)(0))
                             End If
                         Next
                         For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
                             arrDataRow(0) = nodeNumbers.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
-                            For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
+                            dr = dt.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
+                            For InnerLoop As Integer = 1 To dt.Columns.Count - 1
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
@@ -1463,20 +1463,20 @@ Public Class Graph_MMGraph
 
                         ' Line charts always query the whole TPList, whichever source the other
                         ' types use, and keep one point per returned row without merging.
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                        dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
 
-                        If dtFilterSTr.Rows.Count > 0 Then
+                        If dt.Rows.Count > 0 Then
                             Dim nodeNumbers As ArrayList = New ArrayList
-                            For grprow As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                                If Not nodeNumbers.Contains(dtFilterSTr.Rows(grprow)(0)) Then
-                                    nodeNumbers.Add(dtFilterSTr.Rows(grprow)(0))
+                            For grprow As Integer = 0 To dt.Rows.Count - 1
+                                If Not nodeNumbers.Contains(dt.Rows(grprow)(0)) Then
+                                    nodeNumbers.Add(dt.Rows(grprow)(0))
 
                                 End If
 
                             Next grprow
                             For grouploop As Integer = 0 To nodeNumbers.Count - 1
                                 Dim nodeRows As DataRow()
-                                nodeRows = dtFilterSTr.Select("NODE_NO=" & nodeNumbers(grouploop))
+                                nodeRows = dt.Select("NODE_NO=" & nodeNumbers(grouploop))
 
                                 GraphReport = New StringBuilder
                                 GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(nodeRows(0)(0))) & """>")
@@ -1591,7 +1591,7 @@ Public Class Graph_MMGraph
         Dim filetoCreate As String
 
         Dim rowloop As Integer
-        Dim dtFilterSTr As System.Data.DataTable
+        Dim dt As System.Data.DataTable
         Dim Counter As Integer = 0
 
         Dim dtMMColDef As DataTable
@@ -1667,23 +1667,23 @@ Public Class Graph_MMGraph
                     If intGraphType = 2 Then
                         ' Pie and bar query only the picked period list, then merge rows per node
                         ' as in the display-type handler.
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
-                        Dim TableNew As DataTable = dtFilterSTr.Clone
+                        dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                        Dim TableNew As DataTable = dt.Clone
                         Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim Total As Decimal
                         Dim dr() As DataRow
-                        For intRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If nodeNumbers.Contains(dtFilterSTr.Rows(intRow)(0)) = False Then
-                                nodeNumbers.Add(dtFilterSTr.Rows(intRow)(0))
+                        For intRow As Integer = 0 To dt.Rows.Count - 1
+                            If nodeNumbers.Contains(dt.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dt.Rows(intRow)(0))
                             End If
                         Next
                         For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
                             arrDataRow(0) = nodeNumbers.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
+                            dr = dt.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
 
-                            For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
+                            For InnerLoop As Integer = 1 To dt.Columns.Count - 1
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
@@ -1760,23 +1760,23 @@ Public Class Graph_MMGraph
                     ElseIf intGraphType = 3 Or intGraphType = 1 Then
                         ' barchart; code 1, the stack bar, draws the same data with the columns stacked
 
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                        dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
 
-                        Dim TableNew As DataTable = dtFilterSTr.Clone
+                        Dim TableNew As DataTable = dt.Clone
                         Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
                         Dim Total As New Decimal
-                        For intRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If nodeNumbers.Contains(dtFilterSTr.Rows(intRow)(0)) = False Then
-                                nodeNumbers.Add(dtFilterSTr.Rows(intRow)(0))
+                        For intRow As Integer = 0 To dt.Rows.Count - 1
+                            If nodeNumbers.Contains(dt.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dt.Rows(intRow)(0))
                             End If
                         Next
                         For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
                             arrDataRow(0) = nodeNumbers.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
-                            For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
+                            dr = dt.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
+                            For InnerLoop As Integer = 1 To dt.Columns.Count - 1
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
@@ -1874,31 +1874,31 @@ Public Class Graph_MMGraph
                         ' hdnTPChanged was set to 1 at the top of this handler, so the picked
                         ' TPList is always used here.
                         If hdnTPChanged.Value = 1 Then
-                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                            dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
                         Else
                             If hdnOriginalGraph.Value = 4 Then
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                                dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
                             Else
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, CurTP)
+                                dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, CurTP)
                             End If
 
                         End If
 
-                        Dim TableNew As DataTable = dtFilterSTr.Clone
+                        Dim TableNew As DataTable = dt.Clone
                         Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
                         Dim Total As New Decimal
-                        For intRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If nodeNumbers.Contains(dtFilterSTr.Rows(intRow)(0)) = False Then
-                                nodeNumbers.Add(dtFilterSTr.Rows(intRow)(0))
+                        For intRow As Integer = 0 To dt.Rows.Count - 1
+                            If nodeNumbers.Contains(dt.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dt.Rows(intRow)(0))
                             End If
                         Next
                         For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
                             arrDataRow(0) = nodeNumbers.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
-                            For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
+                            dr = dt.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
+                            For InnerLoop As Integer = 1 To dt.Columns.Count - 1
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
@@ -1986,20 +1986,20 @@ Public Class Graph_MMGraph
                     ElseIf intGraphType = 4 Then
 
                         ' Line charts query the picked period list, one chart per node.
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                        dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
 
-                        If dtFilterSTr.Rows.Count > 0 Then
+                        If dt.Rows.Count > 0 Then
                             Dim nodeNumbers As ArrayList = New ArrayList
-                            For grprow As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                                If Not nodeNumbers.Contains(dtFilterSTr.Rows(grprow)(0)) Then
-                                    nodeNumbers.Add(dtFilterSTr.Rows(grprow)(0))
+                            For grprow As Integer = 0 To dt.Rows.Count - 1
+                                If Not nodeNumbers.Contains(dt.Rows(grprow)(0)) Then
+                                    nodeNumbers.Add(dt.Rows(grprow)(0))
 
                                 End If
 
                             Next grprow
                             For grouploop As Integer = 0 To nodeNumbers.Count - 1
                                 Dim nodeRows As DataRow()
-                                nodeRows = dtFilterSTr.Select("NODE_NO=" & nodeNumbers(grouploop))
+                                nodeRows = dt.Select("NODE_NO=" & nodeNumbers(grouploop))
 
                                 GraphReport = New StringBuilder
                                 GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(nodeRows(0)(0))) & """>")
