@@ -88,7 +88,7 @@ Public Class Graph_MMGraph
     'make the metric grids
     Private Sub DrawMetrics(ByVal tabNo As Integer, ByVal MetaGroup As Integer)
 
-        Dim dbstr As String
+        Dim columnList As String
         Dim DbRow As Integer
         Dim valueColumnDefs As System.Data.DataRow()
         Dim dataRowColumn As System.Data.DataRow()
@@ -130,7 +130,7 @@ Public Class Graph_MMGraph
         TPList = ""
         containerId = ""
         CaptionDesc = ""
-        dbstr = ""
+        columnList = ""
         DbRow = 0
         GraphReport = New StringBuilder
 
@@ -154,11 +154,11 @@ Public Class Graph_MMGraph
                     ' characters are skipped before Substring can throw.
                     If valueColumnDefs(cntRowIdx).Item(1).ToString().Length >= 5 Then
                         If valueColumnDefs(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
-                            If dbstr = "" Then
-                                dbstr = valueColumnDefs(cntRowIdx).Item(1).ToString()
+                            If columnList = "" Then
+                                columnList = valueColumnDefs(cntRowIdx).Item(1).ToString()
                             Else
 
-                                dbstr = dbstr & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
+                                columnList = columnList & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
 
 
                             End If
@@ -170,7 +170,7 @@ Public Class Graph_MMGraph
 
                 ' A group with no VALUE column draws nothing and leaves only the table shell and
                 ' the Cancel button.
-                If dbstr <> "" Then
+                If columnList <> "" Then
                     TPList = obj_Matrix.GetTimePeriod(tabNo)
 
                     ' TimePeriodList also sets CurTP as a side effect. The pie and bar branches
@@ -178,10 +178,10 @@ Public Class Graph_MMGraph
                     TPList = TimePeriodList(TPList)
 
                     If intGraphType = 2 Then
-                        ' Column 0 of the result is NODE_NO and columns 1 onward follow the dbstr
+                        ' Column 0 of the result is NODE_NO and columns 1 onward follow the columnList
                         ' order. Below, definition row colloop is paired with result column
                         ' colloop + 1, so both orders must agree.
-                        dt = obj_Matrix.FindMatricData(dbstr, strIDList, tabNo, CurTP)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CurTP)
                         GraphReport = New StringBuilder
                         For pieRow As Integer = 0 To dt.Rows.Count - 1
 
@@ -250,7 +250,7 @@ Public Class Graph_MMGraph
                     ElseIf intGraphType = 3 Or intGraphType = 1 Then
                         ' barchart; code 1, the stack bar, draws the same data with the columns stacked
 
-                        dt = obj_Matrix.FindMatricData(dbstr, strIDList, tabNo, CurTP)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CurTP)
 
 
                         ' No rows means no bar chart and no cell for it.
@@ -351,7 +351,7 @@ Public Class Graph_MMGraph
                         For intloop As Integer = 0 To timeperiod.Length - 1
                             ' One query per period. Each period with data becomes its own inner
                             ' table, side by side in a single row.
-                            dt = obj_Matrix.FindMatricData(dbstr, strIDList, tabNo, CStr(timeperiod(intloop)))
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CStr(timeperiod(intloop)))
                             If dt.Rows.Count > 0 Then
                                 strHTML.Append("<td><table width='100%'>")
                                 ' The 'I' code has no period heading.
@@ -428,7 +428,7 @@ Public Class Graph_MMGraph
 
                         ' Line charts query every period in TPList rather than only CurTP, so each
                         ' node gets one point per period returned.
-                        dt = obj_Matrix.FindMatricData(dbstr, strIDList, tabNo, TPList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, TPList)
 
                         If dt.Rows.Count > 0 Then
                             Dim nodeNumbers As ArrayList = New ArrayList
@@ -527,7 +527,7 @@ Public Class Graph_MMGraph
                         Counter = Counter + 1
                     End If
                 End If
-                dbstr = ""
+                columnList = ""
                 TPList = ""
                 ' Stops after the first matching group, see the loop head.
                 Exit For
@@ -1023,7 +1023,7 @@ Public Class Graph_MMGraph
     ''' </summary>
     Protected Sub ddDisplayType_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddDisplayType.SelectedIndexChanged
 
-        Dim dbstr As String
+        Dim columnList As String
         Dim DbRow As Integer
         Dim valueColumnDefs As System.Data.DataRow()
         Dim dataRowColumn As System.Data.DataRow()
@@ -1063,7 +1063,7 @@ Public Class Graph_MMGraph
         TPList = ""
         containerId = ""
         CaptionDesc = ""
-        dbstr = ""
+        columnList = ""
         DbRow = 0
         GraphReport = New StringBuilder
         arrGraphId = Request.QueryString("ID").Split("_")
@@ -1088,11 +1088,11 @@ Public Class Graph_MMGraph
 
                     If valueColumnDefs(cntRowIdx).Item(1).ToString().Length >= 5 Then
                         If valueColumnDefs(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
-                            If dbstr = "" Then
-                                dbstr = valueColumnDefs(cntRowIdx).Item(1).ToString()
+                            If columnList = "" Then
+                                columnList = valueColumnDefs(cntRowIdx).Item(1).ToString()
                             Else
 
-                                dbstr = dbstr & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
+                                columnList = columnList & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
 
 
                             End If
@@ -1102,7 +1102,7 @@ Public Class Graph_MMGraph
 
                 Next cntRowIdx
 
-                If dbstr <> "" Then
+                If columnList <> "" Then
                     TPList = obj_Matrix.GetTimePeriod(TabNo)
 
                     ' hdnTPChanged is set to 1 once the user picks a period and is posted back
@@ -1119,12 +1119,12 @@ Public Class Graph_MMGraph
                         ' full default list if the page was first drawn as a line chart, and
                         ' otherwise from the current period alone.
                         If hdnTPChanged.Value = 1 Then
-                            dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
                         Else
                             If hdnOriginalGraph.Value = 4 Then
-                                dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                                dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
                             Else
-                                dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, CurTP)
+                                dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, CurTP)
                             End If
 
                         End If
@@ -1229,12 +1229,12 @@ Public Class Graph_MMGraph
                         ' barchart; code 1, the stack bar, draws the same data with the columns stacked
 
                         If hdnTPChanged.Value = 1 Then
-                            dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
                         Else
                             If hdnOriginalGraph.Value = 4 Then
-                                dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                                dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
                             Else
-                                dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, CurTP)
+                                dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, CurTP)
                             End If
 
                         End If
@@ -1350,12 +1350,12 @@ Public Class Graph_MMGraph
                         ' Same row source rule as the pie branch. Under the default full list,
                         ' each grid cell is the total over all periods in it.
                         If hdnTPChanged.Value = 1 Then
-                            dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
                         Else
                             If hdnOriginalGraph.Value = 4 Then
-                                dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                                dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
                             Else
-                                dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, CurTP)
+                                dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, CurTP)
                             End If
 
                         End If
@@ -1463,7 +1463,7 @@ Public Class Graph_MMGraph
 
                         ' Line charts always query the whole TPList, whichever source the other
                         ' types use, and keep one point per returned row without merging.
-                        dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
 
                         If dt.Rows.Count > 0 Then
                             Dim nodeNumbers As ArrayList = New ArrayList
@@ -1556,7 +1556,7 @@ Public Class Graph_MMGraph
                         Counter = Counter + 1
                     End If
                 End If
-                dbstr = ""
+                columnList = ""
                 TPList = ""
                 Exit For
 
@@ -1577,7 +1577,7 @@ Public Class Graph_MMGraph
     Protected Sub ddTimePeriod_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddTimePeriod.SelectedIndexChanged
         'copy code of display type selected index changed
 
-        Dim dbstr As String
+        Dim columnList As String
         Dim DbRow As Integer
         Dim valueColumnDefs As System.Data.DataRow()
         Dim dataRowColumn As System.Data.DataRow()
@@ -1620,7 +1620,7 @@ Public Class Graph_MMGraph
         TPList = ""
         containerId = ""
         CaptionDesc = ""
-        dbstr = ""
+        columnList = ""
         DbRow = 0
         GraphReport = New StringBuilder
         arrGraphId = Request.QueryString("ID").Split("_")
@@ -1643,11 +1643,11 @@ Public Class Graph_MMGraph
 
                     If valueColumnDefs(cntRowIdx).Item(1).ToString().Length >= 5 Then
                         If valueColumnDefs(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
-                            If dbstr = "" Then
-                                dbstr = valueColumnDefs(cntRowIdx).Item(1).ToString()
+                            If columnList = "" Then
+                                columnList = valueColumnDefs(cntRowIdx).Item(1).ToString()
                             Else
 
-                                dbstr = dbstr & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
+                                columnList = columnList & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
 
 
                             End If
@@ -1657,7 +1657,7 @@ Public Class Graph_MMGraph
 
                 Next cntRowIdx
 
-                If dbstr <> "" Then
+                If columnList <> "" Then
                     TPList = obj_Matrix.GetTimePeriod(TabNo)
 
                     ' The period list always comes from the picked text, so CurTP is set by
@@ -1667,7 +1667,7 @@ Public Class Graph_MMGraph
                     If intGraphType = 2 Then
                         ' Pie and bar query only the picked period list, then merge rows per node
                         ' as in the display-type handler.
-                        dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
                         Dim TableNew As DataTable = dt.Clone
                         Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
@@ -1760,7 +1760,7 @@ Public Class Graph_MMGraph
                     ElseIf intGraphType = 3 Or intGraphType = 1 Then
                         ' barchart; code 1, the stack bar, draws the same data with the columns stacked
 
-                        dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
 
                         Dim TableNew As DataTable = dt.Clone
                         Dim nodeNumbers As New ArrayList
@@ -1874,12 +1874,12 @@ Public Class Graph_MMGraph
                         ' hdnTPChanged was set to 1 at the top of this handler, so the picked
                         ' TPList is always used here.
                         If hdnTPChanged.Value = 1 Then
-                            dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
                         Else
                             If hdnOriginalGraph.Value = 4 Then
-                                dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                                dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
                             Else
-                                dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, CurTP)
+                                dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, CurTP)
                             End If
 
                         End If
@@ -1986,7 +1986,7 @@ Public Class Graph_MMGraph
                     ElseIf intGraphType = 4 Then
 
                         ' Line charts query the picked period list, one chart per node.
-                        dt = obj_Matrix.FindMatricData(dbstr, strIDList, TabNo, TPList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
 
                         If dt.Rows.Count > 0 Then
                             Dim nodeNumbers As ArrayList = New ArrayList
@@ -2080,7 +2080,7 @@ Public Class Graph_MMGraph
                         Counter = Counter + 1
                     End If
                 End If
-                dbstr = ""
+                columnList = ""
                 TPList = ""
                 Exit For
 

@@ -86,7 +86,7 @@ Partial Class Graph_MMNodalGraph
 
         Dim strIDList As String
         strIDList = SharedValues.ShIDList
-        Dim FinalQuery As String = ""
+        Dim columnList As String = ""
         Dim tempStr As String = ""
         Dim tempStr1 As String = ""
         Dim MetricDefName As String = ""
@@ -110,20 +110,20 @@ Partial Class Graph_MMNodalGraph
                     ' Fill_DDDisplayType: 1 stack bar, 2 pie, 3 bar, 4 line, 5 grid.
                     intGraphType = dataRow(0).Item(4)
                     ' Only columns whose name starts with VALUE are queried. The length test keeps
-                    ' Substring from throwing on names shorter than five characters. FinalQuery
+                    ' Substring from throwing on names shorter than five characters. columnList
                     ' becomes a comma list such as VALUE1,VALUE2.
                     If dataRow(intColumnCount).Item(1).ToString().Length >= 5 Then
                         If dataRow(intColumnCount).Item(1).ToString().Substring(0, 5) = "VALUE" Then
-                            If FinalQuery = "" Then
-                                FinalQuery = dataRow(intColumnCount).Item(1).ToString()
+                            If columnList = "" Then
+                                columnList = dataRow(intColumnCount).Item(1).ToString()
                             Else
-                                FinalQuery = FinalQuery & "," & dataRow(intColumnCount).Item(1).ToString()
+                                columnList = columnList & "," & dataRow(intColumnCount).Item(1).ToString()
                             End If
                         End If
                     End If
                 Next
                 Dim tpList As String
-                If FinalQuery <> "" Then
+                If columnList <> "" Then
                     Dim dt As DataTable
                     Dim dr() As DataRow
                     Dim dr1() As DataRow
@@ -143,7 +143,7 @@ Partial Class Graph_MMNodalGraph
                     tpList = TimePeriodList(tpList)
 
                     If intGraphType = 2 Then  '''''Pie chart
-                        dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CurTP)
 
                         strChartData = New StringBuilder
                         For i = 0 To dt.Rows.Count - 1
@@ -198,7 +198,7 @@ Partial Class Graph_MMNodalGraph
 
                         Next
                     ElseIf intGraphType = 3 Or intGraphType = 1 Then  '''''Bar chart, or stack bar (1) of the same data
-                        dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CurTP)
 
                         ' With no rows, no chart and no cell are written and intCellCount is
                         ' unchanged. Otherwise one bar chart is built, with one category per node
@@ -273,7 +273,7 @@ Partial Class Graph_MMNodalGraph
                         sbHtml.Append("<br><div width=""400px"" height=""260px"" id=""" & containerId & """  style=""position:relative;overflow:auto""><table ><tr><td>")
                         sbHtml.Append("<table width='100%'><tr>")
                         For tpListCount As Integer = 0 To tpListArr.Length - 1
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpListArr(tpListCount))
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpListArr(tpListCount))
                             If dt.Rows.Count > 0 Then
 
                                 sbHtml.Append("<td><table width='100%'>")
@@ -329,7 +329,7 @@ Partial Class Graph_MMNodalGraph
 
                         ' The line chart queries the whole period list, so each node gets a series
                         ' over time rather than a single value.
-                        dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
 
                         If dt.Rows.Count > 0 Then
                             Dim NodeArrayList As New ArrayList
@@ -415,7 +415,7 @@ Partial Class Graph_MMNodalGraph
                         intChartCount += 1
                     End If
                 End If
-                FinalQuery = ""
+                columnList = ""
                 tpList = ""
 
 
@@ -903,7 +903,7 @@ Partial Class Graph_MMNodalGraph
 
         Dim strIDList As String
         strIDList = SharedValues.ShIDList
-        Dim FinalQuery As String = ""
+        Dim columnList As String = ""
         Dim tempStr As String = ""
         Dim tempStr1 As String = ""
         Dim MetricDefName As String = ""
@@ -941,17 +941,17 @@ Partial Class Graph_MMNodalGraph
                     End If
                     If dataRow(intColumnCount).Item(1).ToString().Length >= 5 Then
                         If dataRow(intColumnCount).Item(1).ToString().Substring(0, 5) = "VALUE" Then
-                            If FinalQuery = "" Then
-                                FinalQuery = dataRow(intColumnCount).Item(1).ToString()
+                            If columnList = "" Then
+                                columnList = dataRow(intColumnCount).Item(1).ToString()
                             Else
-                                FinalQuery = FinalQuery & "," & dataRow(intColumnCount).Item(1).ToString()
+                                columnList = columnList & "," & dataRow(intColumnCount).Item(1).ToString()
                             End If
                         End If
                     End If
 
                 Next
                 Dim tpList As String
-                If FinalQuery <> "" Then
+                If columnList <> "" Then
                     Dim dt, dt1 As DataTable
                     Dim dr() As DataRow
                     Dim dr1() As DataRow
@@ -984,11 +984,11 @@ Partial Class Graph_MMNodalGraph
                         ' every period in tpList is queried and the totals below add them up.
                         ' Otherwise only the current period in CurTP is queried.
                         If hdnTPChanged.Value = 1 Then
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         ElseIf hdnOriginalGraph.Value = 4 Then
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         Else
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CurTP)
                         End If
 
                         ' Clone copies the columns but no rows. dt1 starts empty and takes the
@@ -1066,11 +1066,11 @@ Partial Class Graph_MMNodalGraph
                     ElseIf intGraphType = 3 Or intGraphType = 1 Then  '''''Bar chart, or stack bar (1) of the same data
                         ' Same period choice as in the pie branch.
                         If hdnTPChanged.Value = 1 Then
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         ElseIf hdnOriginalGraph.Value = 4 Then
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         Else
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CurTP)
                         End If
 
                         ' Same per-node totals as in the pie branch.
@@ -1153,11 +1153,11 @@ Partial Class Graph_MMNodalGraph
                     ElseIf intGraphType = 5 Then  '''''Grid
                         ' Same period choice as in the pie branch.
                         If hdnTPChanged.Value = 1 Then
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         ElseIf hdnOriginalGraph.Value = 4 Then
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         Else
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CurTP)
                         End If
                         ' Same per-node totals as in the pie branch. The grid then shows one row
                         ' per node and a totals row.
@@ -1246,7 +1246,7 @@ Partial Class Graph_MMNodalGraph
 
                         ' The line chart always uses the full tpList, whether it came from
                         ' ChangeTPList or TimePeriodList.
-                        dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
 
                         If dt.Rows.Count > 0 Then
                             Dim NodeArrayList As New ArrayList
@@ -1318,7 +1318,7 @@ Partial Class Graph_MMNodalGraph
                         intChartCount += 1
                     End If
                 End If
-                FinalQuery = ""
+                columnList = ""
                 tpList = ""
 
 
@@ -1355,7 +1355,7 @@ Partial Class Graph_MMNodalGraph
 
         Dim strIDList As String
         strIDList = SharedValues.ShIDList
-        Dim FinalQuery As String = ""
+        Dim columnList As String = ""
         Dim tempStr As String = ""
         Dim tempStr1 As String = ""
         Dim MetricDefName As String = ""
@@ -1387,17 +1387,17 @@ Partial Class Graph_MMNodalGraph
 
                     If dataRow(intColumnCount).Item(1).ToString().Length >= 5 Then
                         If dataRow(intColumnCount).Item(1).ToString().Substring(0, 5) = "VALUE" Then
-                            If FinalQuery = "" Then
-                                FinalQuery = dataRow(intColumnCount).Item(1).ToString()
+                            If columnList = "" Then
+                                columnList = dataRow(intColumnCount).Item(1).ToString()
                             Else
-                                FinalQuery = FinalQuery & "," & dataRow(intColumnCount).Item(1).ToString()
+                                columnList = columnList & "," & dataRow(intColumnCount).Item(1).ToString()
                             End If
                         End If
                     End If
 
                 Next
                 Dim tpList As String
-                If FinalQuery <> "" Then
+                If columnList <> "" Then
                     Dim dt, dt1 As DataTable
                     Dim dr() As DataRow
                     Dim dr1() As DataRow
@@ -1422,7 +1422,7 @@ Partial Class Graph_MMNodalGraph
 
                     If intGraphType = 2 Then  '''''Pie chart
                         ' The per-node totals here add up only the rows of the picked period.
-                        dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         dt1 = dt.Clone
                         Dim NodeArrayList As New ArrayList
                         For intRow As Integer = 0 To dt.Rows.Count - 1
@@ -1487,7 +1487,7 @@ Partial Class Graph_MMNodalGraph
 
                         Next
                     ElseIf intGraphType = 3 Or intGraphType = 1 Then  '''''Bar chart, or stack bar (1) of the same data
-                        dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         dt1 = dt.Clone
                         Dim NodeArrayList As New ArrayList
                         For intRow As Integer = 0 To dt.Rows.Count - 1
@@ -1566,11 +1566,11 @@ Partial Class Graph_MMNodalGraph
                         ' hdnTPChanged was set to 1 at the top of this handler, so the first
                         ' branch is the one taken.
                         If hdnTPChanged.Value = 1 Then
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         ElseIf hdnOriginalGraph.Value = 4 Then
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         Else
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CurTP)
                         End If
                         dt1 = dt.Clone
                         Dim NodeArrayList As New ArrayList
@@ -1653,7 +1653,7 @@ Partial Class Graph_MMNodalGraph
 
                     ElseIf intGraphType = 4 Then  '''''Line chart
 
-                        dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
 
                         If dt.Rows.Count > 0 Then
                             Dim NodeArrayList As New ArrayList
@@ -1725,7 +1725,7 @@ Partial Class Graph_MMNodalGraph
                         intChartCount += 1
                     End If
                 End If
-                FinalQuery = ""
+                columnList = ""
                 tpList = ""
 
 
