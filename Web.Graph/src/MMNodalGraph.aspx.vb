@@ -71,7 +71,7 @@ Partial Class Graph_MMNodalGraph
     Private Sub DrawMetrics(ByVal tabNo As Integer, ByVal MetaGroup As Integer)
         Dim tblListGroupByMeta As New DataTable
         Dim arrNodeList As New ArrayList
-        Dim dataRow() As DataRow
+        Dim valueColumnDefs() As DataRow
         Dim METArrStr As String
         Dim tblMMCOlumnDefData As DataTable
         Dim intGraphType As Integer
@@ -103,21 +103,21 @@ Partial Class Graph_MMNodalGraph
                 ' The VALUE column definitions of this table and meta group, the only ones queried,
                 ' in the order Select returns them. This order fixes the order of slices, series,
                 ' grid columns and colours.
-                dataRow = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
-                For intColumnCount As Integer = 0 To dataRow.Length - 1
+                valueColumnDefs = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
+                For intColumnCount As Integer = 0 To valueColumnDefs.Length - 1
                     ' The display type comes from column 4 of the group's first VALUE column
                     ' definition, not from the query string. It uses the same codes as
                     ' Fill_DDDisplayType: 1 stack bar, 2 pie, 3 bar, 4 line, 5 grid.
-                    intGraphType = dataRow(0).Item(4)
+                    intGraphType = valueColumnDefs(0).Item(4)
                     ' Only columns whose name starts with VALUE are queried. The length test keeps
                     ' Substring from throwing on names shorter than five characters. columnList
                     ' becomes a comma list such as VALUE1,VALUE2.
-                    If dataRow(intColumnCount).Item(1).ToString().Length >= 5 Then
-                        If dataRow(intColumnCount).Item(1).ToString().Substring(0, 5) = "VALUE" Then
+                    If valueColumnDefs(intColumnCount).Item(1).ToString().Length >= 5 Then
+                        If valueColumnDefs(intColumnCount).Item(1).ToString().Substring(0, 5) = "VALUE" Then
                             If columnList = "" Then
-                                columnList = dataRow(intColumnCount).Item(1).ToString()
+                                columnList = valueColumnDefs(intColumnCount).Item(1).ToString()
                             Else
-                                columnList = columnList & "," & dataRow(intColumnCount).Item(1).ToString()
+                                columnList = columnList & "," & valueColumnDefs(intColumnCount).Item(1).ToString()
                             End If
                         End If
                     End If
@@ -151,13 +151,13 @@ Partial Class Graph_MMNodalGraph
                             ' One pie per result row, i.e. per node, for the current period only.
                             ' The 'I' period adds no period text to the caption.
                             strChartData.Append("<graph caption=""" & obj_Matrix.NodeDesc(dt.Rows(i).Item(0)) & "-" & IIf(CurTP = "'I'", "", CurTP) & """ showNames=""1"">")
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
                                 ' The column's description (item 2) becomes the slice name. The
-                                ' lookup expects a definition row for every column in dataRow.
-                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                                ' lookup expects a definition row for every column in valueColumnDefs.
+                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                 ' Column 0 of each result row is the node number, so the k-th
                                 ' column definition reads result column k + 1. The queried columns
-                                ' must line up one to one with dataRow.
+                                ' must line up one to one with valueColumnDefs.
                                 strChartData.Append("<set name=""" & dataRowColumn(0).Item(2) & """ value=""" & dt.Rows(i).Item(intCOlCount + 1) & """ color=""" & FindColor(intCOlCount + 1) & """ />")
                             Next
                             strChartData.Append("</graph>")
@@ -211,8 +211,8 @@ Partial Class Graph_MMNodalGraph
                                 strChartData.Append("<category name=""" & obj_Matrix.NodeDesc(dt.Rows(i).Item(0)) & """ hoverText=""0"" />")
                             Next
                             strChartData.Append("</categories>")
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
 
                                 strChartData.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(intCOlCount + 1) & """>")
                                 For i = 0 To dt.Rows.Count - 1
@@ -279,12 +279,12 @@ Partial Class Graph_MMNodalGraph
                                 sbHtml.Append("<td><table width='100%'>")
                                 ' The 'I' period gets no period heading row.
                                 If CurTP <> "'I'" Then
-                                    sbHtml.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & dataRow.Length & "'>" & tpListArr(tpListCount).Replace("'", "") & "</td></tr>")
+                                    sbHtml.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & valueColumnDefs.Length & "'>" & tpListArr(tpListCount).Replace("'", "") & "</td></tr>")
                                 End If
                                 sbHtml.Append("<tr>")
                                 sbHtml.Append("<td class='TDBorder'>&nbsp;</td>")
-                                For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                    dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                                For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                    dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                     sbHtml.Append("<td class='TDColorBorder'>" & dataRowColumn(0).Item(2) & "</td>")
                                 Next
                                 sbHtml.Append("</tr>")
@@ -292,7 +292,7 @@ Partial Class Graph_MMNodalGraph
                                     sbHtml.Append("<tr>")
                                     ' Every row gets its node name.
                                     sbHtml.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(dt.Rows(intRow).Item(0)) & "</td>")
-                                    For intCOlCount As Integer = 0 To dataRow.Length - 1
+                                    For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
                                         sbHtml.Append("<td class='TDBorder'>" & dt.Rows(intRow).Item(intCOlCount + 1) & "</td>")
                                     Next
                                     sbHtml.Append("</tr>")
@@ -302,7 +302,7 @@ Partial Class Graph_MMNodalGraph
                                 ' Column totals skip DBNull cells, and Total_Columns restarts at 0
                                 ' for each column. Values 3, DBNull and 5 give 8.
                                 Total_Columns = 0
-                                For intCOlCount As Integer = 0 To dataRow.Length - 1
+                                For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
                                     For intRow As Integer = 0 To dt.Rows.Count - 1
                                         If Not IsDBNull(dt.Rows(intRow).Item(intCOlCount + 1)) Then
                                             Total_Columns = Total_Columns + dt.Rows(intRow).Item(intCOlCount + 1)
@@ -371,8 +371,8 @@ Partial Class Graph_MMNodalGraph
                                     strChartData.Append("<category name="""" hoverText=""1"" /></categories>")
                                 End If
 
-                                For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                    dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                                For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                    dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                     strChartData.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(intCOlCount + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
                                     For i = 0 To dr.Length - 1
                                         strChartData.Append("<set value=""" & dr(i).Item(intCOlCount + 1) & """/>")
@@ -885,7 +885,7 @@ Partial Class Graph_MMNodalGraph
     Protected Sub ddDisplayType_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddDisplayType.SelectedIndexChanged
         Dim tblListGroupByMeta As New DataTable
         Dim arrNodeList As New ArrayList
-        Dim dataRow() As DataRow
+        Dim valueColumnDefs() As DataRow
         Dim METArrStr As String
         Dim tblMMCOlumnDefData As DataTable
         Dim intGraphType As Integer
@@ -928,8 +928,8 @@ Partial Class Graph_MMNodalGraph
         sbHtml.Append("<table>")
         For intRowCount As Integer = 0 To tblListGroupByMeta.Rows.Count - 1
             If tabNo = tblListGroupByMeta.Rows(intRowCount).Item(0) And MetaGroup = tblListGroupByMeta.Rows(intRowCount).Item(1) Then
-                dataRow = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
-                For intColumnCount As Integer = 0 To dataRow.Length - 1
+                valueColumnDefs = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
+                For intColumnCount As Integer = 0 To valueColumnDefs.Length - 1
                     ' The display type chosen in the dropdown wins. With "--Select--" (value "")
                     ' the original type kept in hdnOriginalGraph is used. Codes are those of
                     ' Fill_DDDisplayType: 1 stack bar, 2 pie, 3 bar, 4 line, 5 grid. With no
@@ -939,12 +939,12 @@ Partial Class Graph_MMNodalGraph
                     Else
                         intGraphType = CInt(hdnOriginalGraph.Value)
                     End If
-                    If dataRow(intColumnCount).Item(1).ToString().Length >= 5 Then
-                        If dataRow(intColumnCount).Item(1).ToString().Substring(0, 5) = "VALUE" Then
+                    If valueColumnDefs(intColumnCount).Item(1).ToString().Length >= 5 Then
+                        If valueColumnDefs(intColumnCount).Item(1).ToString().Substring(0, 5) = "VALUE" Then
                             If columnList = "" Then
-                                columnList = dataRow(intColumnCount).Item(1).ToString()
+                                columnList = valueColumnDefs(intColumnCount).Item(1).ToString()
                             Else
-                                columnList = columnList & "," & dataRow(intColumnCount).Item(1).ToString()
+                                columnList = columnList & "," & valueColumnDefs(intColumnCount).Item(1).ToString()
                             End If
                         End If
                     End If
@@ -1031,8 +1031,8 @@ Partial Class Graph_MMNodalGraph
                                 strCurTP = "-" & ddTimePeriod.SelectedItem.Text
                             End If
                             strChartData.Append("<graph caption=""" & obj_Matrix.NodeDesc(dt1.Rows(i).Item(0)) & strCurTP & """ showNames=""1"">")
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                 strChartData.Append("<set name=""" & dataRowColumn(0).Item(2) & """ value=""" & dt1.Rows(i).Item(intCOlCount + 1) & """ color=""" & FindColor(intCOlCount + 1) & """ />")
                             Next
                             strChartData.Append("</graph>")
@@ -1111,8 +1111,8 @@ Partial Class Graph_MMNodalGraph
                                 strChartData.Append("<category name=""" & obj_Matrix.NodeDesc(dt1.Rows(i).Item(0)) & """ hoverText=""0"" />")
                             Next
                             strChartData.Append("</categories>")
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
 
                                 strChartData.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(intCOlCount + 1) & """>")
                                 For i = 0 To dt1.Rows.Count - 1
@@ -1198,19 +1198,19 @@ Partial Class Graph_MMNodalGraph
                             ' No period heading for the 'I' period; quotes are removed for the
                             ' heading text.
                             If CurTP <> "'I'" Then
-                                sbHtml.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & dataRow.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
+                                sbHtml.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & valueColumnDefs.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
                             End If
                             sbHtml.Append("<tr>")
                             sbHtml.Append("<td class='TDBorder'>&nbsp;</td>")
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                 sbHtml.Append("<td class='TDColorBorder'>" & dataRowColumn(0).Item(2) & "</td>")
                             Next
                             sbHtml.Append("</tr>")
                             For intRow As Integer = 0 To dt1.Rows.Count - 1
                                 sbHtml.Append("<tr>")
                                 sbHtml.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(dt1.Rows(intRow).Item(0)) & "</td>")
-                                For intCOlCount As Integer = 0 To dataRow.Length - 1
+                                For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
                                     sbHtml.Append("<td class='TDBorder'>" & dt1.Rows(intRow).Item(intCOlCount + 1) & "</td>")
                                 Next
                                 sbHtml.Append("</tr>")
@@ -1220,7 +1220,7 @@ Partial Class Graph_MMNodalGraph
                             sbHtml.Append("<td class='TDNoBorder'></td>")
                             Total_Columns = 0
 
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
                                 For intRow As Integer = 0 To dt1.Rows.Count - 1
                                     If Not IsDBNull(dt1.Rows(intRow).Item(intCOlCount + 1)) Then
                                         Total_Columns = Total_Columns + dt1.Rows(intRow).Item(intCOlCount + 1)
@@ -1278,8 +1278,8 @@ Partial Class Graph_MMNodalGraph
                                     strChartData.Append("<category name="""" hoverText=""1"" /></categories>")
                                 End If
 
-                                For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                    dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                                For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                    dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                     strChartData.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(intCOlCount + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
                                     For i = 0 To dr.Length - 1
                                         strChartData.Append("<set value=""" & dr(i).Item(intCOlCount + 1) & """/>")
@@ -1335,7 +1335,7 @@ Partial Class Graph_MMNodalGraph
     Protected Sub ddTimePeriod_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddTimePeriod.SelectedIndexChanged
         Dim tblListGroupByMeta As New DataTable
         Dim arrNodeList As New ArrayList
-        Dim dataRow() As DataRow
+        Dim valueColumnDefs() As DataRow
         Dim METArrStr As String
         Dim tblMMCOlumnDefData As DataTable
         Dim intGraphType As Integer
@@ -1377,20 +1377,20 @@ Partial Class Graph_MMNodalGraph
         sbHtml.Append("<table>")
         For intRowCount As Integer = 0 To tblListGroupByMeta.Rows.Count - 1
             If tabNo = tblListGroupByMeta.Rows(intRowCount).Item(0) And MetaGroup = tblListGroupByMeta.Rows(intRowCount).Item(1) Then
-                dataRow = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
-                For intColumnCount As Integer = 0 To dataRow.Length - 1
+                valueColumnDefs = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
+                For intColumnCount As Integer = 0 To valueColumnDefs.Length - 1
                     If ddDisplayType.SelectedValue <> "" Then
                         intGraphType = CInt(ddDisplayType.SelectedValue)
                     Else
                         intGraphType = CInt(hdnOriginalGraph.Value)
                     End If
 
-                    If dataRow(intColumnCount).Item(1).ToString().Length >= 5 Then
-                        If dataRow(intColumnCount).Item(1).ToString().Substring(0, 5) = "VALUE" Then
+                    If valueColumnDefs(intColumnCount).Item(1).ToString().Length >= 5 Then
+                        If valueColumnDefs(intColumnCount).Item(1).ToString().Substring(0, 5) = "VALUE" Then
                             If columnList = "" Then
-                                columnList = dataRow(intColumnCount).Item(1).ToString()
+                                columnList = valueColumnDefs(intColumnCount).Item(1).ToString()
                             Else
-                                columnList = columnList & "," & dataRow(intColumnCount).Item(1).ToString()
+                                columnList = columnList & "," & valueColumnDefs(intColumnCount).Item(1).ToString()
                             End If
                         End If
                     End If
@@ -1454,8 +1454,8 @@ Partial Class Graph_MMNodalGraph
                                 CurTP = "-" & ddTimePeriod.SelectedItem.Text
                             End If
                             strChartData.Append("<graph caption=""" & obj_Matrix.NodeDesc(dt1.Rows(i).Item(0)) & CurTP & """ showNames=""1"">")
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                 strChartData.Append("<set name=""" & dataRowColumn(0).Item(2) & """ value=""" & dt1.Rows(i).Item(intCOlCount + 1) & """ color=""" & FindColor(intCOlCount + 1) & """ />")
                             Next
                             strChartData.Append("</graph>")
@@ -1522,8 +1522,8 @@ Partial Class Graph_MMNodalGraph
                                 strChartData.Append("<category name=""" & obj_Matrix.NodeDesc(dt1.Rows(i).Item(0)) & """ hoverText=""0"" />")
                             Next
                             strChartData.Append("</categories>")
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
 
                                 strChartData.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(intCOlCount + 1) & """>")
                                 For i = 0 To dt1.Rows.Count - 1
@@ -1607,19 +1607,19 @@ Partial Class Graph_MMNodalGraph
 
                             sbHtml.Append("<br><div width=""400px"" height=""260px"" id=""" & containerId & """  style=""position:relative;""><table >")
                             If CurTP <> "'I'" Then
-                                sbHtml.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & dataRow.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
+                                sbHtml.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & valueColumnDefs.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
                             End If
                             sbHtml.Append("<tr>")
                             sbHtml.Append("<td class='TDBorder'>&nbsp;</td>")
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                 sbHtml.Append("<td class='TDColorBorder'>" & dataRowColumn(0).Item(2) & "</td>")
                             Next
                             sbHtml.Append("</tr>")
                             For intRow As Integer = 0 To dt1.Rows.Count - 1
                                 sbHtml.Append("<tr>")
                                 sbHtml.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(dt1.Rows(intRow).Item(0)) & "</td>")
-                                For intCOlCount As Integer = 0 To dataRow.Length - 1
+                                For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
                                     sbHtml.Append("<td class='TDBorder'>" & dt1.Rows(intRow).Item(intCOlCount + 1) & "</td>")
                                 Next
                                 sbHtml.Append("</tr>")
@@ -1629,7 +1629,7 @@ Partial Class Graph_MMNodalGraph
                             sbHtml.Append("<td class='TDNoBorder'></td>")
                             Total_Columns = 0
 
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
                                 For intRow As Integer = 0 To dt1.Rows.Count - 1
                                     If Not IsDBNull(dt1.Rows(intRow).Item(intCOlCount + 1)) Then
                                         Total_Columns = Total_Columns + dt1.Rows(intRow).Item(intCOlCount + 1)
@@ -1685,8 +1685,8 @@ Partial Class Graph_MMNodalGraph
                                     strChartData.Append("<category name="""" hoverText=""1"" /></categories>")
                                 End If
 
-                                For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                    dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                                For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                    dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                     strChartData.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(intCOlCount + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
                                     For i = 0 To dr.Length - 1
                                         strChartData.Append("<set value=""" & dr(i).Item(intCOlCount + 1) & """/>")
