@@ -597,7 +597,7 @@ Public Class Graph_MMGraph
     Private Function GetTimePeriod(ByVal strTimePeriod As String) As String
         Dim currentWeek As Integer = Math.Truncate(DateTime.Now.DayOfYear / 7)
         Dim Q As Integer
-        Dim currentWk As Integer
+        Dim wholeWeeks As Integer
         If strTimePeriod = "I" Then
         ElseIf strTimePeriod = "Y" Then
             strTimePeriod = DateTime.Now.Year
@@ -625,8 +625,8 @@ Public Class Graph_MMGraph
             ' Week number is DayOfYear / 7 rounded up. For example, day 14 gives 2, day 15 gives 3
             ' and day 1 gives 1. Days 365 and 366 give 53. This count is not the en-US calendar
             ' week used by TimePeriodList and TP_DataGrid, so the two can differ by one.
-            currentWk = Math.Truncate(DateTime.Now.DayOfYear / 7)
-            currentWeek = IIf((DateTime.Now.DayOfYear / 7) > currentWk, currentWk + 1, currentWk)
+            wholeWeeks = Math.Truncate(DateTime.Now.DayOfYear / 7)
+            currentWeek = IIf((DateTime.Now.DayOfYear / 7) > wholeWeeks, wholeWeeks + 1, wholeWeeks)
             If currentWeek < 10 Then
                 strTimePeriod = "0" & CStr(currentWeek) & "-" & DateTime.Now.Year
             Else

@@ -498,8 +498,8 @@ Partial Class Graph_MMNodalGraph
         ElseIf strTimePeriod = "W" Then
             ' The week number is DayOfYear / 7 rounded up. Day 15 gives 2.14, so week 3 and "03-"
             ' plus the year; day 14 gives exactly 2. Days 365 and 366 give 53.
-            Dim WeekYear As Integer = Math.Truncate(DateTime.Now.DayOfYear / 7)
-            WeekOFYear = IIf((DateTime.Now.DayOfYear / 7) > WeekYear, WeekYear + 1, WeekYear)
+            Dim wholeWeeks As Integer = Math.Truncate(DateTime.Now.DayOfYear / 7)
+            WeekOFYear = IIf((DateTime.Now.DayOfYear / 7) > wholeWeeks, wholeWeeks + 1, wholeWeeks)
             If WeekOFYear < 10 Then
                 strTimePeriod = "0" & WeekOFYear & "-" & DateTime.Now.Year
             Else
