@@ -88,10 +88,10 @@ Public Class Graph_MMGraph
     'make the metric grids
     Private Sub DrawMetrics(ByVal tabNo As Integer, ByVal MetaGroup As Integer)
 
-        Dim dbstr As String
+        Dim columnList As String
         Dim DbRow As Integer
         Dim valueColumnDefs As System.Data.DataRow()
-        Dim DbDescStr As System.Data.DataRow()
+        Dim dataRowColumn As System.Data.DataRow()
         Dim cntRowIdx As Integer
         Dim intGraphType As Integer
 
@@ -103,12 +103,12 @@ Public Class Graph_MMGraph
         Dim filetoCreate As String
 
         Dim rowloop As Integer
-        Dim dtFilterSTr As System.Data.DataTable
+        Dim dt As System.Data.DataTable
         Dim Counter As Integer = 0
 
         Dim dtMMColDef As DataTable
         Dim dtTblListMetaGroup As New DataTable
-        Dim dtFilHead As String
+        Dim strIDList As String
         Dim NodeList As String
         Dim GraphReport As StringBuilder
         Dim strPath As String
@@ -125,12 +125,12 @@ Public Class Graph_MMGraph
         ' the ID list. Every lookup below reads them without a null check.
         dtMMColDef = SharedValues.ShMMColumnDefData
         dtTblListMetaGroup = SharedValues.ShTblListGroupByMeta
-        dtFilHead = SharedValues.ShIDList
+        strIDList = SharedValues.ShIDList
         NodeList = ""
         TPList = ""
         containerId = ""
         CaptionDesc = ""
-        dbstr = ""
+        columnList = ""
         DbRow = 0
         GraphReport = New StringBuilder
 
@@ -154,11 +154,11 @@ Public Class Graph_MMGraph
                     ' characters are skipped before Substring can throw.
                     If valueColumnDefs(cntRowIdx).Item(1).ToString().Length >= 5 Then
                         If valueColumnDefs(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
-                            If dbstr = "" Then
-                                dbstr = valueColumnDefs(cntRowIdx).Item(1).ToString()
+                            If columnList = "" Then
+                                columnList = valueColumnDefs(cntRowIdx).Item(1).ToString()
                             Else
 
-                                dbstr = dbstr & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
+                                columnList = columnList & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
 
 
                             End If
@@ -170,7 +170,7 @@ Public Class Graph_MMGraph
 
                 ' A group with no VALUE column draws nothing and leaves only the table shell and
                 ' the Cancel button.
-                If dbstr <> "" Then
+                If columnList <> "" Then
                     TPList = obj_Matrix.GetTimePeriod(tabNo)
 
                     ' TimePeriodList also sets CurTP as a side effect. The pie and bar branches
@@ -178,12 +178,12 @@ Public Class Graph_MMGraph
                     TPList = TimePeriodList(TPList)
 
                     If intGraphType = 2 Then
-                        ' Column 0 of the result is NODE_NO and columns 1 onward follow the dbstr
+                        ' Column 0 of the result is NODE_NO and columns 1 onward follow the columnList
                         ' order. Below, definition row colloop is paired with result column
                         ' colloop + 1, so both orders must agree.
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, tabNo, CurTP)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CurTP)
                         GraphReport = New StringBuilder
-                        For pieRow As Integer = 0 To dtFilterSTr.Rows.Count - 1
+                        For pieRow As Integer = 0 To dt.Rows.Count - 1
 
                             ' Charts are laid out two per table row. A rowcount of 0 opens a new
                             ' row, 1 opens its second cell, and after the second chart the row is
@@ -197,14 +197,14 @@ Public Class Graph_MMGraph
                             GraphReport = New StringBuilder
                             ' Each node row gets its own pie, captioned with the node description
                             ' and the current period. CurTP still carries its quotes here.
-                            GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(dtFilterSTr.Rows(pieRow)(0))) & "-" & IIf(CurTP = "'I'", "", CurTP) & """ showNames=""1"">")
+                            GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(dt.Rows(pieRow)(0))) & "-" & IIf(CurTP = "'I'", "", CurTP) & """ showNames=""1"">")
 
                             For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                dataRowColumn = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
                                 ' One slice per value column. The color depends only on the column
                                 ' position, so a series keeps the same color in every chart type.
-                                GraphReport.Append("<set name=""" & DbDescStr(0).Item(2) & """ value=""" & dtFilterSTr.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
+                                GraphReport.Append("<set name=""" & dataRowColumn(0).Item(2) & """ value=""" & dt.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
                             Next colloop
 
                             GraphReport.Append("</graph>")
@@ -217,7 +217,7 @@ Public Class Graph_MMGraph
 
                             ' The container id records the meta group, table, pie row and pie
                             ' count for this chart.
-                            containerId = "Pie_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo & "_" & pieRow & "_" & dtFilterSTr.Rows.Count
+                            containerId = "Pie_" & dtTblListMetaGroup.Rows(rowloop).Item(1) & "_" & tabNo & "_" & pieRow & "_" & dt.Rows.Count
 
                             ' The data file is replaced on every draw, so the chart always reads
                             ' the data built in this request.
@@ -250,11 +250,11 @@ Public Class Graph_MMGraph
                     ElseIf intGraphType = 3 Or intGraphType = 1 Then
                         ' barchart; code 1, the stack bar, draws the same data with the columns stacked
 
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, tabNo, CurTP)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CurTP)
 
 
                         ' No rows means no bar chart and no cell for it.
-                        If dtFilterSTr.Rows.Count > 0 Then
+                        If dt.Rows.Count > 0 Then
 
                             If rowcount = 1 Then
                                 strHTML.Append("<td align=""left"">")
@@ -271,8 +271,8 @@ Public Class Graph_MMGraph
                             GraphReport.Append("<categories>")
 
                             ' Each node is one category, in the order the rows were returned.
-                            For catloop As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                                GraphReport.Append("<category name=""" & obj_Matrix.NodeDesc(CInt(dtFilterSTr.Rows(catloop)(0))) & """ hoverText=""0"" />")
+                            For catloop As Integer = 0 To dt.Rows.Count - 1
+                                GraphReport.Append("<category name=""" & obj_Matrix.NodeDesc(CInt(dt.Rows(catloop)(0))) & """ hoverText=""0"" />")
                             Next catloop
                             GraphReport.Append("</categories>")
 
@@ -280,13 +280,13 @@ Public Class Graph_MMGraph
                             ' order because both loops walk the same rows.
                             For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
+                                dataRowColumn = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                GraphReport.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
 
 
                                 'Chart Value
-                                For MainTable As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                                    GraphReport.Append("<set value=""" & dtFilterSTr.Rows(MainTable)(colloop + 1) & """/>")
+                                For intRow As Integer = 0 To dt.Rows.Count - 1
+                                    GraphReport.Append("<set value=""" & dt.Rows(intRow)(colloop + 1) & """/>")
 
 
                                 Next
@@ -351,8 +351,8 @@ Public Class Graph_MMGraph
                         For intloop As Integer = 0 To timeperiod.Length - 1
                             ' One query per period. Each period with data becomes its own inner
                             ' table, side by side in a single row.
-                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, tabNo, CStr(timeperiod(intloop)))
-                            If dtFilterSTr.Rows.Count > 0 Then
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CStr(timeperiod(intloop)))
+                            If dt.Rows.Count > 0 Then
                                 strHTML.Append("<td><table width='100%'>")
                                 ' The 'I' code has no period heading.
                                 If CurTP <> "'I'" Then
@@ -365,25 +365,25 @@ Public Class Graph_MMGraph
 
                                 For colloop As Integer = 0 To valueColumnDefs.Length - 1
 
-                                    DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                    strHTML.Append("<td class='TDColorBorder'>" & DbDescStr(0).Item(2) & "</td>")
+                                    dataRowColumn = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                    strHTML.Append("<td class='TDColorBorder'>" & dataRowColumn(0).Item(2) & "</td>")
                                 Next colloop
                                 strHTML.Append("</tr>")
 
-                                For MainTable As Integer = 0 To dtFilterSTr.Rows.Count - 1
+                                For intRow As Integer = 0 To dt.Rows.Count - 1
                                     strHTML.Append("<tr>")
                                     ' Every row carries its node description.
-                                    strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(dtFilterSTr.Rows(MainTable)(0))) & "</td>")
+                                    strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(dt.Rows(intRow)(0))) & "</td>")
                                     For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                         ' The column for the current period is shaded
                                         ' TDYelloShadow. The other periods use TDBorder.
                                         If CurTP = timeperiod(intloop) And CurTP <> "'I'" Then
 
 
-                                            strHTML.Append("<td class='TDYelloShadow'>" & dtFilterSTr.Rows(MainTable)(colloop + 1) & "</td>")
+                                            strHTML.Append("<td class='TDYelloShadow'>" & dt.Rows(intRow)(colloop + 1) & "</td>")
                                         Else
 
-                                            strHTML.Append("<td class='TDBorder'>" & dtFilterSTr.Rows(MainTable)(colloop + 1) & "</td>")
+                                            strHTML.Append("<td class='TDBorder'>" & dt.Rows(intRow)(colloop + 1) & "</td>")
                                         End If
                                     Next colloop
                                     strHTML.Append("</tr>")
@@ -399,9 +399,9 @@ Public Class Graph_MMGraph
                                 ' of this period. DBNull cells are skipped, and totsub is a Double
                                 ' so fractional values are kept.
                                 For TotalLoop As Integer = 0 To valueColumnDefs.Length - 1
-                                    For InternalLoop As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                                        If (Not IsDBNull(dtFilterSTr.Rows(InternalLoop)(TotalLoop + 1))) Then
-                                            totsub = totsub + dtFilterSTr.Rows(InternalLoop)(TotalLoop + 1)
+                                    For InternalLoop As Integer = 0 To dt.Rows.Count - 1
+                                        If (Not IsDBNull(dt.Rows(InternalLoop)(TotalLoop + 1))) Then
+                                            totsub = totsub + dt.Rows(InternalLoop)(TotalLoop + 1)
                                         End If
 
                                     Next
@@ -428,15 +428,15 @@ Public Class Graph_MMGraph
 
                         ' Line charts query every period in TPList rather than only CurTP, so each
                         ' node gets one point per period returned.
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, tabNo, TPList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, TPList)
 
-                        If dtFilterSTr.Rows.Count > 0 Then
+                        If dt.Rows.Count > 0 Then
                             Dim nodeNumbers As ArrayList = New ArrayList
-                            For grprow As Integer = 0 To dtFilterSTr.Rows.Count - 1
+                            For grprow As Integer = 0 To dt.Rows.Count - 1
                                 ' Collects the distinct NODE_NO values in first-seen order. There
                                 ' is one line chart per node.
-                                If Not nodeNumbers.Contains(dtFilterSTr.Rows(grprow)(0)) Then
-                                    nodeNumbers.Add(dtFilterSTr.Rows(grprow)(0))
+                                If Not nodeNumbers.Contains(dt.Rows(grprow)(0)) Then
+                                    nodeNumbers.Add(dt.Rows(grprow)(0))
 
                                 End If
 
@@ -445,7 +445,7 @@ Public Class Graph_MMGraph
                                 Dim nodeRows As DataRow()
                                 ' The filter assumes NODE_NO is numeric, since the value is
                                 ' inserted without quotes.
-                                nodeRows = dtFilterSTr.Select("NODE_NO=" & nodeNumbers(grouploop))
+                                nodeRows = dt.Select("NODE_NO=" & nodeNumbers(grouploop))
 
                                 GraphReport = New StringBuilder
                                 GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(nodeRows(0)(0))) & """>")
@@ -474,14 +474,14 @@ Public Class Graph_MMGraph
 
                                 For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                     'get description value according to tabno and meta group.
-                                    DbDescStr = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                    GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
+                                    dataRowColumn = dtMMColDef.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                    GraphReport.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
 
 
                                     'Chart Value
-                                    For MainTable As Integer = 0 To nodeRows.Length - 1
+                                    For intRow As Integer = 0 To nodeRows.Length - 1
                                         ' One point per returned row of this node, in row order.
-                                        GraphReport.Append("<set value=""" & nodeRows(MainTable)(colloop + 1) & """/>")
+                                        GraphReport.Append("<set value=""" & nodeRows(intRow)(colloop + 1) & """/>")
 
 
                                     Next
@@ -527,7 +527,7 @@ Public Class Graph_MMGraph
                         Counter = Counter + 1
                     End If
                 End If
-                dbstr = ""
+                columnList = ""
                 TPList = ""
                 ' Stops after the first matching group, see the loop head.
                 Exit For
@@ -597,7 +597,7 @@ Public Class Graph_MMGraph
     Private Function GetTimePeriod(ByVal strTimePeriod As String) As String
         Dim currentWeek As Integer = Math.Truncate(DateTime.Now.DayOfYear / 7)
         Dim Q As Integer
-        Dim currentWk As Integer
+        Dim wholeWeeks As Integer
         If strTimePeriod = "I" Then
         ElseIf strTimePeriod = "Y" Then
             strTimePeriod = DateTime.Now.Year
@@ -625,8 +625,8 @@ Public Class Graph_MMGraph
             ' Week number is DayOfYear / 7 rounded up. For example, day 14 gives 2, day 15 gives 3
             ' and day 1 gives 1. Days 365 and 366 give 53. This count is not the en-US calendar
             ' week used by TimePeriodList and TP_DataGrid, so the two can differ by one.
-            currentWk = Math.Truncate(DateTime.Now.DayOfYear / 7)
-            currentWeek = IIf((DateTime.Now.DayOfYear / 7) > currentWk, currentWk + 1, currentWk)
+            wholeWeeks = Math.Truncate(DateTime.Now.DayOfYear / 7)
+            currentWeek = IIf((DateTime.Now.DayOfYear / 7) > wholeWeeks, wholeWeeks + 1, wholeWeeks)
             If currentWeek < 10 Then
                 strTimePeriod = "0" & CStr(currentWeek) & "-" & DateTime.Now.Year
             Else
@@ -1023,10 +1023,10 @@ Public Class Graph_MMGraph
     ''' </summary>
     Protected Sub ddDisplayType_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddDisplayType.SelectedIndexChanged
 
-        Dim dbstr As String
+        Dim columnList As String
         Dim DbRow As Integer
         Dim valueColumnDefs As System.Data.DataRow()
-        Dim DbDescStr As System.Data.DataRow()
+        Dim dataRowColumn As System.Data.DataRow()
         Dim cntRowIdx As Integer
 
         Dim TPList As String
@@ -1037,12 +1037,12 @@ Public Class Graph_MMGraph
         Dim filetoCreate As String
 
         Dim rowloop As Integer
-        Dim dtFilterSTr As System.Data.DataTable
+        Dim dt As System.Data.DataTable
         Dim Counter As Integer = 0
 
         Dim dtMMColDef As DataTable
         Dim dtTblListMetaGroup As New DataTable
-        Dim dtFilHead As String
+        Dim strIDList As String
         Dim NodeList As String
         Dim GraphReport As StringBuilder
         Dim strPath As String
@@ -1058,12 +1058,12 @@ Public Class Graph_MMGraph
 
         dtMMColDef = SharedValues.ShMMColumnDefData
         dtTblListMetaGroup = SharedValues.ShTblListGroupByMeta
-        dtFilHead = SharedValues.ShIDList
+        strIDList = SharedValues.ShIDList
         NodeList = ""
         TPList = ""
         containerId = ""
         CaptionDesc = ""
-        dbstr = ""
+        columnList = ""
         DbRow = 0
         GraphReport = New StringBuilder
         arrGraphId = Request.QueryString("ID").Split("_")
@@ -1088,11 +1088,11 @@ Public Class Graph_MMGraph
 
                     If valueColumnDefs(cntRowIdx).Item(1).ToString().Length >= 5 Then
                         If valueColumnDefs(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
-                            If dbstr = "" Then
-                                dbstr = valueColumnDefs(cntRowIdx).Item(1).ToString()
+                            If columnList = "" Then
+                                columnList = valueColumnDefs(cntRowIdx).Item(1).ToString()
                             Else
 
-                                dbstr = dbstr & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
+                                columnList = columnList & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
 
 
                             End If
@@ -1102,7 +1102,7 @@ Public Class Graph_MMGraph
 
                 Next cntRowIdx
 
-                If dbstr <> "" Then
+                If columnList <> "" Then
                     TPList = obj_Matrix.GetTimePeriod(TabNo)
 
                     ' hdnTPChanged is set to 1 once the user picks a period and is posted back
@@ -1119,49 +1119,49 @@ Public Class Graph_MMGraph
                         ' full default list if the page was first drawn as a line chart, and
                         ' otherwise from the current period alone.
                         If hdnTPChanged.Value = 1 Then
-                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
                         Else
                             If hdnOriginalGraph.Value = 4 Then
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                                dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
                             Else
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, CurTP)
+                                dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, CurTP)
                             End If
 
                         End If
                         ' Node rows are merged across periods. Each value column becomes the sum
                         ' over all rows with the same NODE_NO, for example rows (2, 3) and (4,
                         ' null) give (6, 3).
-                        Dim TableNew As DataTable = dtFilterSTr.Clone
-                        Dim arrTimePeriod As New ArrayList
+                        Dim TableNew As DataTable = dt.Clone
+                        Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
-                        Dim intCounter As Decimal
+                        Dim Total As Decimal
                         Dim dr() As DataRow
                         ' Collects the distinct NODE_NO values in first-seen order. They become
                         ' the rows of TableNew.
-                        For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If arrTimePeriod.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                arrTimePeriod.Add(dtFilterSTr.Rows(intTim1)(0))
+                        For intRow As Integer = 0 To dt.Rows.Count - 1
+                            If nodeNumbers.Contains(dt.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dt.Rows(intRow)(0))
                             End If
                         Next
-                        For OutLoop As Integer = 0 To arrTimePeriod.Count - 1
+                        For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
-                            arrDataRow(0) = arrTimePeriod.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & arrTimePeriod.Item(OutLoop))
+                            arrDataRow(0) = nodeNumbers.Item(OutLoop)
+                            dr = dt.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
 
-                            For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
+                            For InnerLoop As Integer = 1 To dt.Columns.Count - 1
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
                                     ' DBNull counts as 0.
-                                    intCounter = intCounter + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
+                                    Total = Total + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
 
                                 Next
 
-                                arrDataRow(InnerLoop) = intCounter
+                                arrDataRow(InnerLoop) = Total
 
                                 ' Reset before the next column so the sums do not run into each
                                 ' other.
-                                intCounter = 0
+                                Total = 0
                             Next
 
 
@@ -1183,8 +1183,8 @@ Public Class Graph_MMGraph
                             For colloop As Integer = 0 To valueColumnDefs.Length - 1
 
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                GraphReport.Append("<set name=""" & DbDescStr(0).Item(2) & """ value=""" & TableNew.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
+                                dataRowColumn = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                GraphReport.Append("<set name=""" & dataRowColumn(0).Item(2) & """ value=""" & TableNew.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
                             Next colloop
 
                             GraphReport.Append("</graph>")
@@ -1229,41 +1229,41 @@ Public Class Graph_MMGraph
                         ' barchart; code 1, the stack bar, draws the same data with the columns stacked
 
                         If hdnTPChanged.Value = 1 Then
-                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
                         Else
                             If hdnOriginalGraph.Value = 4 Then
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                                dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
                             Else
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, CurTP)
+                                dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, CurTP)
                             End If
 
                         End If
 
-                        Dim TableNew As DataTable = dtFilterSTr.Clone
-                        Dim arrTimePeriod As New ArrayList
+                        Dim TableNew As DataTable = dt.Clone
+                        Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
-                        Dim intCounter As New Decimal
-                        For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If arrTimePeriod.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                arrTimePeriod.Add(dtFilterSTr.Rows(intTim1)(0))
+                        Dim Total As New Decimal
+                        For intRow As Integer = 0 To dt.Rows.Count - 1
+                            If nodeNumbers.Contains(dt.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dt.Rows(intRow)(0))
                             End If
                         Next
-                        For OutLoop As Integer = 0 To arrTimePeriod.Count - 1
+                        For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
-                            arrDataRow(0) = arrTimePeriod.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & arrTimePeriod.Item(OutLoop))
-                            For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
+                            arrDataRow(0) = nodeNumbers.Item(OutLoop)
+                            dr = dt.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
+                            For InnerLoop As Integer = 1 To dt.Columns.Count - 1
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
-                                    intCounter = intCounter + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
+                                    Total = Total + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
 
                                 Next
 
-                                arrDataRow(InnerLoop) = intCounter
+                                arrDataRow(InnerLoop) = Total
 
-                                intCounter = 0
+                                Total = 0
                             Next
 
 
@@ -1293,13 +1293,13 @@ Public Class Graph_MMGraph
 
                             For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
+                                dataRowColumn = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                GraphReport.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
 
 
                                 'Chart Value
-                                For MainTable As Integer = 0 To TableNew.Rows.Count - 1
-                                    GraphReport.Append("<set value=""" & TableNew.Rows(MainTable)(colloop + 1) & """/>")
+                                For intRow As Integer = 0 To TableNew.Rows.Count - 1
+                                    GraphReport.Append("<set value=""" & TableNew.Rows(intRow)(colloop + 1) & """/>")
 
 
                                 Next
@@ -1350,40 +1350,40 @@ Public Class Graph_MMGraph
                         ' Same row source rule as the pie branch. Under the default full list,
                         ' each grid cell is the total over all periods in it.
                         If hdnTPChanged.Value = 1 Then
-                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
                         Else
                             If hdnOriginalGraph.Value = 4 Then
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                                dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
                             Else
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, CurTP)
+                                dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, CurTP)
                             End If
 
                         End If
-                        Dim TableNew As DataTable = dtFilterSTr.Clone
-                        Dim arrTimePeriod As New ArrayList
+                        Dim TableNew As DataTable = dt.Clone
+                        Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
-                        Dim intCounter As New Decimal
-                        For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If arrTimePeriod.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                arrTimePeriod.Add(dtFilterSTr.Rows(intTim1)(0))
+                        Dim Total As New Decimal
+                        For intRow As Integer = 0 To dt.Rows.Count - 1
+                            If nodeNumbers.Contains(dt.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dt.Rows(intRow)(0))
                             End If
                         Next
-                        For OutLoop As Integer = 0 To arrTimePeriod.Count - 1
+                        For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
-                            arrDataRow(0) = arrTimePeriod.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & arrTimePeriod.Item(OutLoop))
-                            For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
+                            arrDataRow(0) = nodeNumbers.Item(OutLoop)
+                            dr = dt.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
+                            For InnerLoop As Integer = 1 To dt.Columns.Count - 1
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
-                                    intCounter = intCounter + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
+                                    Total = Total + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
 
                                 Next
 
-                                arrDataRow(InnerLoop) = intCounter
+                                arrDataRow(InnerLoop) = Total
 
-                                intCounter = 0
+                                Total = 0
                             Next
 
 
@@ -1413,19 +1413,19 @@ Public Class Graph_MMGraph
 
                             For colloop As Integer = 0 To valueColumnDefs.Length - 1
 
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                strHTML.Append("<td class='TDColorBorder'>" & DbDescStr(0).Item(2) & "</td>")
+                                dataRowColumn = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                strHTML.Append("<td class='TDColorBorder'>" & dataRowColumn(0).Item(2) & "</td>")
                             Next colloop
                             strHTML.Append("</tr>")
 
                             ' As in the DrawMetrics grid, every merged row carries its node
                             ' description.
-                            For MainTable As Integer = 0 To TableNew.Rows.Count - 1
+                            For intRow As Integer = 0 To TableNew.Rows.Count - 1
                                 strHTML.Append("<tr>")
-                                strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(TableNew.Rows(MainTable)(0))) & "</td>")
+                                strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(TableNew.Rows(intRow)(0))) & "</td>")
 
                                 For colloop As Integer = 0 To valueColumnDefs.Length - 1
-                                    strHTML.Append("<td class='TDBorder'>" & TableNew.Rows(MainTable)(colloop + 1) & "</td>")
+                                    strHTML.Append("<td class='TDBorder'>" & TableNew.Rows(intRow)(colloop + 1) & "</td>")
                                 Next colloop
                                 strHTML.Append("</tr>")
                             Next
@@ -1463,20 +1463,20 @@ Public Class Graph_MMGraph
 
                         ' Line charts always query the whole TPList, whichever source the other
                         ' types use, and keep one point per returned row without merging.
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
 
-                        If dtFilterSTr.Rows.Count > 0 Then
+                        If dt.Rows.Count > 0 Then
                             Dim nodeNumbers As ArrayList = New ArrayList
-                            For grprow As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                                If Not nodeNumbers.Contains(dtFilterSTr.Rows(grprow)(0)) Then
-                                    nodeNumbers.Add(dtFilterSTr.Rows(grprow)(0))
+                            For grprow As Integer = 0 To dt.Rows.Count - 1
+                                If Not nodeNumbers.Contains(dt.Rows(grprow)(0)) Then
+                                    nodeNumbers.Add(dt.Rows(grprow)(0))
 
                                 End If
 
                             Next grprow
                             For grouploop As Integer = 0 To nodeNumbers.Count - 1
                                 Dim nodeRows As DataRow()
-                                nodeRows = dtFilterSTr.Select("NODE_NO=" & nodeNumbers(grouploop))
+                                nodeRows = dt.Select("NODE_NO=" & nodeNumbers(grouploop))
 
                                 GraphReport = New StringBuilder
                                 GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(nodeRows(0)(0))) & """>")
@@ -1499,13 +1499,13 @@ Public Class Graph_MMGraph
 
                                 For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                     'get description value according to tabno and meta group.
-                                    DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                    GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
+                                    dataRowColumn = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                    GraphReport.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
 
 
                                     'Chart Value
-                                    For MainTable As Integer = 0 To nodeRows.Length - 1
-                                        GraphReport.Append("<set value=""" & nodeRows(MainTable)(colloop + 1) & """/>")
+                                    For intRow As Integer = 0 To nodeRows.Length - 1
+                                        GraphReport.Append("<set value=""" & nodeRows(intRow)(colloop + 1) & """/>")
 
 
                                     Next
@@ -1556,7 +1556,7 @@ Public Class Graph_MMGraph
                         Counter = Counter + 1
                     End If
                 End If
-                dbstr = ""
+                columnList = ""
                 TPList = ""
                 Exit For
 
@@ -1577,10 +1577,10 @@ Public Class Graph_MMGraph
     Protected Sub ddTimePeriod_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddTimePeriod.SelectedIndexChanged
         'copy code of display type selected index changed
 
-        Dim dbstr As String
+        Dim columnList As String
         Dim DbRow As Integer
         Dim valueColumnDefs As System.Data.DataRow()
-        Dim DbDescStr As System.Data.DataRow()
+        Dim dataRowColumn As System.Data.DataRow()
         Dim cntRowIdx As Integer
 
         Dim TPList As String
@@ -1591,12 +1591,12 @@ Public Class Graph_MMGraph
         Dim filetoCreate As String
 
         Dim rowloop As Integer
-        Dim dtFilterSTr As System.Data.DataTable
+        Dim dt As System.Data.DataTable
         Dim Counter As Integer = 0
 
         Dim dtMMColDef As DataTable
         Dim dtTblListMetaGroup As New DataTable
-        Dim dtFilHead As String
+        Dim strIDList As String
         Dim NodeList As String
         Dim GraphReport As StringBuilder
         Dim strPath As String
@@ -1615,12 +1615,12 @@ Public Class Graph_MMGraph
 
         dtMMColDef = SharedValues.ShMMColumnDefData
         dtTblListMetaGroup = SharedValues.ShTblListGroupByMeta
-        dtFilHead = SharedValues.ShIDList
+        strIDList = SharedValues.ShIDList
         NodeList = ""
         TPList = ""
         containerId = ""
         CaptionDesc = ""
-        dbstr = ""
+        columnList = ""
         DbRow = 0
         GraphReport = New StringBuilder
         arrGraphId = Request.QueryString("ID").Split("_")
@@ -1643,11 +1643,11 @@ Public Class Graph_MMGraph
 
                     If valueColumnDefs(cntRowIdx).Item(1).ToString().Length >= 5 Then
                         If valueColumnDefs(cntRowIdx).Item(1).ToString().Substring(0, 5) = "VALUE" Then
-                            If dbstr = "" Then
-                                dbstr = valueColumnDefs(cntRowIdx).Item(1).ToString()
+                            If columnList = "" Then
+                                columnList = valueColumnDefs(cntRowIdx).Item(1).ToString()
                             Else
 
-                                dbstr = dbstr & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
+                                columnList = columnList & "," & valueColumnDefs(cntRowIdx).Item(1).ToString()
 
 
                             End If
@@ -1657,7 +1657,7 @@ Public Class Graph_MMGraph
 
                 Next cntRowIdx
 
-                If dbstr <> "" Then
+                If columnList <> "" Then
                     TPList = obj_Matrix.GetTimePeriod(TabNo)
 
                     ' The period list always comes from the picked text, so CurTP is set by
@@ -1667,33 +1667,33 @@ Public Class Graph_MMGraph
                     If intGraphType = 2 Then
                         ' Pie and bar query only the picked period list, then merge rows per node
                         ' as in the display-type handler.
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
-                        Dim TableNew As DataTable = dtFilterSTr.Clone
-                        Dim arrTimePeriod As New ArrayList
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
+                        Dim TableNew As DataTable = dt.Clone
+                        Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
-                        Dim intCounter As Decimal
+                        Dim Total As Decimal
                         Dim dr() As DataRow
-                        For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If arrTimePeriod.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                arrTimePeriod.Add(dtFilterSTr.Rows(intTim1)(0))
+                        For intRow As Integer = 0 To dt.Rows.Count - 1
+                            If nodeNumbers.Contains(dt.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dt.Rows(intRow)(0))
                             End If
                         Next
-                        For OutLoop As Integer = 0 To arrTimePeriod.Count - 1
+                        For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
-                            arrDataRow(0) = arrTimePeriod.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & arrTimePeriod.Item(OutLoop))
+                            arrDataRow(0) = nodeNumbers.Item(OutLoop)
+                            dr = dt.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
 
-                            For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
+                            For InnerLoop As Integer = 1 To dt.Columns.Count - 1
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
-                                    intCounter = intCounter + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
+                                    Total = Total + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
 
                                 Next
 
-                                arrDataRow(InnerLoop) = intCounter
+                                arrDataRow(InnerLoop) = Total
 
-                                intCounter = 0
+                                Total = 0
                             Next
 
 
@@ -1715,8 +1715,8 @@ Public Class Graph_MMGraph
 
                             For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                GraphReport.Append("<set name=""" & DbDescStr(0).Item(2) & """ value=""" & TableNew.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
+                                dataRowColumn = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                GraphReport.Append("<set name=""" & dataRowColumn(0).Item(2) & """ value=""" & TableNew.Rows(pieRow)(colloop + 1) & """ color=""" & FindColor(colloop + 1) & """ />")
                             Next colloop
 
                             GraphReport.Append("</graph>")
@@ -1760,33 +1760,33 @@ Public Class Graph_MMGraph
                     ElseIf intGraphType = 3 Or intGraphType = 1 Then
                         ' barchart; code 1, the stack bar, draws the same data with the columns stacked
 
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
 
-                        Dim TableNew As DataTable = dtFilterSTr.Clone
-                        Dim arrTimePeriod As New ArrayList
+                        Dim TableNew As DataTable = dt.Clone
+                        Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
-                        Dim intCounter As New Decimal
-                        For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If arrTimePeriod.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                arrTimePeriod.Add(dtFilterSTr.Rows(intTim1)(0))
+                        Dim Total As New Decimal
+                        For intRow As Integer = 0 To dt.Rows.Count - 1
+                            If nodeNumbers.Contains(dt.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dt.Rows(intRow)(0))
                             End If
                         Next
-                        For OutLoop As Integer = 0 To arrTimePeriod.Count - 1
+                        For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
-                            arrDataRow(0) = arrTimePeriod.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & arrTimePeriod.Item(OutLoop))
-                            For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
+                            arrDataRow(0) = nodeNumbers.Item(OutLoop)
+                            dr = dt.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
+                            For InnerLoop As Integer = 1 To dt.Columns.Count - 1
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
-                                    intCounter = intCounter + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
+                                    Total = Total + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
 
                                 Next
 
-                                arrDataRow(InnerLoop) = intCounter
+                                arrDataRow(InnerLoop) = Total
 
-                                intCounter = 0
+                                Total = 0
                             Next
 
 
@@ -1815,13 +1815,13 @@ Public Class Graph_MMGraph
 
                             For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                 'get description value according to tabno and meta group.
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
+                                dataRowColumn = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                GraphReport.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """>")
 
 
                                 'Chart Value
-                                For MainTable As Integer = 0 To TableNew.Rows.Count - 1
-                                    GraphReport.Append("<set value=""" & TableNew.Rows(MainTable)(colloop + 1) & """/>")
+                                For intRow As Integer = 0 To TableNew.Rows.Count - 1
+                                    GraphReport.Append("<set value=""" & TableNew.Rows(intRow)(colloop + 1) & """/>")
 
 
                                 Next
@@ -1874,41 +1874,41 @@ Public Class Graph_MMGraph
                         ' hdnTPChanged was set to 1 at the top of this handler, so the picked
                         ' TPList is always used here.
                         If hdnTPChanged.Value = 1 Then
-                            dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
                         Else
                             If hdnOriginalGraph.Value = 4 Then
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                                dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
                             Else
-                                dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, CurTP)
+                                dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, CurTP)
                             End If
 
                         End If
 
-                        Dim TableNew As DataTable = dtFilterSTr.Clone
-                        Dim arrTimePeriod As New ArrayList
+                        Dim TableNew As DataTable = dt.Clone
+                        Dim nodeNumbers As New ArrayList
                         Dim arrDataRow As DataRow
                         Dim dr() As DataRow
-                        Dim intCounter As New Decimal
-                        For intTim1 As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                            If arrTimePeriod.Contains(dtFilterSTr.Rows(intTim1)(0)) = False Then
-                                arrTimePeriod.Add(dtFilterSTr.Rows(intTim1)(0))
+                        Dim Total As New Decimal
+                        For intRow As Integer = 0 To dt.Rows.Count - 1
+                            If nodeNumbers.Contains(dt.Rows(intRow)(0)) = False Then
+                                nodeNumbers.Add(dt.Rows(intRow)(0))
                             End If
                         Next
-                        For OutLoop As Integer = 0 To arrTimePeriod.Count - 1
+                        For OutLoop As Integer = 0 To nodeNumbers.Count - 1
                             arrDataRow = TableNew.NewRow()
-                            arrDataRow(0) = arrTimePeriod.Item(OutLoop)
-                            dr = dtFilterSTr.Select("NODE_NO=" & arrTimePeriod.Item(OutLoop))
-                            For InnerLoop As Integer = 1 To dtFilterSTr.Columns.Count - 1
+                            arrDataRow(0) = nodeNumbers.Item(OutLoop)
+                            dr = dt.Select("NODE_NO=" & nodeNumbers.Item(OutLoop))
+                            For InnerLoop As Integer = 1 To dt.Columns.Count - 1
 
                                 For SelLoop As Integer = 0 To dr.Length - 1
 
-                                    intCounter = intCounter + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
+                                    Total = Total + IIf(IsDBNull(dr(SelLoop)(InnerLoop)), 0, dr(SelLoop)(InnerLoop))
 
                                 Next
 
-                                arrDataRow(InnerLoop) = intCounter
+                                arrDataRow(InnerLoop) = Total
 
-                                intCounter = 0
+                                Total = 0
                             Next
 
 
@@ -1939,17 +1939,17 @@ Public Class Graph_MMGraph
 
                             For colloop As Integer = 0 To valueColumnDefs.Length - 1
 
-                                DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                strHTML.Append("<td class='TDColorBorder'>" & DbDescStr(0).Item(2) & "</td>")
+                                dataRowColumn = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                strHTML.Append("<td class='TDColorBorder'>" & dataRowColumn(0).Item(2) & "</td>")
                             Next colloop
                             strHTML.Append("</tr>")
 
-                            For MainTable As Integer = 0 To TableNew.Rows.Count - 1
+                            For intRow As Integer = 0 To TableNew.Rows.Count - 1
                                 strHTML.Append("<tr>")
-                                strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(TableNew.Rows(MainTable)(0))) & "</td>")
+                                strHTML.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(CInt(TableNew.Rows(intRow)(0))) & "</td>")
 
                                 For colloop As Integer = 0 To valueColumnDefs.Length - 1
-                                    strHTML.Append("<td class='TDBorder'>" & TableNew.Rows(MainTable)(colloop + 1) & "</td>")
+                                    strHTML.Append("<td class='TDBorder'>" & TableNew.Rows(intRow)(colloop + 1) & "</td>")
                                 Next colloop
                                 strHTML.Append("</tr>")
                             Next
@@ -1986,20 +1986,20 @@ Public Class Graph_MMGraph
                     ElseIf intGraphType = 4 Then
 
                         ' Line charts query the picked period list, one chart per node.
-                        dtFilterSTr = obj_Matrix.FindMatricData(dbstr, dtFilHead, TabNo, TPList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, TabNo, TPList)
 
-                        If dtFilterSTr.Rows.Count > 0 Then
+                        If dt.Rows.Count > 0 Then
                             Dim nodeNumbers As ArrayList = New ArrayList
-                            For grprow As Integer = 0 To dtFilterSTr.Rows.Count - 1
-                                If Not nodeNumbers.Contains(dtFilterSTr.Rows(grprow)(0)) Then
-                                    nodeNumbers.Add(dtFilterSTr.Rows(grprow)(0))
+                            For grprow As Integer = 0 To dt.Rows.Count - 1
+                                If Not nodeNumbers.Contains(dt.Rows(grprow)(0)) Then
+                                    nodeNumbers.Add(dt.Rows(grprow)(0))
 
                                 End If
 
                             Next grprow
                             For grouploop As Integer = 0 To nodeNumbers.Count - 1
                                 Dim nodeRows As DataRow()
-                                nodeRows = dtFilterSTr.Select("NODE_NO=" & nodeNumbers(grouploop))
+                                nodeRows = dt.Select("NODE_NO=" & nodeNumbers(grouploop))
 
                                 GraphReport = New StringBuilder
                                 GraphReport.Append("<graph caption=""" & obj_Matrix.NodeDesc(CInt(nodeRows(0)(0))) & """>")
@@ -2022,13 +2022,13 @@ Public Class Graph_MMGraph
 
                                 For colloop As Integer = 0 To valueColumnDefs.Length - 1
                                     'get description value according to tabno and meta group.
-                                    DbDescStr = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
-                                    GraphReport.Append("<dataset seriesName=""" & DbDescStr(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
+                                    dataRowColumn = dtMMColDef.Select("tableno='" & TabNo & "' and COLUMN_NAME='" & valueColumnDefs(colloop).Item(1) & "'")
+                                    GraphReport.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(colloop + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
 
 
                                     'Chart Value
-                                    For MainTable As Integer = 0 To nodeRows.Length - 1
-                                        GraphReport.Append("<set value=""" & nodeRows(MainTable)(colloop + 1) & """/>")
+                                    For intRow As Integer = 0 To nodeRows.Length - 1
+                                        GraphReport.Append("<set value=""" & nodeRows(intRow)(colloop + 1) & """/>")
 
 
                                     Next
@@ -2080,7 +2080,7 @@ Public Class Graph_MMGraph
                         Counter = Counter + 1
                     End If
                 End If
-                dbstr = ""
+                columnList = ""
                 TPList = ""
                 Exit For
 

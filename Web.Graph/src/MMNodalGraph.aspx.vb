@@ -71,7 +71,7 @@ Partial Class Graph_MMNodalGraph
     Private Sub DrawMetrics(ByVal tabNo As Integer, ByVal MetaGroup As Integer)
         Dim tblListGroupByMeta As New DataTable
         Dim arrNodeList As New ArrayList
-        Dim dataRow() As DataRow
+        Dim valueColumnDefs() As DataRow
         Dim METArrStr As String
         Dim tblMMCOlumnDefData As DataTable
         Dim intGraphType As Integer
@@ -86,7 +86,7 @@ Partial Class Graph_MMNodalGraph
 
         Dim strIDList As String
         strIDList = SharedValues.ShIDList
-        Dim FinalQuery As String = ""
+        Dim columnList As String = ""
         Dim tempStr As String = ""
         Dim tempStr1 As String = ""
         Dim MetricDefName As String = ""
@@ -103,27 +103,27 @@ Partial Class Graph_MMNodalGraph
                 ' The VALUE column definitions of this table and meta group, the only ones queried,
                 ' in the order Select returns them. This order fixes the order of slices, series,
                 ' grid columns and colours.
-                dataRow = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
-                For intColumnCount As Integer = 0 To dataRow.Length - 1
+                valueColumnDefs = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
+                For intColumnCount As Integer = 0 To valueColumnDefs.Length - 1
                     ' The display type comes from column 4 of the group's first VALUE column
                     ' definition, not from the query string. It uses the same codes as
                     ' Fill_DDDisplayType: 1 stack bar, 2 pie, 3 bar, 4 line, 5 grid.
-                    intGraphType = dataRow(0).Item(4)
+                    intGraphType = valueColumnDefs(0).Item(4)
                     ' Only columns whose name starts with VALUE are queried. The length test keeps
-                    ' Substring from throwing on names shorter than five characters. FinalQuery
+                    ' Substring from throwing on names shorter than five characters. columnList
                     ' becomes a comma list such as VALUE1,VALUE2.
-                    If dataRow(intColumnCount).Item(1).ToString().Length >= 5 Then
-                        If dataRow(intColumnCount).Item(1).ToString().Substring(0, 5) = "VALUE" Then
-                            If FinalQuery = "" Then
-                                FinalQuery = dataRow(intColumnCount).Item(1).ToString()
+                    If valueColumnDefs(intColumnCount).Item(1).ToString().Length >= 5 Then
+                        If valueColumnDefs(intColumnCount).Item(1).ToString().Substring(0, 5) = "VALUE" Then
+                            If columnList = "" Then
+                                columnList = valueColumnDefs(intColumnCount).Item(1).ToString()
                             Else
-                                FinalQuery = FinalQuery & "," & dataRow(intColumnCount).Item(1).ToString()
+                                columnList = columnList & "," & valueColumnDefs(intColumnCount).Item(1).ToString()
                             End If
                         End If
                     End If
                 Next
                 Dim tpList As String
-                If FinalQuery <> "" Then
+                If columnList <> "" Then
                     Dim dt As DataTable
                     Dim dr() As DataRow
                     Dim dr1() As DataRow
@@ -143,7 +143,7 @@ Partial Class Graph_MMNodalGraph
                     tpList = TimePeriodList(tpList)
 
                     If intGraphType = 2 Then  '''''Pie chart
-                        dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CurTP)
 
                         strChartData = New StringBuilder
                         For i = 0 To dt.Rows.Count - 1
@@ -151,13 +151,13 @@ Partial Class Graph_MMNodalGraph
                             ' One pie per result row, i.e. per node, for the current period only.
                             ' The 'I' period adds no period text to the caption.
                             strChartData.Append("<graph caption=""" & obj_Matrix.NodeDesc(dt.Rows(i).Item(0)) & "-" & IIf(CurTP = "'I'", "", CurTP) & """ showNames=""1"">")
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
                                 ' The column's description (item 2) becomes the slice name. The
-                                ' lookup expects a definition row for every column in dataRow.
-                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                                ' lookup expects a definition row for every column in valueColumnDefs.
+                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                 ' Column 0 of each result row is the node number, so the k-th
                                 ' column definition reads result column k + 1. The queried columns
-                                ' must line up one to one with dataRow.
+                                ' must line up one to one with valueColumnDefs.
                                 strChartData.Append("<set name=""" & dataRowColumn(0).Item(2) & """ value=""" & dt.Rows(i).Item(intCOlCount + 1) & """ color=""" & FindColor(intCOlCount + 1) & """ />")
                             Next
                             strChartData.Append("</graph>")
@@ -198,7 +198,7 @@ Partial Class Graph_MMNodalGraph
 
                         Next
                     ElseIf intGraphType = 3 Or intGraphType = 1 Then  '''''Bar chart, or stack bar (1) of the same data
-                        dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CurTP)
 
                         ' With no rows, no chart and no cell are written and intCellCount is
                         ' unchanged. Otherwise one bar chart is built, with one category per node
@@ -211,8 +211,8 @@ Partial Class Graph_MMNodalGraph
                                 strChartData.Append("<category name=""" & obj_Matrix.NodeDesc(dt.Rows(i).Item(0)) & """ hoverText=""0"" />")
                             Next
                             strChartData.Append("</categories>")
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
 
                                 strChartData.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(intCOlCount + 1) & """>")
                                 For i = 0 To dt.Rows.Count - 1
@@ -273,18 +273,18 @@ Partial Class Graph_MMNodalGraph
                         sbHtml.Append("<br><div width=""400px"" height=""260px"" id=""" & containerId & """  style=""position:relative;overflow:auto""><table ><tr><td>")
                         sbHtml.Append("<table width='100%'><tr>")
                         For tpListCount As Integer = 0 To tpListArr.Length - 1
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpListArr(tpListCount))
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpListArr(tpListCount))
                             If dt.Rows.Count > 0 Then
 
                                 sbHtml.Append("<td><table width='100%'>")
                                 ' The 'I' period gets no period heading row.
                                 If CurTP <> "'I'" Then
-                                    sbHtml.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & dataRow.Length & "'>" & tpListArr(tpListCount).Replace("'", "") & "</td></tr>")
+                                    sbHtml.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & valueColumnDefs.Length & "'>" & tpListArr(tpListCount).Replace("'", "") & "</td></tr>")
                                 End If
                                 sbHtml.Append("<tr>")
                                 sbHtml.Append("<td class='TDBorder'>&nbsp;</td>")
-                                For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                    dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                                For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                    dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                     sbHtml.Append("<td class='TDColorBorder'>" & dataRowColumn(0).Item(2) & "</td>")
                                 Next
                                 sbHtml.Append("</tr>")
@@ -292,7 +292,7 @@ Partial Class Graph_MMNodalGraph
                                     sbHtml.Append("<tr>")
                                     ' Every row gets its node name.
                                     sbHtml.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(dt.Rows(intRow).Item(0)) & "</td>")
-                                    For intCOlCount As Integer = 0 To dataRow.Length - 1
+                                    For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
                                         sbHtml.Append("<td class='TDBorder'>" & dt.Rows(intRow).Item(intCOlCount + 1) & "</td>")
                                     Next
                                     sbHtml.Append("</tr>")
@@ -302,7 +302,7 @@ Partial Class Graph_MMNodalGraph
                                 ' Column totals skip DBNull cells, and Total_Columns restarts at 0
                                 ' for each column. Values 3, DBNull and 5 give 8.
                                 Total_Columns = 0
-                                For intCOlCount As Integer = 0 To dataRow.Length - 1
+                                For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
                                     For intRow As Integer = 0 To dt.Rows.Count - 1
                                         If Not IsDBNull(dt.Rows(intRow).Item(intCOlCount + 1)) Then
                                             Total_Columns = Total_Columns + dt.Rows(intRow).Item(intCOlCount + 1)
@@ -329,7 +329,7 @@ Partial Class Graph_MMNodalGraph
 
                         ' The line chart queries the whole period list, so each node gets a series
                         ' over time rather than a single value.
-                        dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
 
                         If dt.Rows.Count > 0 Then
                             Dim NodeArrayList As New ArrayList
@@ -371,8 +371,8 @@ Partial Class Graph_MMNodalGraph
                                     strChartData.Append("<category name="""" hoverText=""1"" /></categories>")
                                 End If
 
-                                For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                    dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                                For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                    dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                     strChartData.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(intCOlCount + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
                                     For i = 0 To dr.Length - 1
                                         strChartData.Append("<set value=""" & dr(i).Item(intCOlCount + 1) & """/>")
@@ -415,7 +415,7 @@ Partial Class Graph_MMNodalGraph
                         intChartCount += 1
                     End If
                 End If
-                FinalQuery = ""
+                columnList = ""
                 tpList = ""
 
 
@@ -498,8 +498,8 @@ Partial Class Graph_MMNodalGraph
         ElseIf strTimePeriod = "W" Then
             ' The week number is DayOfYear / 7 rounded up. Day 15 gives 2.14, so week 3 and "03-"
             ' plus the year; day 14 gives exactly 2. Days 365 and 366 give 53.
-            Dim WeekYear As Integer = Math.Truncate(DateTime.Now.DayOfYear / 7)
-            WeekOFYear = IIf((DateTime.Now.DayOfYear / 7) > WeekYear, WeekYear + 1, WeekYear)
+            Dim wholeWeeks As Integer = Math.Truncate(DateTime.Now.DayOfYear / 7)
+            WeekOFYear = IIf((DateTime.Now.DayOfYear / 7) > wholeWeeks, wholeWeeks + 1, wholeWeeks)
             If WeekOFYear < 10 Then
                 strTimePeriod = "0" & WeekOFYear & "-" & DateTime.Now.Year
             Else
@@ -885,7 +885,7 @@ Partial Class Graph_MMNodalGraph
     Protected Sub ddDisplayType_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddDisplayType.SelectedIndexChanged
         Dim tblListGroupByMeta As New DataTable
         Dim arrNodeList As New ArrayList
-        Dim dataRow() As DataRow
+        Dim valueColumnDefs() As DataRow
         Dim METArrStr As String
         Dim tblMMCOlumnDefData As DataTable
         Dim intGraphType As Integer
@@ -903,7 +903,7 @@ Partial Class Graph_MMNodalGraph
 
         Dim strIDList As String
         strIDList = SharedValues.ShIDList
-        Dim FinalQuery As String = ""
+        Dim columnList As String = ""
         Dim tempStr As String = ""
         Dim tempStr1 As String = ""
         Dim MetricDefName As String = ""
@@ -928,8 +928,8 @@ Partial Class Graph_MMNodalGraph
         sbHtml.Append("<table>")
         For intRowCount As Integer = 0 To tblListGroupByMeta.Rows.Count - 1
             If tabNo = tblListGroupByMeta.Rows(intRowCount).Item(0) And MetaGroup = tblListGroupByMeta.Rows(intRowCount).Item(1) Then
-                dataRow = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
-                For intColumnCount As Integer = 0 To dataRow.Length - 1
+                valueColumnDefs = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
+                For intColumnCount As Integer = 0 To valueColumnDefs.Length - 1
                     ' The display type chosen in the dropdown wins. With "--Select--" (value "")
                     ' the original type kept in hdnOriginalGraph is used. Codes are those of
                     ' Fill_DDDisplayType: 1 stack bar, 2 pie, 3 bar, 4 line, 5 grid. With no
@@ -939,19 +939,19 @@ Partial Class Graph_MMNodalGraph
                     Else
                         intGraphType = CInt(hdnOriginalGraph.Value)
                     End If
-                    If dataRow(intColumnCount).Item(1).ToString().Length >= 5 Then
-                        If dataRow(intColumnCount).Item(1).ToString().Substring(0, 5) = "VALUE" Then
-                            If FinalQuery = "" Then
-                                FinalQuery = dataRow(intColumnCount).Item(1).ToString()
+                    If valueColumnDefs(intColumnCount).Item(1).ToString().Length >= 5 Then
+                        If valueColumnDefs(intColumnCount).Item(1).ToString().Substring(0, 5) = "VALUE" Then
+                            If columnList = "" Then
+                                columnList = valueColumnDefs(intColumnCount).Item(1).ToString()
                             Else
-                                FinalQuery = FinalQuery & "," & dataRow(intColumnCount).Item(1).ToString()
+                                columnList = columnList & "," & valueColumnDefs(intColumnCount).Item(1).ToString()
                             End If
                         End If
                     End If
 
                 Next
                 Dim tpList As String
-                If FinalQuery <> "" Then
+                If columnList <> "" Then
                     Dim dt, dt1 As DataTable
                     Dim dr() As DataRow
                     Dim dr1() As DataRow
@@ -984,11 +984,11 @@ Partial Class Graph_MMNodalGraph
                         ' every period in tpList is queried and the totals below add them up.
                         ' Otherwise only the current period in CurTP is queried.
                         If hdnTPChanged.Value = 1 Then
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         ElseIf hdnOriginalGraph.Value = 4 Then
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         Else
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CurTP)
                         End If
 
                         ' Clone copies the columns but no rows. dt1 starts empty and takes the
@@ -1031,8 +1031,8 @@ Partial Class Graph_MMNodalGraph
                                 strCurTP = "-" & ddTimePeriod.SelectedItem.Text
                             End If
                             strChartData.Append("<graph caption=""" & obj_Matrix.NodeDesc(dt1.Rows(i).Item(0)) & strCurTP & """ showNames=""1"">")
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                 strChartData.Append("<set name=""" & dataRowColumn(0).Item(2) & """ value=""" & dt1.Rows(i).Item(intCOlCount + 1) & """ color=""" & FindColor(intCOlCount + 1) & """ />")
                             Next
                             strChartData.Append("</graph>")
@@ -1066,11 +1066,11 @@ Partial Class Graph_MMNodalGraph
                     ElseIf intGraphType = 3 Or intGraphType = 1 Then  '''''Bar chart, or stack bar (1) of the same data
                         ' Same period choice as in the pie branch.
                         If hdnTPChanged.Value = 1 Then
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         ElseIf hdnOriginalGraph.Value = 4 Then
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         Else
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CurTP)
                         End If
 
                         ' Same per-node totals as in the pie branch.
@@ -1111,8 +1111,8 @@ Partial Class Graph_MMNodalGraph
                                 strChartData.Append("<category name=""" & obj_Matrix.NodeDesc(dt1.Rows(i).Item(0)) & """ hoverText=""0"" />")
                             Next
                             strChartData.Append("</categories>")
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
 
                                 strChartData.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(intCOlCount + 1) & """>")
                                 For i = 0 To dt1.Rows.Count - 1
@@ -1153,11 +1153,11 @@ Partial Class Graph_MMNodalGraph
                     ElseIf intGraphType = 5 Then  '''''Grid
                         ' Same period choice as in the pie branch.
                         If hdnTPChanged.Value = 1 Then
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         ElseIf hdnOriginalGraph.Value = 4 Then
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         Else
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CurTP)
                         End If
                         ' Same per-node totals as in the pie branch. The grid then shows one row
                         ' per node and a totals row.
@@ -1198,19 +1198,19 @@ Partial Class Graph_MMNodalGraph
                             ' No period heading for the 'I' period; quotes are removed for the
                             ' heading text.
                             If CurTP <> "'I'" Then
-                                sbHtml.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & dataRow.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
+                                sbHtml.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & valueColumnDefs.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
                             End If
                             sbHtml.Append("<tr>")
                             sbHtml.Append("<td class='TDBorder'>&nbsp;</td>")
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                 sbHtml.Append("<td class='TDColorBorder'>" & dataRowColumn(0).Item(2) & "</td>")
                             Next
                             sbHtml.Append("</tr>")
                             For intRow As Integer = 0 To dt1.Rows.Count - 1
                                 sbHtml.Append("<tr>")
                                 sbHtml.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(dt1.Rows(intRow).Item(0)) & "</td>")
-                                For intCOlCount As Integer = 0 To dataRow.Length - 1
+                                For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
                                     sbHtml.Append("<td class='TDBorder'>" & dt1.Rows(intRow).Item(intCOlCount + 1) & "</td>")
                                 Next
                                 sbHtml.Append("</tr>")
@@ -1220,7 +1220,7 @@ Partial Class Graph_MMNodalGraph
                             sbHtml.Append("<td class='TDNoBorder'></td>")
                             Total_Columns = 0
 
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
                                 For intRow As Integer = 0 To dt1.Rows.Count - 1
                                     If Not IsDBNull(dt1.Rows(intRow).Item(intCOlCount + 1)) Then
                                         Total_Columns = Total_Columns + dt1.Rows(intRow).Item(intCOlCount + 1)
@@ -1246,7 +1246,7 @@ Partial Class Graph_MMNodalGraph
 
                         ' The line chart always uses the full tpList, whether it came from
                         ' ChangeTPList or TimePeriodList.
-                        dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
 
                         If dt.Rows.Count > 0 Then
                             Dim NodeArrayList As New ArrayList
@@ -1278,8 +1278,8 @@ Partial Class Graph_MMNodalGraph
                                     strChartData.Append("<category name="""" hoverText=""1"" /></categories>")
                                 End If
 
-                                For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                    dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                                For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                    dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                     strChartData.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(intCOlCount + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
                                     For i = 0 To dr.Length - 1
                                         strChartData.Append("<set value=""" & dr(i).Item(intCOlCount + 1) & """/>")
@@ -1318,7 +1318,7 @@ Partial Class Graph_MMNodalGraph
                         intChartCount += 1
                     End If
                 End If
-                FinalQuery = ""
+                columnList = ""
                 tpList = ""
 
 
@@ -1335,7 +1335,7 @@ Partial Class Graph_MMNodalGraph
     Protected Sub ddTimePeriod_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddTimePeriod.SelectedIndexChanged
         Dim tblListGroupByMeta As New DataTable
         Dim arrNodeList As New ArrayList
-        Dim dataRow() As DataRow
+        Dim valueColumnDefs() As DataRow
         Dim METArrStr As String
         Dim tblMMCOlumnDefData As DataTable
         Dim intGraphType As Integer
@@ -1355,7 +1355,7 @@ Partial Class Graph_MMNodalGraph
 
         Dim strIDList As String
         strIDList = SharedValues.ShIDList
-        Dim FinalQuery As String = ""
+        Dim columnList As String = ""
         Dim tempStr As String = ""
         Dim tempStr1 As String = ""
         Dim MetricDefName As String = ""
@@ -1377,27 +1377,27 @@ Partial Class Graph_MMNodalGraph
         sbHtml.Append("<table>")
         For intRowCount As Integer = 0 To tblListGroupByMeta.Rows.Count - 1
             If tabNo = tblListGroupByMeta.Rows(intRowCount).Item(0) And MetaGroup = tblListGroupByMeta.Rows(intRowCount).Item(1) Then
-                dataRow = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
-                For intColumnCount As Integer = 0 To dataRow.Length - 1
+                valueColumnDefs = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and meta_group='" & tblListGroupByMeta.Rows(intRowCount).Item(1) & "' and COLUMN_NAME LIKE 'VALUE%'")
+                For intColumnCount As Integer = 0 To valueColumnDefs.Length - 1
                     If ddDisplayType.SelectedValue <> "" Then
                         intGraphType = CInt(ddDisplayType.SelectedValue)
                     Else
                         intGraphType = CInt(hdnOriginalGraph.Value)
                     End If
 
-                    If dataRow(intColumnCount).Item(1).ToString().Length >= 5 Then
-                        If dataRow(intColumnCount).Item(1).ToString().Substring(0, 5) = "VALUE" Then
-                            If FinalQuery = "" Then
-                                FinalQuery = dataRow(intColumnCount).Item(1).ToString()
+                    If valueColumnDefs(intColumnCount).Item(1).ToString().Length >= 5 Then
+                        If valueColumnDefs(intColumnCount).Item(1).ToString().Substring(0, 5) = "VALUE" Then
+                            If columnList = "" Then
+                                columnList = valueColumnDefs(intColumnCount).Item(1).ToString()
                             Else
-                                FinalQuery = FinalQuery & "," & dataRow(intColumnCount).Item(1).ToString()
+                                columnList = columnList & "," & valueColumnDefs(intColumnCount).Item(1).ToString()
                             End If
                         End If
                     End If
 
                 Next
                 Dim tpList As String
-                If FinalQuery <> "" Then
+                If columnList <> "" Then
                     Dim dt, dt1 As DataTable
                     Dim dr() As DataRow
                     Dim dr1() As DataRow
@@ -1422,7 +1422,7 @@ Partial Class Graph_MMNodalGraph
 
                     If intGraphType = 2 Then  '''''Pie chart
                         ' The per-node totals here add up only the rows of the picked period.
-                        dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         dt1 = dt.Clone
                         Dim NodeArrayList As New ArrayList
                         For intRow As Integer = 0 To dt.Rows.Count - 1
@@ -1454,8 +1454,8 @@ Partial Class Graph_MMNodalGraph
                                 CurTP = "-" & ddTimePeriod.SelectedItem.Text
                             End If
                             strChartData.Append("<graph caption=""" & obj_Matrix.NodeDesc(dt1.Rows(i).Item(0)) & CurTP & """ showNames=""1"">")
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                 strChartData.Append("<set name=""" & dataRowColumn(0).Item(2) & """ value=""" & dt1.Rows(i).Item(intCOlCount + 1) & """ color=""" & FindColor(intCOlCount + 1) & """ />")
                             Next
                             strChartData.Append("</graph>")
@@ -1487,7 +1487,7 @@ Partial Class Graph_MMNodalGraph
 
                         Next
                     ElseIf intGraphType = 3 Or intGraphType = 1 Then  '''''Bar chart, or stack bar (1) of the same data
-                        dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         dt1 = dt.Clone
                         Dim NodeArrayList As New ArrayList
                         For intRow As Integer = 0 To dt.Rows.Count - 1
@@ -1522,8 +1522,8 @@ Partial Class Graph_MMNodalGraph
                                 strChartData.Append("<category name=""" & obj_Matrix.NodeDesc(dt1.Rows(i).Item(0)) & """ hoverText=""0"" />")
                             Next
                             strChartData.Append("</categories>")
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
 
                                 strChartData.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(intCOlCount + 1) & """>")
                                 For i = 0 To dt1.Rows.Count - 1
@@ -1566,11 +1566,11 @@ Partial Class Graph_MMNodalGraph
                         ' hdnTPChanged was set to 1 at the top of this handler, so the first
                         ' branch is the one taken.
                         If hdnTPChanged.Value = 1 Then
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         ElseIf hdnOriginalGraph.Value = 4 Then
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
                         Else
-                            dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, CurTP)
+                            dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, CurTP)
                         End If
                         dt1 = dt.Clone
                         Dim NodeArrayList As New ArrayList
@@ -1607,19 +1607,19 @@ Partial Class Graph_MMNodalGraph
 
                             sbHtml.Append("<br><div width=""400px"" height=""260px"" id=""" & containerId & """  style=""position:relative;""><table >")
                             If CurTP <> "'I'" Then
-                                sbHtml.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & dataRow.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
+                                sbHtml.Append("<tr><td class='TDBorder'>&nbsp;</td><td class='TDColorHeading' align='center' colspan='" & valueColumnDefs.Length & "'>" & CurTP.Replace("'", "") & "</td></tr>")
                             End If
                             sbHtml.Append("<tr>")
                             sbHtml.Append("<td class='TDBorder'>&nbsp;</td>")
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                 sbHtml.Append("<td class='TDColorBorder'>" & dataRowColumn(0).Item(2) & "</td>")
                             Next
                             sbHtml.Append("</tr>")
                             For intRow As Integer = 0 To dt1.Rows.Count - 1
                                 sbHtml.Append("<tr>")
                                 sbHtml.Append("<td class='TDColorBorder'>" & obj_Matrix.NodeDesc(dt1.Rows(intRow).Item(0)) & "</td>")
-                                For intCOlCount As Integer = 0 To dataRow.Length - 1
+                                For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
                                     sbHtml.Append("<td class='TDBorder'>" & dt1.Rows(intRow).Item(intCOlCount + 1) & "</td>")
                                 Next
                                 sbHtml.Append("</tr>")
@@ -1629,7 +1629,7 @@ Partial Class Graph_MMNodalGraph
                             sbHtml.Append("<td class='TDNoBorder'></td>")
                             Total_Columns = 0
 
-                            For intCOlCount As Integer = 0 To dataRow.Length - 1
+                            For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
                                 For intRow As Integer = 0 To dt1.Rows.Count - 1
                                     If Not IsDBNull(dt1.Rows(intRow).Item(intCOlCount + 1)) Then
                                         Total_Columns = Total_Columns + dt1.Rows(intRow).Item(intCOlCount + 1)
@@ -1653,7 +1653,7 @@ Partial Class Graph_MMNodalGraph
 
                     ElseIf intGraphType = 4 Then  '''''Line chart
 
-                        dt = obj_Matrix.FindMatricData(FinalQuery, strIDList, tabNo, tpList)
+                        dt = obj_Matrix.FindMatricData(columnList, strIDList, tabNo, tpList)
 
                         If dt.Rows.Count > 0 Then
                             Dim NodeArrayList As New ArrayList
@@ -1685,8 +1685,8 @@ Partial Class Graph_MMNodalGraph
                                     strChartData.Append("<category name="""" hoverText=""1"" /></categories>")
                                 End If
 
-                                For intCOlCount As Integer = 0 To dataRow.Length - 1
-                                    dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & dataRow(intCOlCount).Item(1) & "'")
+                                For intCOlCount As Integer = 0 To valueColumnDefs.Length - 1
+                                    dataRowColumn = tblMMCOlumnDefData.Select("tableno='" & tabNo & "' and COLUMN_NAME='" & valueColumnDefs(intCOlCount).Item(1) & "'")
                                     strChartData.Append("<dataset seriesName=""" & dataRowColumn(0).Item(2) & """ color=""" & FindColor(intCOlCount + 1) & """  showValues=""0"" anchorBgColor=""ffffff"" anchorRadius=""2"" anchorSides=""15"" >")
                                     For i = 0 To dr.Length - 1
                                         strChartData.Append("<set value=""" & dr(i).Item(intCOlCount + 1) & """/>")
@@ -1725,7 +1725,7 @@ Partial Class Graph_MMNodalGraph
                         intChartCount += 1
                     End If
                 End If
-                FinalQuery = ""
+                columnList = ""
                 tpList = ""
 
 
