@@ -228,7 +228,7 @@ Partial Public Class Table_Editdatasheet
 
         Dim rx As New System.Text.RegularExpressions.Regex(strPattern, Text.RegularExpressions.RegexOptions.IgnoreCase)
 
-        bIsValid = rx.IsMatch(txt.ToString)
+        bIsValid = rx.IsMatch(txt)
         CheckTextFreeEntry = bIsValid
     End Function
 
@@ -240,34 +240,34 @@ Partial Public Class Table_Editdatasheet
         Select Case format.ToUpper.Trim
             Case "MM/DD/YY"
                 rxDateTime = New System.Text.RegularExpressions.Regex("^(0?[1-9]|1[012])[/](0?[1-9]|[12][0-9]|3[01])[/][0-9][0-9]$", Text.RegularExpressions.RegexOptions.IgnoreCase)
-                bIsValid = rxDateTime.IsMatch(txt.ToString)
+                bIsValid = rxDateTime.IsMatch(txt)
             Case "MM/DD/YYYY"
                 rxDateTime = New System.Text.RegularExpressions.Regex("^(0?[1-9]|1[012])[/](0?[1-9]|[12][0-9]|3[01])[/](19|20)[0-9][0-9]$")
-                bIsValid = rxDateTime.IsMatch(txt.ToString)
+                bIsValid = rxDateTime.IsMatch(txt)
             Case "DD/MM/YY"
                 rxDateTime = New System.Text.RegularExpressions.Regex("^(0?[1-9]|[12][0-9]|3[01])[/](0?[1-9]|1[012])[/][0-9][0-9]$")
-                bIsValid = rxDateTime.IsMatch(txt.ToString)
+                bIsValid = rxDateTime.IsMatch(txt)
             Case "DD/MM/YYYY"
                 rxDateTime = New System.Text.RegularExpressions.Regex("^(0?[1-9]|[12][0-9]|3[01])[/](0?[1-9]|1[012])[/](19|20)[0-9][0-9]$")
-                bIsValid = rxDateTime.IsMatch(txt.ToString)
+                bIsValid = rxDateTime.IsMatch(txt)
             Case "HH:MM"
                 rxDateTime = New System.Text.RegularExpressions.Regex("^((?:0?[0-9]|1[0-9]|2[0-3]):[0-5][0-9])$")
-                bIsValid = rxDateTime.IsMatch(txt.ToString)
+                bIsValid = rxDateTime.IsMatch(txt)
             Case "HH:MM:SS"
                 rxDateTime = New System.Text.RegularExpressions.Regex("^((?:0?[0-9]|1[0-9]|2[0-3]):[0-5][0-9]:[0-5][0-9])$")
-                bIsValid = rxDateTime.IsMatch(txt.ToString)
+                bIsValid = rxDateTime.IsMatch(txt)
             Case "DD MMM YY"
                 rxDateTime = New System.Text.RegularExpressions.Regex("^(0?[1-9]|[12][0-9]|3[01])[- /.](0?[1-9]|1[012]|jan|feb|mar|apr|may|jun|jul|aug|sep|oct|nov|dec)[- /.][0-9][0-9]\b", Text.RegularExpressions.RegexOptions.IgnoreCase)
-                bIsValid = rxDateTime.IsMatch(txt.ToString)
+                bIsValid = rxDateTime.IsMatch(txt)
             Case "DD MMM YYYY"
                 rxDateTime = New System.Text.RegularExpressions.Regex("^(0?[1-9]|[12][0-9]|3[01])[- /.](0?[1-9]|1[012]|jan|feb|mar|apr|may|jun|jul|aug|sep|oct|nov|dec)[- /.](19|20)[0-9][0-9]\b", Text.RegularExpressions.RegexOptions.IgnoreCase)
-                bIsValid = rxDateTime.IsMatch(txt.ToString)
+                bIsValid = rxDateTime.IsMatch(txt)
             Case "MM DDD YY"
                 rxDateTime = New System.Text.RegularExpressions.Regex("^(0?[1-9]|1[012])[- /.](0?[1-9]|[12][0-9]|3[01]|sun|mon|tue|wed|thu|fri|sat)[- /.][0-9][0-9]\b", Text.RegularExpressions.RegexOptions.IgnoreCase)
-                bIsValid = rxDateTime.IsMatch(txt.ToString)
+                bIsValid = rxDateTime.IsMatch(txt)
             Case "MM DDD YYYY"
                 rxDateTime = New System.Text.RegularExpressions.Regex("^(0?[1-9]|1[012])[- /.](0?[1-9]|[12][0-9]|3[01]|sun|mon|tue|wed|thu|fri|sat)[- /.](19|20)[0-9][0-9]\b", Text.RegularExpressions.RegexOptions.IgnoreCase)
-                bIsValid = rxDateTime.IsMatch(txt.ToString)
+                bIsValid = rxDateTime.IsMatch(txt)
         End Select
 
         CheckDateAndTime = bIsValid
