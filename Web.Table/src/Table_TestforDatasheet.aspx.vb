@@ -295,7 +295,7 @@ Partial Public Class Table_TestforDatasheet
         End If
 
         Dim r As New System.Text.RegularExpressions.Regex(reg, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-        Validate = r.IsMatch(txt.ToString())
+        Validate = r.IsMatch(txt)
         Return Validate
     End Function
 
@@ -308,39 +308,39 @@ Partial Public Class Table_TestforDatasheet
         Select Case format.ToUpper()
             Case "MM/DD/YY"
                 Dim r As New System.Text.RegularExpressions.Regex("^(0?[1-9]|1[012])[/](0?[1-9]|[12][0-9]|3[01])[/][0-9][0-9]$", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                Validate = r.IsMatch(txt.ToString())
+                Validate = r.IsMatch(txt)
             Case "MM/DD/YYYY"
                 Dim r As New System.Text.RegularExpressions.Regex("^(0?[1-9]|1[012])[/](0?[1-9]|[12][0-9]|3[01])[/](19|20)[0-9][0-9]$")
-                Validate = r.IsMatch(txt.ToString())
+                Validate = r.IsMatch(txt)
             Case "DD/MM/YY"
                 Dim r As New System.Text.RegularExpressions.Regex("^(0?[1-9]|[12][0-9]|3[01])[/](0?[1-9]|1[012])[/][0-9][0-9]$")
-                Validate = r.IsMatch(txt.ToString())
+                Validate = r.IsMatch(txt)
             Case "DD/MM/YYYY"
                 Dim r As New System.Text.RegularExpressions.Regex("^(0?[1-9]|[12][0-9]|3[01])[/](0?[1-9]|1[012])[/](19|20)[0-9][0-9]$")
-                Validate = r.IsMatch(txt.ToString())
+                Validate = r.IsMatch(txt)
             Case "HH:MM"
                 ' A 24-hour clock, where the hour may have one or two digits.
                 Dim r As New System.Text.RegularExpressions.Regex("^((?:0?[0-9]|1[0-9]|2[0-3]):[0-5][0-9])$")
-                Validate = r.IsMatch(txt.ToString())
+                Validate = r.IsMatch(txt)
             Case "HH:MM:SS"
                 Dim r As New System.Text.RegularExpressions.Regex("^((?:0?[0-9]|1[0-9]|2[0-3]):[0-5][0-9]:[0-5][0-9])$")
-                Validate = r.IsMatch(txt.ToString())
+                Validate = r.IsMatch(txt)
             Case "DD MMM YY"
                 ' Either field may be separated by -, space, / or ., and the two separators need
                 ' not match. The pattern ends with \b rather than $, so text after the year is
                 ' allowed once a non-word character follows it.
                 Dim r As New System.Text.RegularExpressions.Regex("^(0?[1-9]|[12][0-9]|3[01])[- /.](0?[1-9]|1[012]|jan|feb|mar|apr|may|jun|jul|aug|sep|oct|nov|dec)[- /.][0-9][0-9]\b", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                Validate = r.IsMatch(txt.ToString())
+                Validate = r.IsMatch(txt)
             Case "DD MMM YYYY"
                 Dim r As New System.Text.RegularExpressions.Regex("^(0?[1-9]|[12][0-9]|3[01])[- /.](0?[1-9]|1[012]|jan|feb|mar|apr|may|jun|jul|aug|sep|oct|nov|dec)[- /.](19|20)[0-9][0-9]\b", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                Validate = r.IsMatch(txt.ToString())
+                Validate = r.IsMatch(txt)
             Case "MM DDD YY"
                 ' The second field takes a day number or a three-letter weekday name.
                 Dim r As New System.Text.RegularExpressions.Regex("^(0?[1-9]|1[012])[- /.](0?[1-9]|[12][0-9]|3[01]|sun|mon|tue|wed|thu|fri|sat)[- /.][0-9][0-9]\b", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                Validate = r.IsMatch(txt.ToString())
+                Validate = r.IsMatch(txt)
             Case "MM DDD YYYY"
                 Dim r As New System.Text.RegularExpressions.Regex("^(0?[1-9]|1[012])[- /.](0?[1-9]|[12][0-9]|3[01]|sun|mon|tue|wed|thu|fri|sat)[- /.](19|20)[0-9][0-9]\b", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                Validate = r.IsMatch(txt.ToString())
+                Validate = r.IsMatch(txt)
         End Select
         Return Validate
     End Function
