@@ -31,7 +31,6 @@ Partial Public Class Table_Editdatasheet
     Dim nodeno As Integer
     Dim dr As IDataReader
     Dim XMLDoc As MM_CustomControls.ControlsXMLDocument = New MM_CustomControls.ControlsXMLDocument(System.Configuration.ConfigurationManager.AppSettings("Provider"), System.Configuration.ConfigurationManager.AppSettings("ConnectionString"))
-    Private Dtable As Data.DataTable
     Private DOCXMLDataSource As XmlDataSource
     Private editType As String
     Private OwnedBy As String

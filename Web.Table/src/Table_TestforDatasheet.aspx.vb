@@ -33,10 +33,8 @@ Partial Public Class Table_TestforDatasheet
     Dim tableno As Integer
     Dim dr As IDataReader
     Dim XMLDoc As New ControlsXMLDocument(ConfigurationManager.AppSettings("Provider"), ConfigurationManager.AppSettings("ConnectionString"))
-    Dim Dtable As DataTable
     Dim DOCXMLDataSource As XmlDataSource
     Public MsgCount As Integer = 0
-    Private PID As String
 
     Public Sub New()
     End Sub
