@@ -63,7 +63,6 @@ Partial Public Class Table_Editdatasheet
         Reader = oPseduoTable.SEL_DATA_FROM_MMCOLUMNDEF(tabno, ColName)
         Reader.Read()
         Dim Valid_Format As String
-        Valid_Format = ""
         Valid_Format = Reader.Item("Valid_Format").ToString
         Reader.Dispose()
 

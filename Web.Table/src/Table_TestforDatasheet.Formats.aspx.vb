@@ -67,7 +67,6 @@ Partial Public Class Table_TestforDatasheet
                         If ch.ToString = """" Then
                             Exit While
                         Else
-                            ch = ColFormat(j - 1)
                             RemovableString = ch.ToString + RemovableString
                         End If
                         j = j - 1
