@@ -22,12 +22,7 @@ Partial Public Class Common_Grant
     Dim oDoc As Document
     Dim ds As DataSet
     Dim dtable As DataTable
-    Dim Grant_Ref As Integer
-    Dim RowsCount As Integer
     Dim TempTable As DataTable
-    Dim WithoutDelTable As DataTable
-    Dim rowarray As DataRow
-    Dim newrow As DataRow
     Dim DView As DataView
 
     Dim TransactionList As ArrayList
