@@ -129,17 +129,17 @@ Partial Public Class Common_Grant
                         SharedValues.TempMMGrant.AcceptChanges()
                     End If
                 Next RowsCount
-                Dim newrow1 As DataRow
-                newrow1 = SharedValues.TempMMGrant.NewRow()
-                newrow1("User_No") = "-1"
-                newrow1("User_Code") = newUsercode
-                newrow1("User_Name") = newUserName
-                newrow1("Grant_type") = gtype
-                newrow1("Grant_ref") = gref
-                newrow1("Grant_Level") = newLevel
-                newrow1("Grant_Down") = newFlow
-                newrow1("Status") = "M"
-                SharedValues.TempMMGrant.Rows.Add(newrow1)
+                Dim newrow As DataRow
+                newrow = SharedValues.TempMMGrant.NewRow()
+                newrow("User_No") = "-1"
+                newrow("User_Code") = newUsercode
+                newrow("User_Name") = newUserName
+                newrow("Grant_type") = gtype
+                newrow("Grant_ref") = gref
+                newrow("Grant_Level") = newLevel
+                newrow("Grant_Down") = newFlow
+                newrow("Status") = "M"
+                SharedValues.TempMMGrant.Rows.Add(newrow)
                 SharedValues.TempMMGrant.AcceptChanges()
             End If
         End If
@@ -200,7 +200,7 @@ Partial Public Class Common_Grant
     Public Function DrawAjaxGrid(ByVal id As String, ByVal uname As String, ByVal Level As String, ByVal flow As String, ByVal uid As String, ByVal gref As String, ByVal gtype As String) As String
         Dim ddlist As DropDownList = New DropDownList
         Dim TempTable As DataTable
-        Dim newrow2 As DataRow
+        Dim newrow As DataRow
         connection = ConfigurationManager.AppSettings("ConnectionString")
         Provider = ConfigurationManager.AppSettings("Provider")
         ouser = New User(Provider, connection)
@@ -208,16 +208,16 @@ Partial Public Class Common_Grant
 
         TempTable = New DataTable
 
-        newrow2 = SharedValues.TempMMGrant.NewRow()
-        newrow2("User_No") = "-1"
-        newrow2("User_Code") = id
-        newrow2("User_Name") = uname
-        newrow2("Grant_type") = gtype
-        newrow2("Grant_ref") = gref
-        newrow2("Grant_Level") = Level
-        newrow2("Grant_Down") = flow
-        newrow2("Status") = "A"
-        SharedValues.TempMMGrant.Rows.InsertAt(newrow2, SharedValues.TempMMGrant.Rows.Count)
+        newrow = SharedValues.TempMMGrant.NewRow()
+        newrow("User_No") = "-1"
+        newrow("User_Code") = id
+        newrow("User_Name") = uname
+        newrow("Grant_type") = gtype
+        newrow("Grant_ref") = gref
+        newrow("Grant_Level") = Level
+        newrow("Grant_Down") = flow
+        newrow("Status") = "A"
+        SharedValues.TempMMGrant.Rows.InsertAt(newrow, SharedValues.TempMMGrant.Rows.Count)
         SharedValues.TempMMGrant.AcceptChanges()
         DView = New DataView
         DView.Table = SharedValues.TempMMGrant.Copy()
