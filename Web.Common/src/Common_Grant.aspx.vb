@@ -198,15 +198,12 @@ Partial Public Class Common_Grant
 
     <AjaxMethod()> _
     Public Function DrawAjaxGrid(ByVal id As String, ByVal uname As String, ByVal Level As String, ByVal flow As String, ByVal uid As String, ByVal gref As String, ByVal gtype As String) As String
-        Dim ddlist As DropDownList = New DropDownList
-        Dim TempTable As DataTable
         Dim newrow As DataRow
         connection = ConfigurationManager.AppSettings("ConnectionString")
         Provider = ConfigurationManager.AppSettings("Provider")
         ouser = New User(Provider, connection)
         ocomfunction = New CommonFunctions(Provider, connection)
 
-        TempTable = New DataTable
 
         newrow = SharedValues.TempMMGrant.NewRow()
         newrow("User_No") = "-1"
@@ -238,7 +235,7 @@ Partial Public Class Common_Grant
 
     Protected Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         Dim flow, level, usercode As String
-        Dim res, grantUserId As Integer
+        Dim grantUserId As Integer
         grantUserId = 0
         usercode = ""
         If SharedValues.TempMMGrant.Rows.Count > 0 Then
@@ -249,7 +246,7 @@ Partial Public Class Common_Grant
                 flow = SharedValues.TempMMGrant.Rows(RowsCount)("Grant_Down")
                 grantUserId = ocomfunction.GRANT_GET_USERID(usercode)
                 If SharedValues.TempMMGrant.Rows(RowsCount)("Status") = "D" Then
-                    res = ocomfunction.GRANT_DELETE_MMGRANT(CStr(grantUserId), GrantType, GrantRef)
+                    ocomfunction.GRANT_DELETE_MMGRANT(CStr(grantUserId), GrantType, GrantRef)
                 End If
                 If SharedValues.TempMMGrant.Rows(RowsCount)("Status") = "M" Then
                     ocomfunction.GRANT_UPDATE_MMGRANT(TransactionList, CStr(grantUserId), GrantType, GrantRef, level, flow, CStr(UserId))
@@ -259,7 +256,7 @@ Partial Public Class Common_Grant
                     End If
                 End If
                 If SharedValues.TempMMGrant.Rows(RowsCount)("Status") = "A" Then
-                    res = ocomfunction.GRANT_INSERT_MMGRANT(CStr(grantUserId), GrantType, GrantRef, level, flow, CStr(UserId))
+                    ocomfunction.GRANT_INSERT_MMGRANT(CStr(grantUserId), GrantType, GrantRef, level, flow, CStr(UserId))
                 End If
             Next
         End If
