@@ -98,30 +98,30 @@ Public Class SelectGraph
     ''' Each value that is not Nothing goes through CInt. For example, "12" becomes 12, "3.7" rounds
     ''' to 4, and non-numeric text throws. A Nothing value leaves its field unset.
     ''' </summary>
-    Public Sub New(ByVal val11 As Object, ByVal val21 As Object, ByVal val31 As Object, ByVal val41 As Object, ByVal val51 As Object, ByVal val61 As Object, ByVal MetaName1 As String)
+    Public Sub New(ByVal value1 As Object, ByVal value2 As Object, ByVal value3 As Object, ByVal value4 As Object, ByVal value5 As Object, ByVal value6 As Object, ByVal MetaName1 As String)
 
-        If Not val11 Is Nothing Then
-            Val1 = CInt(val11)
+        If Not value1 Is Nothing Then
+            Val1 = CInt(value1)
         End If
 
-        If Not val21 Is Nothing Then
-            Val2 = CInt(val21)
+        If Not value2 Is Nothing Then
+            Val2 = CInt(value2)
         End If
 
-        If Not val31 Is Nothing Then
-            Val3 = CInt(val31)
+        If Not value3 Is Nothing Then
+            Val3 = CInt(value3)
         End If
 
-        If Not val41 Is Nothing Then
-            Val4 = CInt(val41)
+        If Not value4 Is Nothing Then
+            Val4 = CInt(value4)
         End If
 
-        If Not val51 Is Nothing Then
-            Val5 = CInt(val51)
+        If Not value5 Is Nothing Then
+            Val5 = CInt(value5)
         End If
 
-        If Not val61 Is Nothing Then
-            Val6 = CInt(val61)
+        If Not value6 Is Nothing Then
+            Val6 = CInt(value6)
         End If
 
         MetaName = MetaName1
