@@ -14,7 +14,7 @@ Public Module GenRequest
         Dim request As WebRequest = WebRequest.Create(Uri)
         Dim response As WebResponse = request.GetResponse()
         Dim reader As New StreamReader(response.GetResponseStream())
-        Dim responseFromServer As String = reader.ReadToEnd()
+        reader.ReadToEnd()
         reader.Close()
         response.Close()
 
